@@ -1,0 +1,57 @@
+Partial Class CLIENTE
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents rLb_19 As System.Windows.Forms.Label
+    Friend WithEvents TB_19 As TextBox
+    Friend WithEvents TB_20 As TextBox
+    Friend WithEvents rLb_20 As System.Windows.Forms.Label
+    Friend WithEvents rLb_22 As System.Windows.Forms.Label
+    Friend WithEvents TB_22 As TextBox
+    Friend WithEvents rLb_23 As System.Windows.Forms.Label
+    Friend WithEvents TB_23 As TextBox
+    Friend WithEvents rLb_24 As System.Windows.Forms.Label
+    Friend WithEvents TB_24 As TextBox
+    Friend WithEvents rLb_33 As System.Windows.Forms.Label
+    Friend WithEvents CB_32 As ComboBox
+    Friend WithEvents rLb_32 As System.Windows.Forms.Label
+    Friend WithEvents rLbx_2 As ListView
+    Friend WithEvents CB_33 As ComboBox
+    Friend WithEvents Button9 As Button
+    Friend WithEvents rLb_25 As System.Windows.Forms.Label
+    Friend WithEvents TB_25 As TextBox
+    Friend WithEvents PictureBox1 As PictureBox
+    Friend WithEvents TB_34 As TextBox
+    Friend WithEvents rLb_34 As System.Windows.Forms.Label
+    Friend WithEvents rLb_35 As System.Windows.Forms.Label
+    Friend WithEvents TB_35 As TextBox
+    Friend WithEvents rLb_36 As System.Windows.Forms.Label
+    Friend WithEvents TB_36 As TextBox
+    Friend WithEvents rLb_37 As System.Windows.Forms.Label
+    Friend WithEvents TB_37 As TextBox
+    Friend WithEvents rLb_38 As System.Windows.Forms.Label
+    Friend WithEvents TB_38 As TextBox
+    Friend WithEvents rLb_39 As System.Windows.Forms.Label
+    Friend WithEvents TB_39 As TextBox
+    Friend WithEvents rLb_40 As System.Windows.Forms.Label
+    Friend WithEvents TB_40 As TextBox
+    Friend WithEvents rLb_41 As System.Windows.Forms.Label
+    Friend WithEvents TB_41 As TextBox
+    Friend WithEvents rLb_42 As System.Windows.Forms.Label
+    Friend WithEvents CB_42 As ComboBox
+    Friend WithEvents Button11 As Button
+    Friend WithEvents rLb_43 As System.Windows.Forms.Label
+    Friend WithEvents TB_43 As TextBox
+    Friend WithEvents rLb_44 As System.Windows.Forms.Label
+    Friend WithEvents TB_44 As TextBox
+    Friend WithEvents rLb_45 As System.Windows.Forms.Label
+    Friend WithEvents TB_45 As TextBox
+    Friend WithEvents rLb_46 As System.Windows.Forms.Label
+    Friend WithEvents CB_46 As ComboBox
+    Friend WithEvents Button12 As Button
+    Friend WithEvents OpenFileDialog1 As OpenFileDialog
+    Friend WithEvents rLb_47 As System.Windows.Forms.Label
+    Friend WithEvents CB_47 As ComboBox
+    Friend WithEvents Button13 As Button
+    Friend WithEvents TB_48 As TextBox
+    Friend WithEvents rLb_48 As System.Windows.Forms.Label
+End Class

@@ -1,0 +1,4 @@
+Partial Class CLIENTE
+    Inherits System.Windows.Forms.Form
+
+End Class

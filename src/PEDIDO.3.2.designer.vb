@@ -1,0 +1,4 @@
+Partial Class PEDIDO
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,388 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class SubMenu_4
+    Inherits System.Windows.Forms.Form
+
+    'Form reemplaza a Dispose para limpiar la lista de componentes.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Requerido por el Diseñador de Windows Forms
+    Private components As System.ComponentModel.IContainer
+
+    'NOTA: el Diseñador de Windows Forms necesita el siguiente procedimiento
+    'Se puede modificar usando el Diseñador de Windows Forms.  
+    'No lo modifique con el editor de código.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(SubMenu_4))
+        Me.CBTf14 = New System.Windows.Forms.Button()
+        Me.CBTf19 = New System.Windows.Forms.Button()
+        Me.CBTf6 = New System.Windows.Forms.Button()
+        Me.CBTf7 = New System.Windows.Forms.Button()
+        Me.CBTf8 = New System.Windows.Forms.Button()
+        Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
+        Me.Button2 = New System.Windows.Forms.Button()
+        Me.Button1 = New System.Windows.Forms.Button()
+        Me.Label3 = New System.Windows.Forms.Label()
+        Me.PictureBox6 = New System.Windows.Forms.PictureBox()
+        Me.PictureBox5 = New System.Windows.Forms.PictureBox()
+        Me.CBTf5 = New System.Windows.Forms.Button()
+        Me.Lb_T = New System.Windows.Forms.Label()
+        Me.CBTf9 = New System.Windows.Forms.Button()
+        Me.CBTf10 = New System.Windows.Forms.Button()
+        Me.CBTf11 = New System.Windows.Forms.Button()
+        Me.PictureBox2 = New System.Windows.Forms.PictureBox()
+        Me.CBTf12 = New System.Windows.Forms.Button()
+        CType(Me.PictureBox6, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.PictureBox5, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.PictureBox2, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'CBTf14
+        '
+        Me.CBTf14.BackColor = System.Drawing.Color.Transparent
+        Me.CBTf14.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
+        Me.CBTf14.FlatAppearance.BorderColor = System.Drawing.Color.DarkOrange
+        Me.CBTf14.FlatAppearance.BorderSize = 0
+        Me.CBTf14.FlatAppearance.CheckedBackColor = System.Drawing.Color.Transparent
+        Me.CBTf14.FlatAppearance.MouseDownBackColor = System.Drawing.Color.Transparent
+        Me.CBTf14.FlatAppearance.MouseOverBackColor = System.Drawing.Color.Transparent
+        Me.CBTf14.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.CBTf14.Font = New System.Drawing.Font("Arial", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CBTf14.ForeColor = System.Drawing.Color.Black
+        Me.CBTf14.Location = New System.Drawing.Point(196, 154)
+        Me.CBTf14.Name = "CBTf14"
+        Me.CBTf14.Size = New System.Drawing.Size(238, 32)
+        Me.CBTf14.TabIndex = 1
+        Me.CBTf14.Text = "9 AJUSTE CAJA Y BANCO"
+        Me.CBTf14.UseVisualStyleBackColor = False
+        '
+        'CBTf19
+        '
+        Me.CBTf19.BackColor = System.Drawing.Color.Transparent
+        Me.CBTf19.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
+        Me.CBTf19.FlatAppearance.BorderColor = System.Drawing.Color.DarkOrange
+        Me.CBTf19.FlatAppearance.BorderSize = 0
+        Me.CBTf19.FlatAppearance.CheckedBackColor = System.Drawing.Color.Transparent
+        Me.CBTf19.FlatAppearance.MouseDownBackColor = System.Drawing.Color.Transparent
+        Me.CBTf19.FlatAppearance.MouseOverBackColor = System.Drawing.Color.Transparent
+        Me.CBTf19.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.CBTf19.Font = New System.Drawing.Font("Arial", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CBTf19.ForeColor = System.Drawing.Color.Black
+        Me.CBTf19.Location = New System.Drawing.Point(196, 192)
+        Me.CBTf19.Name = "CBTf19"
+        Me.CBTf19.Size = New System.Drawing.Size(238, 32)
+        Me.CBTf19.TabIndex = 2
+        Me.CBTf19.Text = "I PAGOS"
+        Me.CBTf19.UseVisualStyleBackColor = False
+        '
+        'CBTf6
+        '
+        Me.CBTf6.BackColor = System.Drawing.Color.Transparent
+        Me.CBTf6.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
+        Me.CBTf6.FlatAppearance.BorderColor = System.Drawing.Color.White
+        Me.CBTf6.FlatAppearance.BorderSize = 0
+        Me.CBTf6.FlatAppearance.MouseDownBackColor = System.Drawing.Color.Transparent
+        Me.CBTf6.FlatAppearance.MouseOverBackColor = System.Drawing.Color.Transparent
+        Me.CBTf6.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.CBTf6.Font = New System.Drawing.Font("Arial", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CBTf6.ForeColor = System.Drawing.Color.Black
+        Me.CBTf6.Location = New System.Drawing.Point(196, 230)
+        Me.CBTf6.Name = "CBTf6"
+        Me.CBTf6.Size = New System.Drawing.Size(238, 32)
+        Me.CBTf6.TabIndex = 3
+        Me.CBTf6.Text = "3 Pagos de Clientes"
+        Me.CBTf6.UseVisualStyleBackColor = False
+        '
+        'CBTf7
+        '
+        Me.CBTf7.BackColor = System.Drawing.Color.Transparent
+        Me.CBTf7.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
+        Me.CBTf7.FlatAppearance.BorderColor = System.Drawing.Color.White
+        Me.CBTf7.FlatAppearance.BorderSize = 0
+        Me.CBTf7.FlatAppearance.MouseDownBackColor = System.Drawing.Color.Transparent
+        Me.CBTf7.FlatAppearance.MouseOverBackColor = System.Drawing.Color.Transparent
+        Me.CBTf7.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.CBTf7.Font = New System.Drawing.Font("Arial", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CBTf7.ForeColor = System.Drawing.Color.Black
+        Me.CBTf7.Location = New System.Drawing.Point(196, 267)
+        Me.CBTf7.Name = "CBTf7"
+        Me.CBTf7.Size = New System.Drawing.Size(238, 32)
+        Me.CBTf7.TabIndex = 4
+        Me.CBTf7.Text = "4 Cruce Anticipo de Clientes"
+        Me.CBTf7.UseVisualStyleBackColor = False
+        '
+        'CBTf8
+        '
+        Me.CBTf8.BackColor = System.Drawing.Color.Transparent
+        Me.CBTf8.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
+        Me.CBTf8.FlatAppearance.BorderColor = System.Drawing.Color.White
+        Me.CBTf8.FlatAppearance.BorderSize = 0
+        Me.CBTf8.FlatAppearance.MouseDownBackColor = System.Drawing.Color.Transparent
+        Me.CBTf8.FlatAppearance.MouseOverBackColor = System.Drawing.Color.Transparent
+        Me.CBTf8.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.CBTf8.Font = New System.Drawing.Font("Arial", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CBTf8.ForeColor = System.Drawing.Color.Black
+        Me.CBTf8.Location = New System.Drawing.Point(196, 305)
+        Me.CBTf8.Name = "CBTf8"
+        Me.CBTf8.Size = New System.Drawing.Size(238, 32)
+        Me.CBTf8.TabIndex = 5
+        Me.CBTf8.Text = "5 Cruce Anticipo a Proveedores"
+        Me.CBTf8.UseVisualStyleBackColor = False
+        '
+        'Button2
+        '
+        Me.Button2.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.Button2.BackColor = System.Drawing.Color.Black
+        Me.Button2.FlatAppearance.BorderSize = 0
+        Me.Button2.FlatAppearance.MouseDownBackColor = System.Drawing.Color.DarkGray
+        Me.Button2.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
+        Me.Button2.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.Button2.Location = New System.Drawing.Point(575, 0)
+        Me.Button2.Margin = New System.Windows.Forms.Padding(2)
+        Me.Button2.Name = "Button2"
+        Me.Button2.Size = New System.Drawing.Size(34, 31)
+        Me.Button2.TabIndex = 26
+        Me.Button2.Text = "_"
+        Me.Button2.UseVisualStyleBackColor = False
+        '
+        'Button1
+        '
+        Me.Button1.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.Button1.BackColor = System.Drawing.Color.DarkRed
+        Me.Button1.FlatAppearance.BorderSize = 0
+        Me.Button1.FlatAppearance.MouseDownBackColor = System.Drawing.Color.Red
+        Me.Button1.FlatAppearance.MouseOverBackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
+        Me.Button1.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.Button1.Location = New System.Drawing.Point(609, 0)
+        Me.Button1.Margin = New System.Windows.Forms.Padding(2)
+        Me.Button1.Name = "Button1"
+        Me.Button1.Size = New System.Drawing.Size(34, 31)
+        Me.Button1.TabIndex = 25
+        Me.Button1.Text = "X"
+        Me.Button1.UseVisualStyleBackColor = False
+        '
+        'Label3
+        '
+        Me.Label3.AutoSize = True
+        Me.Label3.BackColor = System.Drawing.Color.Black
+        Me.Label3.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.8!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label3.Location = New System.Drawing.Point(32, 8)
+        Me.Label3.Margin = New System.Windows.Forms.Padding(2, 0, 2, 0)
+        Me.Label3.Name = "Label3"
+        Me.Label3.Size = New System.Drawing.Size(75, 13)
+        Me.Label3.TabIndex = 24
+        Me.Label3.Text = "CalvaTo"
+        '
+        'PictureBox6
+        '
+        Me.PictureBox6.BackColor = System.Drawing.Color.Black
+        Me.PictureBox6.BackgroundImage = My.Resources.Resources.ic_launcher
+        Me.PictureBox6.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
+        Me.PictureBox6.Location = New System.Drawing.Point(9, 6)
+        Me.PictureBox6.Margin = New System.Windows.Forms.Padding(2)
+        Me.PictureBox6.Name = "PictureBox6"
+        Me.PictureBox6.Size = New System.Drawing.Size(18, 20)
+        Me.PictureBox6.TabIndex = 23
+        Me.PictureBox6.TabStop = False
+        '
+        'PictureBox5
+        '
+        Me.PictureBox5.BackColor = System.Drawing.Color.Black
+        Me.PictureBox5.Dock = System.Windows.Forms.DockStyle.Top
+        Me.PictureBox5.Location = New System.Drawing.Point(0, 0)
+        Me.PictureBox5.Margin = New System.Windows.Forms.Padding(2)
+        Me.PictureBox5.Name = "PictureBox5"
+        Me.PictureBox5.Size = New System.Drawing.Size(643, 32)
+        Me.PictureBox5.TabIndex = 22
+        Me.PictureBox5.TabStop = False
+        '
+        'CBTf5
+        '
+        Me.CBTf5.BackColor = System.Drawing.Color.Transparent
+        Me.CBTf5.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
+        Me.CBTf5.FlatAppearance.BorderColor = System.Drawing.Color.DarkOrange
+        Me.CBTf5.FlatAppearance.BorderSize = 0
+        Me.CBTf5.FlatAppearance.CheckedBackColor = System.Drawing.Color.Transparent
+        Me.CBTf5.FlatAppearance.MouseDownBackColor = System.Drawing.Color.Transparent
+        Me.CBTf5.FlatAppearance.MouseOverBackColor = System.Drawing.Color.Transparent
+        Me.CBTf5.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.CBTf5.Font = New System.Drawing.Font("Arial", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CBTf5.ForeColor = System.Drawing.Color.Black
+        Me.CBTf5.Location = New System.Drawing.Point(196, 116)
+        Me.CBTf5.Name = "CBTf5"
+        Me.CBTf5.Size = New System.Drawing.Size(238, 32)
+        Me.CBTf5.TabIndex = 27
+        Me.CBTf5.Text = "9 NUEVO GASTOS"
+        Me.CBTf5.UseVisualStyleBackColor = False
+        '
+        'Lb_T
+        '
+        Me.Lb_T.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+            Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.Lb_T.AutoSize = True
+        Me.Lb_T.BackColor = System.Drawing.Color.Black
+        Me.Lb_T.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Lb_T.ForeColor = System.Drawing.Color.White
+        Me.Lb_T.Location = New System.Drawing.Point(244, 9)
+        Me.Lb_T.Margin = New System.Windows.Forms.Padding(2, 0, 2, 0)
+        Me.Lb_T.Name = "Lb_T"
+        Me.Lb_T.Size = New System.Drawing.Size(141, 15)
+        Me.Lb_T.TabIndex = 31
+        Me.Lb_T.Text = "Movimientos de Caja"
+        '
+        'CBTf9
+        '
+        Me.CBTf9.BackColor = System.Drawing.Color.Transparent
+        Me.CBTf9.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
+        Me.CBTf9.FlatAppearance.BorderColor = System.Drawing.Color.White
+        Me.CBTf9.FlatAppearance.BorderSize = 0
+        Me.CBTf9.FlatAppearance.MouseDownBackColor = System.Drawing.Color.Transparent
+        Me.CBTf9.FlatAppearance.MouseOverBackColor = System.Drawing.Color.Transparent
+        Me.CBTf9.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.CBTf9.Font = New System.Drawing.Font("Arial", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CBTf9.ForeColor = System.Drawing.Color.Black
+        Me.CBTf9.Location = New System.Drawing.Point(196, 343)
+        Me.CBTf9.Name = "CBTf9"
+        Me.CBTf9.Size = New System.Drawing.Size(238, 32)
+        Me.CBTf9.TabIndex = 32
+        Me.CBTf9.Text = "6 PRESTAMOS"
+        Me.CBTf9.UseVisualStyleBackColor = False
+        '
+        'CBTf10
+        '
+        Me.CBTf10.BackColor = System.Drawing.Color.Transparent
+        Me.CBTf10.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
+        Me.CBTf10.FlatAppearance.BorderColor = System.Drawing.Color.White
+        Me.CBTf10.FlatAppearance.BorderSize = 0
+        Me.CBTf10.FlatAppearance.MouseDownBackColor = System.Drawing.Color.Transparent
+        Me.CBTf10.FlatAppearance.MouseOverBackColor = System.Drawing.Color.Transparent
+        Me.CBTf10.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.CBTf10.Font = New System.Drawing.Font("Arial", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CBTf10.ForeColor = System.Drawing.Color.Black
+        Me.CBTf10.Location = New System.Drawing.Point(196, 381)
+        Me.CBTf10.Name = "CBTf10"
+        Me.CBTf10.Size = New System.Drawing.Size(238, 32)
+        Me.CBTf10.TabIndex = 33
+        Me.CBTf10.Text = "7 PAGO PRESTAMO"
+        Me.CBTf10.UseVisualStyleBackColor = False
+        '
+        'CBTf11
+        '
+        Me.CBTf11.BackColor = System.Drawing.Color.Transparent
+        Me.CBTf11.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
+        Me.CBTf11.FlatAppearance.BorderColor = System.Drawing.Color.White
+        Me.CBTf11.FlatAppearance.BorderSize = 0
+        Me.CBTf11.FlatAppearance.MouseDownBackColor = System.Drawing.Color.Transparent
+        Me.CBTf11.FlatAppearance.MouseOverBackColor = System.Drawing.Color.Transparent
+        Me.CBTf11.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.CBTf11.Font = New System.Drawing.Font("Arial", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CBTf11.ForeColor = System.Drawing.Color.Black
+        Me.CBTf11.Location = New System.Drawing.Point(196, 419)
+        Me.CBTf11.Name = "CBTf11"
+        Me.CBTf11.Size = New System.Drawing.Size(238, 32)
+        Me.CBTf11.TabIndex = 34
+        Me.CBTf11.Text = "8 Traslado Caja y Bancos"
+        Me.CBTf11.UseVisualStyleBackColor = False
+        '
+        'PictureBox2
+        '
+        Me.PictureBox2.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.PictureBox2.BackColor = System.Drawing.Color.Transparent
+        Me.PictureBox2.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.PictureBox2.Image = My.Resources.Resources.CysaRioLogo
+        Me.PictureBox2.Location = New System.Drawing.Point(472, 527)
+        Me.PictureBox2.Name = "PictureBox2"
+        Me.PictureBox2.Size = New System.Drawing.Size(159, 34)
+        Me.PictureBox2.SizeMode = System.Windows.Forms.PictureBoxSizeMode.StretchImage
+        Me.PictureBox2.TabIndex = 108
+        Me.PictureBox2.TabStop = False
+        '
+        'CBTf12
+        '
+        Me.CBTf12.BackColor = System.Drawing.Color.Transparent
+        Me.CBTf12.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
+        Me.CBTf12.FlatAppearance.BorderColor = System.Drawing.Color.White
+        Me.CBTf12.FlatAppearance.BorderSize = 0
+        Me.CBTf12.FlatAppearance.MouseDownBackColor = System.Drawing.Color.Transparent
+        Me.CBTf12.FlatAppearance.MouseOverBackColor = System.Drawing.Color.Transparent
+        Me.CBTf12.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.CBTf12.Font = New System.Drawing.Font("Arial", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CBTf12.ForeColor = System.Drawing.Color.Black
+        Me.CBTf12.Location = New System.Drawing.Point(196, 457)
+        Me.CBTf12.Name = "CBTf12"
+        Me.CBTf12.Size = New System.Drawing.Size(238, 32)
+        Me.CBTf12.TabIndex = 34
+        Me.CBTf12.Text = "8 Traslado Caja y Bancos"
+        Me.CBTf12.UseVisualStyleBackColor = False
+        '
+        'SubMenu_4
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.BackgroundImage = My.Resources.Resources.fondo2
+        Me.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
+        Me.ClientSize = New System.Drawing.Size(643, 573)
+        Me.Controls.Add(Me.PictureBox2)
+        Me.Controls.Add(Me.CBTf12)
+        Me.Controls.Add(Me.CBTf11)
+        Me.Controls.Add(Me.CBTf10)
+        Me.Controls.Add(Me.CBTf9)
+        Me.Controls.Add(Me.Lb_T)
+        Me.Controls.Add(Me.CBTf5)
+        Me.Controls.Add(Me.Button2)
+        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.Label3)
+        Me.Controls.Add(Me.PictureBox6)
+        Me.Controls.Add(Me.PictureBox5)
+        Me.Controls.Add(Me.CBTf8)
+        Me.Controls.Add(Me.CBTf7)
+        Me.Controls.Add(Me.CBTf6)
+        Me.Controls.Add(Me.CBTf19)
+        Me.Controls.Add(Me.CBTf14)
+        Me.DoubleBuffered = True
+        Me.ForeColor = System.Drawing.Color.White
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
+        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.KeyPreview = True
+        Me.Margin = New System.Windows.Forms.Padding(2)
+        Me.MaximumSize = New System.Drawing.Size(643, 573)
+        Me.MinimumSize = New System.Drawing.Size(643, 573)
+        Me.Name = "SubMenu_4"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "Movimientos de Caja"
+        CType(Me.PictureBox6, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.PictureBox5, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.PictureBox2, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Friend WithEvents CBTf14 As Button
+    Friend WithEvents CBTf19 As Button
+    Friend WithEvents CBTf6 As Button
+    Friend WithEvents CBTf7 As Button
+    Friend WithEvents CBTf8 As Button
+    Friend WithEvents ToolTip1 As ToolTip
+    Friend WithEvents Button2 As Button
+    Friend WithEvents Button1 As Button
+    Friend WithEvents Label3 As Label
+    Friend WithEvents PictureBox6 As PictureBox
+    Friend WithEvents PictureBox5 As PictureBox
+    Friend WithEvents CBTf5 As Button
+    Friend WithEvents Lb_T As Label
+    Friend WithEvents CBTf9 As Button
+    Friend WithEvents CBTf10 As Button
+    Friend WithEvents CBTf11 As Button
+    Friend WithEvents PictureBox2 As PictureBox
+    Friend WithEvents CBTf12 As Button
+End Class
