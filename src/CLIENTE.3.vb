@@ -454,4 +454,8 @@ errores:
         If datConnection3.State = ConnectionState.Open Then datConnection3.Close()
         MsgBox("error " & Err.Description)
     End Sub
+    Public Sub actualizaciones_bases_de_datos()
+        Throw New NotImplementedException("issue 14 (local server): actualizaciones_bases_de_datos")
+    End Sub
+
 End Class

@@ -9,7 +9,7 @@ Partial Public Class CLIENTE
         On Error GoTo Lbl_Err
         Dim campo1 As String = ""
         Dim campo2 As String = ""
-        If TB_2.Text = "" And Lb_21.Text = "" And nameform = " PRESUP" Then
+        If TB_2.Text = "" And Lb_21.Text = "" And nameform = "PRESUP" Then
             MsgBox(aviso17, MsgBoxStyle.Critical, " CalvaTo")
             Exit Sub
         End If
@@ -18,7 +18,7 @@ Partial Public Class CLIENTE
             TB_2.Focus()
             Exit Sub
         End If
-        If nameform = " CONSECUTIVO" Then
+        If nameform = "CONSECUTIVO" Then
             If tipoConse <> TB_5.Text Then
                 MsgBox(av_177, MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.YesNo + MsgBoxStyle.Information, "CalvaTo")
                 Exit Sub

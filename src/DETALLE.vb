@@ -74,4 +74,8 @@ Public Class DETALLE
 
     End Sub
 
+    Private Sub DETALLE_Load(sender As Object, e As EventArgs)
+        Throw New NotImplementedException("issue 11 (reports): DETALLE_Load")
+    End Sub
+
 End Class

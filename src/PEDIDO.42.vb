@@ -2,7 +2,6 @@ Option Compare Text
 
 Imports System.Drawing.Color
 Imports System.Drawing.Drawing2D
-Imports System.Collections.IEnumerable
 Imports System.Collections.CollectionBase
 Imports System.Collections.Comparer
 Imports System.Data.Common

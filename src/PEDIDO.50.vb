@@ -182,7 +182,7 @@ finmarca:
                                 ElseIf recSet.Item(k + 3) = "xlRight" Then
                                     e.Graphics.DrawString(Format(recSet.Item(k), recSet.Item(k + 2)), pFont2, Brushes.Black, (izq + ancho) - TextWidht, ((alto - TextHeight) / 2) + arr)
                                 ElseIf IsNumeric(recSet.Item(k)) And tipodato = "L" Then
-                                    Dim cant_letras As String = Letras(Math.Floor(FormatNumber(recSet.Item(k), 0))) & " pesos M/L"
+                                    Dim cant_letras As String = Letras(Math.Floor(CDbl(FormatNumber(recSet.Item(k), 0)))) & " pesos M/L"
                                     e.Graphics.DrawString(Format(cant_letras, recSet.Item(k + 2)), pFont2, Brushes.Black, (izq), ((alto - TextHeight) / 2) + arr)
                                 Else
                                     e.Graphics.DrawString(Format(recSet.Item(k), recSet.Item(k + 2)), pFont2, Brushes.Black, (izq), ((alto - TextHeight) / 2) + arr)
@@ -208,7 +208,7 @@ finmarca:
                             ElseIf recSet.Item(k + 3) = "xlRight" Then
                                 e.Graphics.DrawString(Format(recSet.Item(k), recSet.Item(k + 2)), pFont2, Brushes.Black, (izq + ancho) - TextWidht, ((alto - TextHeight) / 2) + arr)
                             ElseIf IsNumeric(recSet.Item(k)) And tipodato = "L" Then
-                                Dim cant_letras As String = Letras(Math.Floor(FormatNumber(recSet.Item(k), 0))) & " pesos M/L"
+                                Dim cant_letras As String = Letras(Math.Floor(CDbl(FormatNumber(recSet.Item(k), 0)))) & " pesos M/L"
                                 e.Graphics.DrawString(Format(cant_letras, recSet.Item(k + 2)), pFont2, Brushes.Black, (izq), ((alto - TextHeight) / 2) + arr)
                             Else
                                 e.Graphics.DrawString(Format(recSet.Item(k), recSet.Item(k + 2)), pFont2, Brushes.Black, (izq), ((alto - TextHeight) / 2) + arr)

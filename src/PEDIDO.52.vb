@@ -67,7 +67,7 @@ Partial Public Class PEDIDO
             detalle_4.Colspan = 1
             detalle_4.Padding = 3
             detalle_4.BorderColor = BaseColor.BLACK
-            detalle_4.BackgroundColor = BaseColor.LIGHT_GRAY
+            detalle_4.BackgroundColor = BaseColor.LightGray
             tabla4.AddCell(detalle_4)
         End If
         recSet2.Close()
@@ -136,7 +136,7 @@ Partial Public Class PEDIDO
                 ' any other value draws a white border.
                 If conCuadro = "CC" Then
                     detalle_1.BorderColor = BaseColor.BLACK
-                    detalle_1.BackgroundColor = BaseColor.LIGHT_GRAY
+                    detalle_1.BackgroundColor = BaseColor.LightGray
                 ElseIf conCuadro = "FB" Then
                     detalle_1.BorderColor = BaseColor.BLACK
                 Else

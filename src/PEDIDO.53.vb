@@ -326,4 +326,8 @@ err_Renamed:
 
     End Sub
 
+    Public Sub Print_Pdf()
+        Throw New NotImplementedException("issue 13 (PDF and e-mail): Print_Pdf")
+    End Sub
+
 End Class

@@ -21,7 +21,7 @@ Public Class PRICES_CLIENT
             sav_Price_Client()
         ElseIf e.KeyData = (Keys.Alt Or Keys.X) And Button3.Visible = True Then
             Call anular()
-        ElseIf e.KeyData = (vbKeyF1) Then
+        ElseIf e.KeyData = (Keys.F1) Then
             Call ayuda()
         ElseIf e.KeyData = (Keys.Alt Or Keys.Q) Then
             Me.Close()

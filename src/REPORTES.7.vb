@@ -331,4 +331,12 @@ Partial Public Class REPORTES
 
     End Sub
 
+    Private Sub filtrarcol()
+        Throw New NotImplementedException("issue 11 (reports): filtrarcol")
+    End Sub
+
+    Private Sub pasartxt()
+        Throw New NotImplementedException("issue 11 (reports): pasartxt")
+    End Sub
+
 End Class

@@ -97,7 +97,7 @@ Partial Public Class REPORTES
     ''' Rectangle is a structure, so R holds its own copy. Changing R does not change the rectangle
     ''' it was copied from.
     ''' </summary>
-    Public R As Rectangle
+    Public R As System.Drawing.Rectangle
 
     Public fecIn, fecFi As String
 #Region "Para mover el formulario"

@@ -603,4 +603,12 @@ ERR1:
         datConnection3.Close()
     End Sub
 
+    Public Sub envio_a_sinc(grupo As String)
+        Throw New NotImplementedException("issue 14 (local server): envio_a_sinc")
+    End Sub
+
+    Public Sub save_logo_to_server()
+        Throw New NotImplementedException("issue 15 (series settings): save_logo_to_server")
+    End Sub
+
 End Class
