@@ -1,0 +1,153 @@
+Imports System.Collections.Concurrent
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports System.Windows.Forms
+
+''' <summary>
+''' Runs the program's forms for the tests: every test body runs on one UI thread (the forms'
+''' default instances live there), from a working folder of its own whose
+''' C:\CalvaTo\CalvaTo.txt points at the SQL Server stand-in; the program's message boxes and
+''' input boxes are answered from a queue and their texts kept.
+''' </summary>
+Public Module Programa
+    Public ReadOnly Servidor As String = "127.0.0.1," & If(Environment.GetEnvironmentVariable("CALVATO_SQL_PORT"), "14330")
+    Public ReadOnly Carpeta As String = Path.Combine(Path.GetTempPath(), "calvato-tests-" & Process.GetCurrentProcess().Id)
+    Public ReadOnly Mensajes As New List(Of String)
+    Private ReadOnly respuestas As New Queue(Of String)
+    Private ReadOnly trabajos As New BlockingCollection(Of Action)
+    Private hilo As Thread
+
+    ''' <summary>Runs the body on the UI thread and waits for it; its exception fails the test.</summary>
+    Public Sub EnPrograma(cuerpo As Action)
+        SyncLock trabajos
+            If hilo Is Nothing Then
+                Directory.CreateDirectory(Carpeta)
+                hilo = New Thread(AddressOf Bucle) With {.IsBackground = True}
+                hilo.SetApartmentState(ApartmentState.STA)
+                hilo.Start()
+            End If
+        End SyncLock
+        Dim fallo As Exception = Nothing
+        Using hecho As New ManualResetEventSlim()
+            trabajos.Add(Sub()
+                             Try
+                                 cuerpo()
+                             Catch ex As Exception
+                                 fallo = ex
+                             Finally
+                                 CerrarTodo()
+                                 hecho.Set()
+                             End Try
+                         End Sub)
+            hecho.Wait()
+        End Using
+        If fallo IsNot Nothing Then Throw New Exception(fallo.Message, fallo)
+    End Sub
+
+    Private Sub Bucle()
+        Environment.CurrentDirectory = Carpeta
+        Dim reloj As New Windows.Forms.Timer With {.Interval = 40}
+        AddHandler reloj.Tick, AddressOf Responder
+        reloj.Start()
+        Dim trabajo As Action = Nothing
+        Do
+            If trabajos.TryTake(trabajo, 20) Then trabajo()
+            Application.DoEvents()
+        Loop
+    End Sub
+
+    ''' <summary>Queues the answers ("Yes", "No", "OK", or the text for an input box) for the next questions.</summary>
+    Public Sub Responder(ParamArray textos() As String)
+        SyncLock respuestas
+            For Each t In textos
+                respuestas.Enqueue(t)
+            Next
+        End SyncLock
+    End Sub
+
+    Private Sub Responder(sender As Object, e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            Dim botones = f.Controls.OfType(Of Button)().ToList()
+            Dim entrada = f.Controls.OfType(Of TextBox)().FirstOrDefault()
+            If f.GetType().Name = "MessageBoxForm" Then
+                Dim texto = CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+                Mensajes.Add(texto)
+                Dim r As String = Siguiente(If(botones.Any(Function(b) b.Text = "OK"), "OK", "No"))
+                Dim boton = botones.FirstOrDefault(Function(b) b.Text = r)
+                If boton Is Nothing Then boton = botones.First()
+                boton.PerformClick()
+            ElseIf f.GetType() Is GetType(Form) AndAlso entrada IsNot Nothing AndAlso botones.Any(Function(b) b.Text = "Cancel") Then
+                ' Microsoft.VisualBasic's InputBox.
+                Mensajes.Add(String.Join(" ", f.Controls.OfType(Of Label)().Select(Function(l) l.Text)))
+                entrada.Text = Siguiente("")
+                botones.First(Function(b) b.Text = "OK").PerformClick()
+            End If
+        Next
+    End Sub
+
+    Private Function Siguiente(porDefecto As String) As String
+        SyncLock respuestas
+            Return If(respuestas.Count > 0, respuestas.Dequeue(), porDefecto)
+        End SyncLock
+    End Function
+
+    ''' <summary>Lets the forms process what is pending for a while.</summary>
+    Public Sub Esperar(Optional milisegundos As Integer = 100)
+        Dim fin = DateTime.Now.AddMilliseconds(milisegundos)
+        Do
+            Application.DoEvents()
+            Thread.Sleep(5)
+        Loop While DateTime.Now < fin
+    End Sub
+
+    ''' <summary>The open form of that name, or Nothing.</summary>
+    Public Function Abierto(nombre As String) As Form
+        Return Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Name = nombre AndAlso f.Visible)
+    End Function
+
+    ''' <summary>A control of a form by name, searched in every container.</summary>
+    Public Function Ctl(Of T As Control)(form As Control, nombre As String) As T
+        Return CType(form.Controls.Find(nombre, True).First(), T)
+    End Function
+
+    Private Sub Invocar(ctl As Control, metodo As String, e As EventArgs)
+        ctl.GetType().GetMethod(metodo, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(ctl, {e})
+    End Sub
+
+    ''' <summary>Presses a key on a control (or a form with KeyPreview): KeyDown, then KeyUp.</summary>
+    Public Sub Tecla(ctl As Control, tecla As Keys)
+        Invocar(ctl, "OnKeyDown", New KeyEventArgs(tecla))
+        Invocar(ctl, "OnKeyUp", New KeyEventArgs(tecla))
+        Esperar(20)
+    End Sub
+
+    ''' <summary>Types a text into a field and leaves it, as the user does with Tab.</summary>
+    Public Sub Escribir(ctl As Control, texto As String)
+        Invocar(ctl, "OnEnter", EventArgs.Empty)
+        ctl.Text = texto
+        Invocar(ctl, "OnLeave", EventArgs.Empty)
+        Esperar(20)
+    End Sub
+
+    Public Sub Clic(ctl As Control)
+        Invocar(ctl, "OnClick", EventArgs.Empty)
+        Esperar(20)
+    End Sub
+
+    Public Sub DobleClic(ctl As Control)
+        Invocar(ctl, "OnDoubleClick", EventArgs.Empty)
+        Esperar(20)
+    End Sub
+
+    ''' <summary>Closes what a test left open, the start form last, without questions.</summary>
+    Private Sub CerrarTodo()
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().Reverse().ToList()
+            f.Dispose()
+        Next
+        SyncLock respuestas
+            respuestas.Clear()
+        End SyncLock
+        Mensajes.Clear()
+    End Sub
+End Module
