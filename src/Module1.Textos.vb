@@ -1,458 +1,465 @@
 ''' <summary>The message texts of the program: captions, questions, titles, list items and messages.</summary>
 Partial Module Module1
-    Public aviso1 As String
-    Public aviso3 As String
-    Public aviso4 As String
-    Public aviso5 As String
-    Public aviso6 As String
-    Public aviso7 As String
-    Public aviso8 As String
-    Public aviso9 As String
-    Public aviso10 As String
-    Public aviso13 As String
-    Public aviso14 As String
-    Public aviso15 As String
-    Public aviso16 As String
-    Public aviso17 As String
-    Public aviso19 As String
-    Public aviso20 As String
-    Public aviso22 As String
-    Public aviso23 As String
-    Public aviso24 As String
-    Public aviso25 As String
-    Public aviso27 As String
-    Public aviso28 As String
-    Public aviso29 As String
-    Public aviso30 As String
-    Public aviso31 As String
-    Public aviso32 As String
-    Public aviso33 As String
-    Public aviso34 As String
-    Public aviso35 As String
-    Public aviso36 As String
-    Public aviso37 As String
-    Public aviso38 As String
-    Public aviso39 As String
-    Public aviso40 As String
-    Public aviso41 As String
-    Public aviso43 As String
-    Public aviso44 As String
-    Public aviso45 As String
-    Public aviso46 As String
-    Public avisolegal2 As String
-    Public av_1 As String
-    Public av_2 As String
-    Public av_3 As String
-    Public av_4 As String
-    Public av_5 As String
-    Public av_6 As String
-    Public av_7 As String
-    Public av_8 As String
-    Public av_9 As String
-    Public av_10 As String
-    Public av_11 As String
-    Public av_12 As String
-    Public av_13 As String
-    Public av_14 As String
-    Public av_15 As String
-    Public av_16 As String
-    Public av_17 As String
-    Public av_18 As String
-    Public av_19 As String
-    Public av_20 As String
-    Public av_21 As String
-    Public av_22 As String
-    Public av_23 As String
-    Public av_24 As String
-    Public av_25 As String
-    Public av_26 As String
-    Public av_27 As String
-    Public av_28 As String
-    Public av_29 As String
-    Public av_30 As String
-    Public av_31 As String
-    Public av_32 As String
-    Public av_33 As String
-    Public av_34 As String
-    Public av_35 As String
-    Public av_36 As String
-    Public av_37 As String
-    Public av_38 As String
-    Public av_39 As String
-    Public av_40 As String
-    Public av_46 As String
-    Public av_47 As String
-    Public av_48 As String
-    Public av_49 As String
-    Public av_50 As String
-    Public av_51 As String
-    Public av_52 As String
-    Public av_53 As String
-    Public av_54 As String
-    Public av_55 As String
-    Public av_56 As String
-    Public av_57 As String
-    Public av_58 As String
-    Public av_59 As String
-    Public av_60 As String
-    Public av_61 As String
-    Public av_62 As String
-    Public av_63 As String
-    Public av_64 As String
-    Public av_65 As String
-    Public av_66 As String
-    Public av_67 As String
-    Public av_68 As String
-    Public av_69 As String
-    Public av_70 As String
-    Public av_71 As String
-    Public av_72 As String
-    Public av_76 As String
-    Public av_79 As String
-    Public av_80 As String
-    Public av_81 As String
-    Public av_82 As String
-    Public av_83 As String
-    Public av_84 As String
-    Public av_85 As String
-    Public av_86 As String
-    Public av_87 As String
-    Public av_91 As String
-    Public av_92 As String
-    Public av_93 As String
-    Public av_96 As String
-    Public av_97 As String
-    Public av_98 As String
-    Public av_99 As String
-    Public av_100 As String
-    Public av_101 As String
-    Public av_102 As String
-    Public av_103 As String
-    Public av_105 As String
-    Public av_106 As String
-    Public av_107 As String
-    Public av_109 As String
-    Public av_110 As String
-    Public av_111 As String
-    Public av_112 As String
-    Public av_113 As String
-    Public av_114 As String
-    Public av_115 As String
-    Public av_116 As String
-    Public av_117 As String
-    Public av_118 As String
-    Public av_119 As String
-    Public av_120 As String
-    Public av_121 As String
-    Public av_122 As String
-    Public av_123 As String
-    Public av_124 As String
-    Public av_125 As String
-    Public av_126 As String
-    Public av_127 As String
-    Public av_128 As String
-    Public av_129 As String
-    Public av_130 As String
-    Public av_131 As String
-    Public av_132 As String
-    Public av_133 As String
-    Public av_134 As String
-    Public av_135 As String
-    Public av_136 As String
-    Public av_137 As String
-    Public av_138 As String
-    Public av_139 As String
-    Public av_140 As String
-    Public av_141 As String
-    Public av_142 As String
-    Public av_143 As String
-    Public av_144 As String
-    Public av_145 As String
-    Public av_146 As String
-    Public av_147 As String
-    Public av_148 As String
-    Public av_149 As String
-    Public av_150 As String
-    Public av_151 As String
-    Public av_152 As String
-    Public av_153 As String
-    Public av_154 As String
-    Public av_155 As String
-    Public av_156 As String
-    Public av_157 As String
-    Public av_158 As String
-    Public av_159 As String
-    Public av_160 As String
-    Public av_161 As String
-    Public av_162 As String
-    Public av_163 As String
-    Public av_165 As String
-    Public av_166 As String
-    Public av_167 As String
-    Public av_168 As String
-    Public av_169 As String
-    Public av_170 As String
-    Public av_171 As String
-    Public av_172 As String
-    Public av_173 As String
-    Public av_174 As String
-    Public av_175 As String
-    Public av_177 As String
-    Public av_178 As String
-    Public av_179 As String
-    Public av_180 As String
-    Public av_182 As String
-    Public av_183 As String
-    Public av_186 As String
-    Public av_187 As String
-    Public av_188 As String
-    Public av_189 As String
-    Public av_190 As String
-    Public av_191 As String
-    Public av_192 As String
-    Public av_193 As String
-    Public av_194 As String
-    Public av_195 As String
-    Public av_196 As String
-    Public av_197 As String
-    Public av_198 As String
-    Public av_199 As String
-    Public av_200 As String
-    Public av_201 As String
-    Public av_202 As String
-    Public av_203 As String
-    Public av_204 As String
-    Public av_205 As String
-    Public av_206 As String
-    Public av_207 As String
-    Public av_208 As String
-    Public av_209 As String
-    Public av_210 As String
-    Public av_211 As String
-    Public av_212 As String
-    Public av_213 As String
-    Public av_214 As String
-    Public av_215 As String
-    Public av_216 As String
-    Public av_217 As String
-    Public av_218 As String
-    Public av_219 As String
-    Public av_220 As String
-    Public av_222 As String
-    Public av_224 As String
-    Public av_225 As String
-    Public av_226 As String
-    Public av_227 As String
-    Public av_228 As String
-    Public av_229 As String
-    Public av_230 As String
-    Public av_232 As String
-    Public av_233 As String
-    Public av_234 As String
-    Public av_235 As String
-    Public av_236 As String
-    Public av_237 As String
-    Public av_238 As String
-    Public av_239 As String
-    Public av_240 As String
-    Public av_241 As String
-    Public av_242 As String
-    Public av_245 As String
-    Public av_246 As String
-    Public av_248 As String
-    Public av_249 As String
-    Public av_250 As String
-    Public av_251 As String
-    Public av_252 As String
-    Public av_253 As String
-    Public av_254 As String
-    Public av_255 As String
-    Public av_256 As String
-    Public av_257 As String
-    Public av_258 As String
-    Public av_259 As String
-    Public av_260 As String
-    Public av_261 As String
-    Public av_262 As String
-    Public av_263 As String
-    Public av_264 As String
-    Public av_265 As String
-    Public av_273 As String
-    Public av_275 As String
-    Public av_276 As String
-    Public av_277 As String
-    Public av_278 As String
-    Public av_279 As String
-    Public av_280 As String
-    Public av_281 As String
-    Public av_282 As String
-    Public av_283 As String
-    Public av_284 As String
-    Public av_285 As String
-    Public av_286 As String
-    Public av_287 As String
-    Public av_288 As String
-    Public av_289 As String
-    Public av_290 As String
-    Public av_291 As String
-    Public av_292 As String
-    Public av_293 As String
-    Public av_294 As String
-    Public av_295 As String
-    Public av_296 As String
-    Public av_297 As String
-    Public av_298 As String
-    Public av_299 As String
-    Public av_300 As String
-    Public av_302 As String
-    Public av_304 As String
-    Public av_305 As String
-    Public av_306 As String
-    Public av_307 As String
-    Public av_308 As String
-    Public av_309 As String
-    Public av_310 As String
-    Public av_311 As String
-    Public av_312 As String
-    Public av_313 As String
-    Public av_314 As String
-    Public av_315 As String
-    Public av_316 As String
-    Public av_317 As String
-    Public av_318 As String
-    Public av_319 As String
-    Public av_320 As String
-    Public av_321 As String
-    Public av_322 As String
-    Public av_324 As String
-    Public av_325 As String
-    Public av_326 As String
-    Public av_327 As String
-    Public av_330 As String
-    Public av_331 As String
-    Public av_332 As String
-    Public av_333 As String
-    Public av_334 As String
-    Public av_335 As String
-    Public av_336 As String
-    Public av_337 As String
-    Public av_338 As String
-    Public av_339 As String
-    Public av_340 As String
-    Public av_341 As String
-    Public av_342 As String
-    Public av_343 As String
-    Public av_344 As String
-    Public av_345 As String
-    Public av_346 As String
-    Public av_347 As String
-    Public av_348 As String
-    Public av_349 As String
-    Public av_350 As String
-    Public av_351 As String
-    Public av_352 As String
-    Public av_353 As String
-    Public av_354 As String
-    Public av_355 As String
-    Public av_356 As String
-    Public av_357 As String
-    Public av_358 As String
-    Public av_359 As String
-    Public av_360 As String
-    Public av_361 As String
-    Public av_362 As String
-    Public av_363 As String
-    Public av_364 As String
-    Public av_365 As String
-    Public av_366 As String
-    Public av_367 As String
-    Public av_368 As String
-    Public av_369 As String
-    Public av_370 As String
-    Public av_371 As String
-    Public av_372 As String
-    Public av_373 As String
-    Public av_374 As String
-    Public av_375 As String
-    Public av_376 As String
-    Public av_377 As String
-    Public av_378 As String
-    Public av_379 As String
-    Public av_380 As String
-    Public av_381 As String
-    Public av_382 As String
-    Public av_383 As String
-    Public av_384 As String
-    Public av_385 As String
-    Public av_386 As String
-    Public av_387 As String
-    Public av_388 As String
-    Public av_389 As String
-    Public av_390 As String
-    Public av_391 As String
-    Public av_392 As String
-    Public av_393 As String
-    Public av_394 As String
-    Public av_395 As String
-    Public av_396 As String
-    Public av_397 As String
-    Public av_398 As String
-    Public av_399 As String
-    Public av_400 As String
-    Public av_401 As String
-    Public av_402 As String
-    Public av_403 As String
-    Public av_404 As String
-    Public av_405 As String
-    Public av_408 As String
-    Public av_409 As String
-    Public av_410 As String
-    Public av_411 As String
-    Public av_412 As String
-    Public av_413 As String
-    Public av_414 As String
-    Public av_415 As String
-    Public av_416 As String
-    Public av_417 As String
-    Public av_418 As String
-    Public av_419 As String
-    Public av_420 As String
-    Public av_421 As String
-    Public av_422 As String
-    Public av_423 As String
-    Public av_424 As String
-    Public av_425 As String
-    Public av_426 As String
-    Public av_427 As String
-    Public av_428 As String
-    Public av_429 As String
-    Public av_430 As String
-    Public av_431 As String
-    Public av_432 As String
-    Public av_433 As String
-    Public av_434 As String
-    Public av_435 As String
-    Public av_436 As String
-    Public av_437 As String
-    Public av_438 As String
-    Public av_441 As String
-    Public av_443 As String
-    Public av_444 As String
-    Public av_445 As String
-    Public av_446 As String
-    Public av_449 As String
-    Public av_450 As String
-    Public av_451 As String
-    Public av_452 As String
-    Public av_454 As String
-    Public av_455 As String
-    Public av_456 As String
-    Public av_457 As String
-    Public av_459 As String
-    Public av_460 As String
-    Public av_461 As String
-    Public av_462 As String
-    Public av_463 As String
-    Public av_467 As String
-    Public av_468 As String
+    Public aviso1 As String = "TODOS"
+    Public aviso3 As String = "Cordial saludo."
+    Public aviso4 As String = "Adjuntamos a este correo el documento "
+    Public aviso5 As String = "Gracias por su preferencia."
+    Public aviso6 As String = "Digite una fecha válida (aaaa-mm-dd)."
+    Public aviso7 As String = "Atentamente,"
+    Public aviso8 As String = "."
+    Public aviso9 As String = "El campo"
+    Public aviso10 As String = "es obligatorio."
+    Public aviso13 As String = "Guardar"
+    Public aviso14 As String = "¿Desea guardar los datos?"
+    Public aviso15 As String = "El registro ya existe: se actualizarán sus datos."
+    Public aviso16 As String = "Documento anulado. Causa: "
+    Public aviso17 As String = "Primero debe seleccionar o digitar el documento."
+    Public aviso19 As String = "Se actualizó el registro "
+    Public aviso20 As String = "Se guardó el registro "
+    Public aviso22 As String = "Recuperar"
+    Public aviso23 As String = "Anular"
+    Public aviso24 As String = "Digite la causa de la anulación:"
+    Public aviso25 As String = "No se anuló: debe digitar la causa de la anulación."
+    Public aviso27 As String = "¿Desea imprimir el documento?"
+    Public aviso28 As String = "Gracias por preferir a "
+    Public aviso29 As String = "."
+    Public aviso30 As String = "Por favor verifique el valor."
+    Public aviso31 As String = "Adjuntamos el recibo de su pago por valor de "
+    Public aviso32 As String = "Se actualizó el documento."
+    Public aviso33 As String = "Registro anulado:"
+    Public aviso34 As String = "¿Desea eliminar el registro?"
+    Public aviso35 As String = " Se aplicará también la opción marcada (envío por correo o impresión de cheque)."
+    Public aviso36 As String = " Verifique los valores antes de continuar."
+    Public aviso37 As String = " El valor se guardará en los doce meses del año."
+    Public aviso38 As String = "LISTADOS MAESTROS"
+    Public aviso39 As String = "VENTAS"
+    Public aviso40 As String = "COMPRAS E INVENTARIO"
+    Public aviso41 As String = "CAJA Y BANCOS"
+    Public aviso43 As String = "¿Desea recuperar el documento anulado?"
+    Public aviso44 As String = "¿Desea anular el documento?"
+    Public aviso45 As String = "No se pudo anular el documento:"
+    Public aviso46 As String = "No se pudo anular la factura:"
+    Public avisolegal2 As String = "Días restantes de la licencia: "
+    Public av_1 As String = "CLIENTES"
+    Public av_2 As String = "PRODUCTOS"
+    Public av_3 As String = "CONFORMACIÓN DE PRODUCTOS"
+    Public av_4 As String = "FACTURACIÓN"
+    Public av_5 As String = "NOTAS CRÉDITO"
+    Public av_6 As String = "RECIBOS DE CAJA"
+    Public av_7 As String = "GESTIÓN DE CARTERA"
+    Public av_8 As String = "CUENTAS PARA GASTOS"
+    Public av_9 As String = "ÓRDENES DE COMPRA"
+    Public av_10 As String = "PROVEEDORES"
+    Public av_11 As String = "COMPRAS"
+    Public av_12 As String = "NOTAS DÉBITO"
+    Public av_13 As String = "REPORTES"
+    Public av_14 As String = "MOVIMIENTOS DE CAJA Y BANCOS"
+    Public av_15 As String = "PARÁMETROS"
+    Public av_16 As String = "PRESUPUESTO"
+    Public av_17 As String = "BANCOS"
+    Public av_18 As String = "AJUSTES DE INVENTARIO"
+    Public av_19 As String = "PAGOS A PROVEEDORES"
+    Public av_20 As String = "TRASLADOS"
+    Public av_21 As String = "USUARIOS"
+    Public av_22 As String = "CRUCE ANTICIPO DE CLIENTES"
+    Public av_23 As String = "CRUCE ANTICIPO DE PROVEEDORES"
+    Public av_24 As String = "ANTICIPOS A PROVEEDORES"
+    Public av_25 As String = "ANTICIPOS DE CLIENTES"
+    Public av_26 As String = "PEDIDOS"
+    Public av_27 As String = "LECTURA DE CÓDIGOS DE INVENTARIO"
+    Public av_28 As String = "Esta opción no está disponible."
+    Public av_29 As String = "Acceso rápido ALT + R"
+    Public av_30 As String = "Datos de conexión al servidor local"
+    Public av_31 As String = "Acceso rápido ALT + 1"
+    Public av_32 As String = "Acceso rápido ALT + 2"
+    Public av_33 As String = "Acceso rápido ALT + 3"
+    Public av_34 As String = "Acceso rápido ALT + 4"
+    Public av_35 As String = "Acceso rápido ALT + 5"
+    Public av_36 As String = "Acceso rápido ALT + 6"
+    Public av_37 As String = "Acceso rápido ALT + 7"
+    Public av_38 As String = "Usuario: "
+    Public av_39 As String = "Último ingreso: "
+    ' The last 3 characters are compared with Ver_Eq; the last 8 go into the audit columns.
+    Public av_40 As String = "CalvaTo, software de gestión comercial - versión 2.0.0 - 1.10.300"
+    Public av_46 As String = "Recuperar documento anulado"
+    Public av_47 As String = "Limpiar (Alt+L)"
+    Public av_48 As String = "Anular (Alt+X)"
+    Public av_49 As String = "Grabar (Alt+A)"
+    Public av_50 As String = "Imprimir (Alt+I)"
+    Public av_51 As String = "Ayuda (F1)"
+    Public av_52 As String = "Consultar (Alt+A)"
+    Public av_53 As String = "CLASE DE REPORTE"
+    Public av_54 As String = "NOMBRE DEL REPORTE"
+    Public av_55 As String = "FECHA INICIAL"
+    Public av_56 As String = "FECHA FINAL"
+    Public av_57 As String = "CLIENTE"
+    Public av_58 As String = "GENERAR REPORTE"
+    Public av_59 As String = "SUMA"
+    Public av_60 As String = "INMOVILIZAR PANELES ALT + N"
+    Public av_61 As String = "CARTERA"
+    ' Compared with the report class in CB_1 and equal to the fixed "LISTADOS" of REPORTES.5/6.
+    Public av_62 As String = "LISTADOS"
+    Public av_63 As String = "COMPRAS"
+    Public av_64 As String = "VENTAS"
+    Public av_65 As String = "INVENTARIOS"
+    Public av_66 As String = "GERENCIALES"
+    Public av_67 As String = "Registros"
+    Public av_68 As String = " registros"
+    Public av_69 As String = "Cargando la agenda..."
+    Public av_70 As String = "Consultando las citas..."
+    Public av_71 As String = "Mostrando las citas..."
+    ' Compared with report names read from cr_parametrorep.
+    Public av_72 As String = "EXISTENCIAS DE INVENTARIO"
+    Public av_76 As String = "La licencia de uso del programa está vencida. El programa se cerrará."
+    Public av_79 As String = "¿Desea salir del programa?"
+    Public av_80 As String = "Salir"
+    Public av_81 As String = "¿Desea eliminar el registro seleccionado?"
+    Public av_82 As String = "¿Desea modificar la cantidad y el precio de la compra con los de la línea seleccionada?"
+    Public av_83 As String = "Confirmar"
+    Public av_84 As String = "No se encontraron registros"
+    Public av_85 As String = "El cliente supera su cupo de crédito."
+    Public av_86 As String = "Deuda pendiente: "
+    Public av_87 As String = "Cupo asignado: "
+    Public av_91 As String = "Actualizando los parámetros de pantalla..."
+    Public av_92 As String = "Se actualizaron los parámetros de pantalla."
+    ' Its first 16 characters are the price prompt of PEDIDO.47.
+    Public av_93 As String = "Digite el precio o valor nuevo:"
+    Public av_96 As String = "La mesa no tiene pedidos pendientes."
+    Public av_97 As String = "No se encontró la información solicitada."
+    Public av_98 As String = "Este código pertenece a un usuario del sistema y no se puede consultar aquí."
+    Public av_99 As String = "Los tipos A y V están reservados para los usuarios del sistema."
+    Public av_100 As String = "No tiene permiso para modificar registros."
+    Public av_101 As String = "VALOR RECIBIDO"
+    Public av_102 As String = "CAMBIO"
+    Public av_103 As String = "El valor digitado no es válido."
+    Public av_105 As String = "La lista está vacía: no hay registros para procesar."
+    Public av_106 As String = "Hay registros duplicados en la lista. "
+    Public av_107 As String = "Primero debe cargar o guardar la compra."
+    Public av_109 As String = "Revisar si el código ya existe en la base de datos"
+    Public av_110 As String = "El código no existe en la base de datos."
+    Public av_111 As String = "Solo se permiten valores numéricos."
+    Public av_112 As String = "Los datos se guardaron correctamente."
+    Public av_113 As String = "CARGAR CÓDIGOS GUARDADOS"
+    Public av_114 As String = "PRECIOS ESPECIALES"
+    Public av_115 As String = "Primero debe seleccionar el cliente."
+    Public av_116 As String = "ACTUALIZAR"
+    Public av_117 As String = "Alt + flecha izquierda o derecha cambia el día"
+    Public av_118 As String = "Para cortar, seleccione un bloque continuo de horas del mismo empleado."
+    Public av_119 As String = "Primero debe cortar una cita (Ctrl+X)."
+    Public av_120 As String = "Ya hay una cita en el horario"
+    Public av_121 As String = "Doble clic para cambiar el precio"
+    Public av_122 As String = "No se cambió el precio."
+    Public av_123 As String = "FECHA"
+    Public av_124 As String = "El cliente ya existe: se cargan sus datos."
+    Public av_125 As String = "No hay pedidos pendientes por facturar."
+    Public av_126 As String = "CONTACTOS"
+    Public av_127 As String = "SITIOS DE ENVÍO"
+    Public av_128 As String = "Todos los productos de la factura deben ser de la misma bodega."
+    Public av_129 As String = "Entregar pedido"
+    Public av_130 As String = "¿Desea marcar como entregado este pedido?" & vbCrLf & "Pedido N° "
+    Public av_131 As String = " - "
+    Public av_132 As String = " - Fecha de entrega: "
+    Public av_133 As String = "El pedido quedó marcado como entregado."
+    Public av_134 As String = "Reabrir pedido"
+    Public av_135 As String = "¿Desea volver a dejar pendiente de entrega este pedido?" & vbCrLf & "Pedido N° "
+    Public av_136 As String = " - "
+    Public av_137 As String = " - Fecha de entrega: "
+    Public av_138 As String = "El pedido quedó pendiente de entrega."
+    Public av_139 As String = "¿Desea imprimir las copias del documento?"
+    Public av_140 As String = "Reimprimir"
+    Public av_141 As String = "No seleccionó ninguna factura pendiente. ¿Desea agregar el valor sin factura asociada?"
+    Public av_142 As String = "Valor sin documento"
+    Public av_143 As String = "Subtotal:"
+    Public av_144 As String = "¿Desea asignar una factura al anticipo pendiente del cliente?" & vbCrLf & "Anticipo por"
+    Public av_145 As String = "Anticipo pendiente"
+    Public av_146 As String = "Digite el número de la factura que cruza el anticipo:"
+    Public av_147 As String = "¿Desea asignar una compra al anticipo pendiente del proveedor?" & vbCrLf & "Anticipo por"
+    Public av_148 As String = "Anticipo pendiente"
+    Public av_149 As String = "Digite el número de la compra que cruza el anticipo:"
+    Public av_150 As String = "No se asignó ningún documento al anticipo."
+    Public av_151 As String = "No seleccionó ningún documento pendiente. ¿Desea agregar el valor sin documento asociado?"
+    Public av_152 As String = "¿Desea volver a cargar el documento guardado?"
+    Public av_153 As String = "Documento guardado"
+    Public av_154 As String = "El texto contiene palabras o caracteres no permitidos (instrucciones SQL o los signos < > & ' !)."
+    Public av_155 As String = "AGENDA"
+    Public av_156 As String = "Esta factura ya está en la lista."
+    Public av_157 As String = "¿Desea cruzar este anticipo con facturas del cliente?"
+    Public av_158 As String = "Cruce de anticipo"
+    Public av_159 As String = "El valor supera el saldo del anticipo: "
+    Public av_160 As String = "La línea seleccionada no corresponde a un documento pendiente."
+    Public av_161 As String = "PRECIO DETAL"
+    Public av_162 As String = "PRECIO POR MAYOR"
+    Public av_163 As String = "EXISTENCIA"
+    Public av_165 As String = "La facturación se importó correctamente."
+    Public av_166 As String = "No se pudo importar la facturación."
+    Public av_167 As String = "Los clientes se importaron correctamente."
+    Public av_168 As String = "No se pudieron importar los clientes."
+    Public av_169 As String = "Los proveedores se importaron correctamente."
+    Public av_170 As String = "No se pudieron importar los proveedores."
+    Public av_171 As String = "¿Desea dejar esta numeración como la predeterminada?"
+    Public av_172 As String = "la numeración se guardó correctamente."
+    Public av_173 As String = "Esta numeración es la predeterminada y lo seguirá siendo hasta que marque otra."
+    Public av_174 As String = "la numeración se eliminó."
+    Public av_175 As String = "Eliminar numeración"
+    Public av_177 As String = "Primero debe cargar la numeración que desea eliminar."
+    Public av_178 As String = "No se puede eliminar la numeración predeterminada."
+    Public av_179 As String = "CONSECUTIVOS Y RESOLUCIONES"
+    Public av_180 As String = "Acceso rápido con ALT + número"
+    Public av_182 As String = "IMPORTAR DATOS"
+    Public av_183 As String = " ¿desea saber por qué?"
+    Public av_186 As String = "No se puede recuperar el recibo: está anulada o no existe la factura N° "
+    ' Its first 9 characters precede the document type letter in PEDIDO.46.
+    Public av_187 As String = "Tipo doc / consecutivo: "
+    Public av_188 As String = "La fecha de pago no puede ser anterior al 2015-01-01."
+    Public av_189 As String = "Consulte los reportes por clase y nombre, con el rango de fechas cuando aplica. Alt+A genera el reporte, Alt+E lo exporta a Excel, Alt+I lo imprime y Alt+L limpia la pantalla."
+    Public av_190 As String = "Administre clientes, productos, conformación de productos, proveedores, bancos, cuentas para gastos, parámetros y consecutivos. Use ALT + el número de cada opción."
+    Public av_191 As String = "Registre pedidos (o la agenda de citas), facturas, notas crédito, notas débito electrónicas, cruces de anticipos de clientes y placas."
+    Public av_192 As String = "Registre órdenes de compra, compras, notas débito a proveedores, ajustes de inventario, cruces de anticipos de proveedores, traslados entre bodegas y la lectura de códigos de inventario."
+    Public av_193 As String = "Registre gastos, documento soporte y nómina electrónica, movimientos de caja y bancos, pagos a proveedores, recibos de caja, anticipos, préstamos, pagos de préstamos, traslados entre caja y bancos y notas de ajuste de nómina."
+    Public av_194 As String = "Registre el presupuesto de cada cuenta por periodo. Marque la casilla para guardar el mismo valor en los doce meses del año."
+    Public av_195 As String = "Importe desde archivos CSV los clientes, proveedores, facturación, productos y compras."
+    Public av_196 As String = "GASTOS"
+    Public av_197 As String = "¿Desea exportar el reporte a Excel?"
+    Public av_198 As String = "Exportar a Excel"
+    Public av_199 As String = "Sí"
+    Public av_200 As String = "No"
+    Public av_201 As String = "No se puede recuperar el pago: está anulado o no existe el gasto N° "
+    Public av_202 As String = "No se puede recuperar el pago: está anulada o no existe la compra N° "
+    Public av_203 As String = "IMPORTAR CLIENTES"
+    Public av_204 As String = "IMPORTAR PROVEEDORES"
+    Public av_205 As String = "IMPORTAR FACTURACIÓN"
+    Public av_206 As String = "El valor total del documento no es válido."
+    Public av_207 As String = "PRÉSTAMOS"
+    Public av_208 As String = "PAGO DE PRÉSTAMOS"
+    Public av_209 As String = "TRASLADO ENTRE CAJA Y BANCOS"
+    Public av_210 As String = "El producto no tiene compras. Digite la cantidad inicial:"
+    Public av_211 As String = "COSTO UNITARIO"
+    Public av_212 As String = "N° DE COMPRA"
+    Public av_213 As String = "% IVA"
+    Public av_214 As String = "IMPORTAR PRODUCTOS"
+    Public av_215 As String = "Los productos se importaron correctamente."
+    Public av_216 As String = "No se pudieron importar los productos."
+    Public av_217 As String = "IMPORTAR COMPRAS"
+    Public av_218 As String = "Las compras se importaron correctamente."
+    Public av_219 As String = "No se pudieron importar las compras."
+    Public av_220 As String = "Hay una actualización del programa disponible."
+    Public av_222 As String = "CANCELAR"
+    Public av_224 As String = "El valor total del documento no puede ser cero."
+    Public av_225 As String = "No se puede cambiar el consecutivo de este documento."
+    Public av_226 As String = "El documento ya pertenece al consecutivo seleccionado."
+    Public av_227 As String = "BODEGA"
+    Public av_228 As String = "BODEGA DE ORIGEN"
+    Public av_229 As String = "BODEGA DE DESTINO"
+    Public av_230 As String = "Consulta ejecutada, paso "
+    Public av_232 As String = "No se pudo modificar la compra: "
+    Public av_233 As String = "El código leído no existe."
+    Public av_234 As String = "¿Desea agregar este código? Ya tiene un movimiento del "
+    Public av_235 As String = " en el documento N° "
+    Public av_236 As String = "Código ya registrado"
+    Public av_237 As String = "Debe seleccionar el tipo de consecutivo; en un documento existente no se puede cambiar."
+    Public av_238 As String = "NIT / CÉDULA"
+    Public av_239 As String = "CÓDIGO DEL CLIENTE"
+    Public av_240 As String = "Opciones del documento"
+    Public av_241 As String = "IMPRIMIR"
+    Public av_242 As String = "PDF / CORREO"
+    Public av_245 As String = "No hay existencias suficientes del producto para venderlo."
+    Public av_246 As String = "Debe seleccionar un reporte."
+    Public av_248 As String = "El cliente tiene anticipos pendientes. ¿Desea aplicarlos a esta factura?"
+    Public av_249 As String = "Debe seleccionar el anticipo que desea aplicar."
+    Public av_250 As String = "El anticipo no puede ser mayor que el saldo por pagar: "
+    Public av_251 As String = "Se aplicará el anticipo por un valor de "
+    Public av_252 As String = "Saldo por pagar: "
+    Public av_253 As String = "No hay bancos configurados para la empresa."
+    Public av_254 As String = "Servidor local"
+    Public av_255 As String = "Hay datos nuevos en el servidor. ¿Desea copiarlos al servidor local?"
+    Public av_256 As String = "El documento tiene demasiadas líneas para guardarlo; divídalo en varios documentos."
+    Public av_257 As String = "Operación cancelada: no se modificaron los datos del correo."
+    Public av_258 As String = "Digite el correo electrónico remitente de las facturas:"
+    Public av_259 As String = "Digite la contraseña del correo:"
+    Public av_260 As String = "Confirme la contraseña del correo:"
+    Public av_261 As String = " líneas. Último producto: "
+    Public av_262 As String = "Devolución"
+    Public av_263 As String = "¿Desea cargar las líneas del documento original en la devolución?"
+    Public av_264 As String = "Terminó la copia de datos al servidor local."
+    Public av_265 As String = "Sincronizando: "
+    Public av_273 As String = "Subiendo facturas fuera de línea: "
+    Public av_275 As String = "N°"
+    Public av_276 As String = "CONSECUTIVO"
+    Public av_277 As String = "FECHA Y HORA"
+    Public av_278 As String = "NIT"
+    Public av_279 As String = "CLIENTE"
+    Public av_280 As String = "CÓDIGO"
+    Public av_281 As String = "PRODUCTO"
+    Public av_282 As String = "VALOR UNITARIO"
+    Public av_283 As String = "CANTIDAD"
+    Public av_284 As String = "DESCUENTO"
+    Public av_285 As String = "TOTAL"
+    Public av_286 As String = "IVA"
+    Public av_287 As String = "VENDEDOR"
+    Public av_288 As String = "PLAZO (DÍAS)"
+    Public av_289 As String = "CAJA O BANCO"
+    Public av_290 As String = "OBSERVACIONES"
+    Public av_291 As String = "SERVIDOR LOCAL"
+    Public av_292 As String = "USUARIO"
+    Public av_293 As String = "CONTRASEÑA"
+    Public av_294 As String = "RESPONSABLE DE IVA"
+    Public av_295 As String = "NO APLICA"
+    Public av_296 As String = "TIPO DE IMPUESTO"
+    Public av_297 As String = "Digite el servidor SMTP del correo:"
+    Public av_298 As String = "Digite el puerto SMTP del correo:"
+    Public av_299 As String = "Las contraseñas no coinciden; no se guardaron los datos del correo."
+    Public av_300 As String = "Terminó la configuración del correo de facturación."
+    Public av_302 As String = "Digite el nuevo precio de la última línea:"
+    Public av_304 As String = "CORREO DE FACTURACIÓN"
+    Public av_305 As String = "LOGO"
+    Public av_306 As String = "Posición izquierda del logo en la factura:"
+    Public av_307 As String = "Posición superior del logo en la factura:"
+    Public av_308 As String = "Ancho del logo en la factura:"
+    Public av_309 As String = "Alto del logo en la factura:"
+    Public av_310 As String = "Terminó el ajuste de las medidas del logo."
+    Public av_311 As String = "SUBIR LOGO"
+    Public av_312 As String = "DESCARGAR LOGO"
+    Public av_313 As String = "SINCRONIZAR PRODUCTOS"
+    Public av_314 As String = "SINCRONIZAR CLIENTES"
+    Public av_315 As String = "SINCRONIZAR BANCOS"
+    Public av_316 As String = "SINCRONIZAR CONSECUTIVOS"
+    Public av_317 As String = "SINCRONIZAR TODO"
+    Public av_318 As String = "SALIR"
+    Public av_319 As String = "El logo ya existe en este equipo."
+    Public av_320 As String = "No se encontró el archivo PDF del documento."
+    Public av_321 As String = "CÓDIGO DE IMPUESTO"
+    Public av_322 As String = "PORCENTAJE DE IMPUESTO"
+    Public av_324 As String = "Para la exportación debe seleccionar la moneda."
+    Public av_325 As String = "Para la exportación debe digitar la TRM."
+    Public av_326 As String = "Para la exportación debe digitar el valor del flete."
+    Public av_327 As String = "EXCLUIDO"
+    Public av_330 As String = "ÍTEMS POR FACTURA"
+    Public av_331 As String = "No se modificó: debe digitar un valor numérico."
+    Public av_332 As String = "Se guardó el número de ítems por factura."
+    ' Compared with report names read from cr_parametrorep.
+    Public av_333 As String = "KARDEX POR PRODUCTO"
+    Public av_334 As String = "KARDEX DE IMEI POR PRODUCTO"
+    Public av_335 As String = "El documento ya existe. Para modificarlo, primero cárguelo con su número."
+    Public av_336 As String = "IVA"
+    Public av_337 As String = "Reporte_"
+    Public av_338 As String = "_del_"
+    Public av_339 As String = "_al_"
+    Public av_340 As String = "PRECIO 3"
+    Public av_341 As String = "PRECIO 4"
+    Public av_342 As String = "Digite la contraseña del certificado de firma digital:"
+    Public av_343 As String = "Digite el nombre del archivo del certificado digital:"
+    Public av_344 As String = "Digite la fecha de vencimiento del certificado (aaaa-mm-dd):"
+    Public av_345 As String = "Digite el ambiente de la DIAN (1 = producción, 2 = pruebas):"
+    Public av_346 As String = "No se guardó: falta la contraseña del certificado."
+    Public av_347 As String = "No se guardó: falta el nombre del archivo del certificado."
+    Public av_348 As String = "No se guardó: la fecha de vencimiento no es válida."
+    Public av_349 As String = "No se guardó: falta el ambiente de la DIAN."
+    Public av_350 As String = "Se guardaron los datos del certificado digital."
+    Public av_351 As String = "CERTIFICADO DIGITAL"
+    Public av_352 As String = "Primero debe seleccionar un tipo de consecutivo."
+    Public av_353 As String = "El empleado no tiene conceptos de nómina configurados."
+    Public av_354 As String = "¿Desea cargar los conceptos de nómina configurados para este empleado?"
+    Public av_355 As String = "Nómina del empleado"
+    Public av_356 As String = "PROVEEDOR"
+    Public av_357 As String = "NIT / CÉDULA"
+    Public av_358 As String = "ACTIVO"
+    Public av_359 As String = "CORREO ELECTRÓNICO"
+    Public av_360 As String = "TELÉFONO 1"
+    Public av_361 As String = "TELÉFONO 2"
+    Public av_362 As String = "DIRECCIÓN"
+    Public av_363 As String = "CIUDAD"
+    Public av_364 As String = "OBSERVACIONES"
+    ' CB_30 items; CLIENTE.11 sets CB_30 to the fixed "SI"/"NO" that CLIENTE.4/7 compare with av_366.
+    Public av_365 As String = "SI"
+    Public av_366 As String = "NO"
+    Public av_367 As String = "EMPLEADO"
+    Public av_368 As String = "TIPO"
+    Public av_369 As String = "SALARIO"
+    Public av_370 As String = "TIPO DE CONTRATO"
+    Public av_371 As String = "TÉRMINO FIJO"
+    Public av_372 As String = "TÉRMINO INDEFINIDO"
+    Public av_373 As String = "OBRA O LABOR"
+    Public av_374 As String = "APRENDIZAJE"
+    Public av_375 As String = "PRÁCTICAS O PASANTÍAS"
+    Public av_376 As String = "DATO ADICIONAL 1"
+    Public av_377 As String = "DATO ADICIONAL 2"
+    Public av_378 As String = "DATO ADICIONAL 3"
+    Public av_379 As String = "DATO ADICIONAL 4"
+    Public av_380 As String = "FECHA DE NACIMIENTO"
+    Public av_381 As String = "FECHA DE INGRESO"
+    Public av_382 As String = "DÍAS DEL PERIODO DE PAGO"
+    Public av_383 As String = "CONCEPTO"
+    Public av_384 As String = "VALOR"
+    Public av_385 As String = "Primero debe digitar el salario del empleado."
+    Public av_386 As String = "DEDUCCIÓN"
+    Public av_387 As String = "DEVENGADO"
+    Public av_388 As String = "CÓDIGO NÓMINA ELECTRÓNICA"
+    Public av_389 As String = "DESCRIPCIÓN"
+    Public av_390 As String = "CÓDIGO"
+    Public av_391 As String = "Código de la cuenta (hasta 13 caracteres)"
+    Public av_392 As String = "El salario del"
+    Public av_393 As String = "NOTA DE AJUSTE DE NÓMINA ELECTRÓNICA"
+    Public av_394 As String = "TIPO DE NOTA"
+    Public av_395 As String = "REEMPLAZAR"
+    Public av_396 As String = "ELIMINAR"
+    Public av_397 As String = "Retención:"
+    Public av_398 As String = "El documento ya fue enviado a la DIAN y no se puede modificar."
+    Public av_399 As String = "Nómina electrónica: F8 cambia la fecha inicial y F9 la fecha final de las líneas."
+    Public av_400 As String = "PREFIJO"
+    Public av_401 As String = "NÚMERO"
+    Public av_402 As String = "FECHA"
+    Public av_403 As String = "CUFE"
+    Public av_404 As String = "NIT DEL PROVEEDOR"
+    Public av_405 As String = "VALOR"
+    Public av_408 As String = "PROVEEDOR"
+    Public av_409 As String = "ACUSE DE RECIBO"
+    Public av_410 As String = "RECIBO DEL BIEN"
+    Public av_411 As String = "RESPUESTA DIAN"
+    Public av_412 As String = "ACEPTACIÓN"
+    Public av_413 As String = "RECLAMO"
+    Public av_414 As String = "ÚLTIMO EVENTO"
+    Public av_415 As String = "CREAR PREFIJO ACR"
+    Public av_416 As String = "FECHA"
+    Public av_417 As String = "CUFE"
+    Public av_418 As String = "EVENTO"
+    Public av_419 As String = "ESTADO"
+    Public av_420 As String = "RESPUESTA DIAN"
+    Public av_421 As String = "USUARIO"
+    Public av_422 As String = "El inventario actual aumenta su valor en "
+    Public av_423 As String = "por el cambio de costo."
+    Public av_424 As String = "El inventario actual disminuye su valor en "
+    Public av_425 As String = "El costo del producto cambió respecto a la última compra. ¿Desea revisar sus precios de venta?"
+    Public av_426 As String = "Cambio de costo"
+    Public av_427 As String = "Cambiar precios del producto "
+    Public av_428 As String = "DESCRIPCIÓN PRINCIPAL"
+    Public av_429 As String = "DESCRIPCIÓN ADICIONAL"
+    Public av_430 As String = "El precio debe ser mayor que el costo actual: "
+    Public av_431 As String = "RESOLUCIONES"
+    Public av_432 As String = "CONTABILIDAD"
+    Public av_433 As String = "FORMATO 1006 - IVA GENERADO"
+    Public av_434 As String = "FORMATO 1007 - INGRESOS RECIBIDOS"
+    Public av_435 As String = "REFERENCIA"
+    Public av_436 As String = "FORMATO 1001 - PAGOS Y ABONOS EN CUENTA"
+    Public av_437 As String = "FACTURACIÓN ELECTRÓNICA"
+    Public av_438 As String = "RESOLUCIÓN FACTURA ELECTRÓNICA"
+    Public av_441 As String = "RESOLUCIÓN DOCUMENTO SOPORTE"
+    Public av_443 As String = "RESOLUCIÓN NÓMINA ELECTRÓNICA"
+    Public av_444 As String = "Su licencia vence en 1 día. Comuníquese con su proveedor para renovarla."
+    Public av_445 As String = "Días restantes de su licencia: "
+    Public av_446 As String = ". Comuníquese con su proveedor para renovarla."
+    Public av_449 As String = "SEGUNDO MEDIO DE PAGO"
+    Public av_450 As String = "VALOR EN BANCO"
+    Public av_451 As String = "VALOR EN CAJA"
+    Public av_452 As String = "Puede dividir el pago entre la caja y un banco."
+    Public av_454 As String = "Debe seleccionar el banco del segundo medio de pago."
+    Public av_455 As String = "El banco del segundo medio de pago debe ser distinto del primero."
+    Public av_456 As String = "VENTAS MENSUALES POR AÑO"
+    Public av_457 As String = "GRUPO DE PRODUCTOS"
+    Public av_459 As String = "UNIDADES VENDIDAS POR MES Y AÑO"
+    Public av_460 As String = "MONEDA"
+    Public av_461 As String = "TRM"
+    Public av_462 As String = "Con moneda COP la TRM debe ser cero."
+    Public av_463 As String = "Para una moneda distinta de COP debe digitar la TRM."
+    Public av_467 As String = "ASISTENTE IA"
+    Public av_468 As String = "Asistente de inteligencia artificial"
 End Module
