@@ -4,13 +4,12 @@ Imports System.Windows.Forms
 Public Class FormsTests
     <Fact>
     Public Sub EveryFormIsCreatedWithItsResources()
-        ' REPORTES is left out until the chart stand-in replaces DataVisualization's Chart, which throws in Mono;
-        ' the placeholder forms AB, ABLEGAL, AI, FILTRO and RESOL_FE throw by design.
+        ' The placeholder forms AB, ABLEGAL, AI, FILTRO and RESOL_FE throw by design.
         Dim formas As Type() = {GetType(CalvaTo.ADD_TURNO), GetType(CalvaTo.AGENDA), GetType(CalvaTo.BARCODE),
             GetType(CalvaTo.CASH), GetType(CalvaTo.CHANGE_PRICES), GetType(CalvaTo.CLIENTE), GetType(CalvaTo.CODIGOS),
             GetType(CalvaTo.DETALLE), GetType(CalvaTo.DETALLES_CL), GetType(CalvaTo.DIALOGO1), GetType(CalvaTo.EVENTOS),
             GetType(CalvaTo.inicio), GetType(CalvaTo.PasarAExcel), GetType(CalvaTo.PEDIDO), GetType(CalvaTo.PLACA),
-            GetType(CalvaTo.PRICES_CLIENT), GetType(CalvaTo.PROGRESS), GetType(CalvaTo.REENVIO_RADIAN), GetType(CalvaTo.SINC),
+            GetType(CalvaTo.PRICES_CLIENT), GetType(CalvaTo.PROGRESS), GetType(CalvaTo.REENVIO_RADIAN), GetType(CalvaTo.REPORTES), GetType(CalvaTo.SINC),
             GetType(CalvaTo.SubMenu_1), GetType(CalvaTo.SubMenu_2), GetType(CalvaTo.SubMenu_3), GetType(CalvaTo.SubMenu_4),
             GetType(CalvaTo.SubMenu_5), GetType(CalvaTo.SubMenu_6)}
         Dim fallos As New List(Of String)
