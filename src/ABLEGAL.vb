@@ -1,7 +1,9 @@
+''' <summary>
+''' The legal notice that the start shows while inicio loads: the program's name and version and
+''' the days left of the licence. inicio's sincronizar writes its progress into its title.
+''' </summary>
 Public Class ABLEGAL
-    Inherits System.Windows.Forms.Form
-
-    Public Sub New()
-        Throw New NotImplementedException("issue 5 (the start): ABLEGAL")
+    Private Sub ABLEGAL_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        Lb_1.Text = av_40 & vbCrLf & avisolegal2 & diasvigencia.ToString()
     End Sub
 End Class

@@ -207,7 +207,7 @@ falla:
     ''' and user. If no row matches, diasvigencia keeps its previous value. datConnection3 must
     ''' already be open.
     ''' </summary>
-    Private Sub bloquear_local(fecha_fact As Date)
+    Friend Sub bloquear_local(fecha_fact As Date)
         Dim fecha_servidor As Date
         Dim SUBFecha1 As Integer
         Dim SUBFecha2 As Integer
