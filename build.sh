@@ -3,6 +3,16 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 dotnet build tests/Tests.vbproj -nologo -v q
+# The SQL Server stand-in (stubs/SqlServer) on 127.0.0.1,14330, with fresh catalogs from db/.
+dotnet build stubs/SqlServer/SqlServer.vbproj -nologo -v q
+rm -rf .run/sqldata && mkdir -p .run
+dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll --port 14330 --data .run/sqldata --scripts db > .run/sqlserver.log 2>&1 &
+sqlpid=$!
+trap 'kill $sqlpid 2>/dev/null || true' EXIT
+until (echo > /dev/tcp/127.0.0.1/14330) 2>/dev/null; do
+    kill -0 $sqlpid 2>/dev/null || { cat .run/sqlserver.log; exit 1; }
+    sleep 0.5
+done
 cd tests/bin/Debug/net48
 xvfb-run -a -s "-screen 0 1280x1024x24" \
     mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe Tests.dll -parallel none

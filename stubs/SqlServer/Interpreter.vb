@@ -710,7 +710,8 @@ Public Class Interpreter
             If st.Args.Count > 1 Then
                 Dim decls = New Parser(ToText(Eval(st.Args(1).E, f))).ParseParamDecls()
                 For i = 0 To decls.Count - 1
-                    Dim a = st.Args.FirstOrDefault(Function(x) x.Name IsNot Nothing AndAlso x.Name.Equals(decls(i).Name, StringComparison.OrdinalIgnoreCase))
+                    Dim pn = decls(i).Name
+                    Dim a = st.Args.FirstOrDefault(Function(x) x.Name IsNot Nothing AndAlso x.Name.Equals(pn, StringComparison.OrdinalIgnoreCase))
                     If a Is Nothing AndAlso i + 2 < st.Args.Count AndAlso st.Args(i + 2).Name Is Nothing Then a = st.Args(i + 2)
                     nf.Vars(decls(i).Name) = New VarSlot With {.Type = decls(i).Type, .Value = If(a Is Nothing OrElse a.E Is Nothing, Nothing, Eval(a.E, f, decls(i).Type))}
                 Next
