@@ -190,6 +190,7 @@ Public Class Interpreter
         If rm.Success Then m = rm.Groups(1).Value
         If m.StartsWith("no such table: ") Then Return New SqlError(208, "Invalid object name '" & m.Substring(15).Replace("main.", "") & "'.", line)
         If m.StartsWith("no such column: ") Then Return New SqlError(207, "Invalid column name '" & m.Substring(16).Split("."c).Last() & "'.", line)
+        If m.StartsWith("ambiguous column name: ") Then Return New SqlError(209, "Ambiguous column name '" & m.Substring(23).Split("."c).Last() & "'.", line)
         If m.StartsWith("UNIQUE constraint failed: ") Then Return New SqlError(2627, "Violation of PRIMARY KEY constraint. Cannot insert duplicate key in object 'dbo." & m.Substring(26).Split("."c)(0) & "'.", line)
         If m.StartsWith("NOT NULL constraint failed: ") Then
             Dim tc = m.Substring(28).Split("."c)

@@ -64,12 +64,19 @@ Public Class Scope
         Public AliasName As String
         Public TableName As String
         Public Cols As List(Of ColInfo)
+        Public Derived As Boolean
     End Class
     Public Sources As New List(Of Source)
     Public Parent As Scope
     Public SelectAliases As New Dictionary(Of String, TType)(StringComparer.OrdinalIgnoreCase)
 
     Public Function Find(parts As String(), ByRef col As ColInfo) As Boolean
+        Dim d As Boolean
+        Return Find(parts, col, d)
+    End Function
+
+    ''' <summary>Finds a column; <paramref name="derived"/> tells it comes from a derived table (no collation of its own).</summary>
+    Public Function Find(parts As String(), ByRef col As ColInfo, ByRef derived As Boolean) As Boolean
         Dim name = parts(parts.Length - 1)
         Dim qual = If(parts.Length > 1, parts(parts.Length - 2), Nothing)
         Dim sc = Me
@@ -78,7 +85,7 @@ Public Class Scope
                 If qual IsNot Nothing AndAlso Not String.Equals(qual, s.AliasName, StringComparison.OrdinalIgnoreCase) AndAlso Not String.Equals(qual, s.TableName, StringComparison.OrdinalIgnoreCase) Then Continue For
                 If s.Cols Is Nothing Then Continue For
                 For Each c In s.Cols
-                    If String.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase) Then col = c : Return True
+                    If String.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase) Then col = c : derived = s.Derived : Return True
                 Next
             Next
             sc = sc.Parent
@@ -199,7 +206,7 @@ Public Class Translator
         End If
         If s.Query IsNot Nothing Then
             Dim inner = SelectSql(s.Query, parent)
-            Dim src As New Scope.Source With {.AliasName = s.AliasName, .TableName = s.AliasName}
+            Dim src As New Scope.Source With {.AliasName = s.AliasName, .TableName = s.AliasName, .Derived = True}
             If inner.KnownCols Then
                 src.Cols = inner.Cols.Select(Function(c) New ColInfo With {.Name = c.Name, .Type = c.Type}).ToList()
             End If
@@ -308,10 +315,12 @@ Public Class Translator
                             Return "DEFAULT"
                     End Select
                 End If
-                Dim ci As ColInfo = Nothing
+                Dim ci As ColInfo = Nothing, derived As Boolean
                 isCol = True
-                If sc IsNot Nothing AndAlso sc.Find(e.Parts, ci) Then
+                If sc IsNot Nothing AndAlso sc.Find(e.Parts, ci, derived) Then
                     ty = ci.Type
+                    ' A derived table's text column has no collation in SQLite: compare it through tsql_cmp.
+                    If derived AndAlso ty.Kind <> TypeKind.Int AndAlso ty.Kind <> TypeKind.BigInt Then isCol = False
                 ElseIf sc IsNot Nothing AndAlso e.Parts.Length = 1 AndAlso sc.SelectAliases.ContainsKey(e.Parts(0)) Then
                     ty = sc.SelectAliases(e.Parts(0))
                 End If
