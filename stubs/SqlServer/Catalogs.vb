@@ -65,7 +65,7 @@ Public Class CatalogStore
             Using c = OpenFile(t)
                 Dim store = Me
                 Dim ctx As New CatalogCtx(setName, c, store)
-                Dim interp As New Interpreter(New SessionState(store, setName) With {.Current = ctx}, Nothing)
+                Dim interp As New Interpreter(New SessionState(store) With {.Current = ctx}, Nothing)
                 Using tx = c.CreateCommand()
                     tx.CommandText = "BEGIN"
                     tx.ExecuteNonQuery()

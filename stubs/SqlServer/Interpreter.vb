@@ -41,16 +41,14 @@ End Class
 
 Public Class SessionState
     Public ReadOnly Store As CatalogStore
-    Public LoginCatalog As String
     Public Current As CatalogCtx
     Public ReadOnly Catalogs As New Dictionary(Of String, CatalogCtx)(StringComparer.OrdinalIgnoreCase)
     Public NoCount As Boolean
     Public RowCount As Long
     Public CancelRequested As Boolean
 
-    Public Sub New(store As CatalogStore, catalog As String)
+    Public Sub New(store As CatalogStore)
         Me.Store = store
-        LoginCatalog = catalog
     End Sub
 
     Public Function Catalog(name As String) As CatalogCtx
@@ -171,9 +169,12 @@ Public Class Interpreter
             Return ExecInner(st, f)
         Catch ex As SqliteException
             If Ses.CancelRequested Then Throw New CancelledException()
-            Throw MapError(ex, st.Line)
+            Dim e = MapError(ex, st.Line)
+            e.Proc = f.ProcName
+            Throw e
         Catch ex As SqlError
             If ex.Line <= 1 Then ex.Line = st.Line
+            If ex.Proc Is Nothing Then ex.Proc = f.ProcName
             Throw
         Catch ex As InvalidCastException
             Throw New SqlError(245, "Conversion failed: " & ex.Message, st.Line)
@@ -455,10 +456,8 @@ Public Class Interpreter
         For Each cd In st.ColDefs
             parts.Add(ColumnSql(cd, f, hasIdentity, False))
         Next
-        Dim firstKey = True
         For Each u In st.Uniques
-            parts.Add(If(firstKey AndAlso Not hasIdentity, "UNIQUE", "UNIQUE") & " (" & String.Join(", ", u.Select(Function(c) Translator.Q(c))) & ")")
-            firstKey = False
+            parts.Add("UNIQUE (" & String.Join(", ", u.Select(Function(c) Translator.Q(c))) & ")")
         Next
         NonQuery(f, "CREATE TABLE " & f.Cat.TableRef(st.Target) & " (" & String.Join(", ", parts) & ")")
         Dim idc = st.ColDefs.FirstOrDefault(Function(c) c.Identity)
@@ -523,7 +522,7 @@ Public Class Interpreter
         Return d
     End Function
 
-    ''' <summary>Runs a SELECT and returns its rows (INSERT ... EXEC, results captured).</summary>
+    ''' <summary>The columns of an INSERT's table.</summary>
     Private Function Target(st As Stmt, f As Frame) As List(Of ColInfo)
         Dim cols = f.Cat.TableColumns(st.Target)
         If cols Is Nothing Then Throw New SqlError(208, "Invalid object name '" & st.Target.Last() & "'.")

@@ -31,6 +31,7 @@ Public Class SqlError
     Inherits Exception
     Public Number As Integer
     Public Line As Integer
+    Public Proc As String
 
     Public Sub New(number As Integer, message As String, Optional line As Integer = 1)
         MyBase.New(message)

@@ -347,7 +347,6 @@ Public Class TdsSession
                 Dim type = 0, status = 0
                 Dim msg = ReadMessage(type, status)
                 If msg Is Nothing Then Exit Do
-                If Environment.GetEnvironmentVariable("TDS_TRACE") IsNot Nothing Then Console.WriteLine("message type " & type & " status " & status & " length " & msg.Length)
                 Select Case type
                     Case &H12
                         SendPrelogin()
@@ -420,7 +419,7 @@ Public Class TdsSession
         Dim w As New TokenWriter
         Try
             store.Ensure(db)
-            state = New SessionState(store, db)
+            state = New SessionState(store)
             state.Current = state.Catalog(db)
             interp = New Interpreter(state, Nothing)
         Catch ex As Exception
@@ -453,7 +452,7 @@ Public Class TdsSession
             End If
         Catch ex As CancelledException
         Catch ex As SqlError
-            w.ErrorToken(ex.Number, ex.Message, ex.Line, "")
+            w.ErrorToken(ex.Number, ex.Message, ex.Line, ex.Proc)
             w.DoneError()
         Catch ex As Exception
             If Not state.CancelRequested Then
@@ -470,7 +469,6 @@ Public Class TdsSession
                 Else
                     w.Finish()
                 End If
-                If Environment.GetEnvironmentVariable("TDS_TRACE") IsNot Nothing Then Console.WriteLine(BitConverter.ToString(w.Buf.ToArray()))
                 Send(w.Buf.ToArray())
             Catch ex As Exception
             End Try

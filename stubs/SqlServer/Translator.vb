@@ -272,11 +272,6 @@ Public Class Translator
         Return sc
     End Function
 
-    ''' <summary>The columns and SQLite SQL of SELECT @v = ... (values only, in item order).</summary>
-    Public Function AssignSelectSql(qry As SelectQ, parent As Scope) As SelectOut
-        Return SelectSql(qry, parent)
-    End Function
-
     ' ---------------------------------------------------------------- expressions
 
     Public Function Ex(e As Expr, sc As Scope) As String
