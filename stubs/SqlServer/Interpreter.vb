@@ -367,7 +367,7 @@ Public Class Interpreter
                 f.Cat.Invalidate()
             Case SK.CreateProc
                 Dim name = st.Target.Last()
-                Dim cat = If(f.Cat.SchemaOf(st.Target) = "", f.Cat, Ses.Catalog(st.Target(st.Target.Length - 3)))
+                Dim cat = If(IsOtherCatalog(st.Target, f), Ses.Catalog(st.Target(st.Target.Length - 3)), f.Cat)
                 If Not st.IsAlter AndAlso cat.ProcSource(name) IsNot Nothing Then Throw New SqlError(2714, "There is already an object named '" & name & "' in the database.")
                 Using c = cat.Conn.CreateCommand()
                     c.CommandText = "INSERT OR REPLACE INTO __procs (name, src) VALUES (@n, @s)"
@@ -726,15 +726,23 @@ Public Class Interpreter
         For Each a In st.Args
             args.Add(New KeyValuePair(Of String, Object)(a.Name, If(a.IsDefault, DefaultMarker, Eval(a.E, f))))
         Next
-        Dim cat = If(f.Cat.SchemaOf(st.Target) = "", f.Cat, Ses.Catalog(st.Target(st.Target.Length - 3)))
-        Dim rv = CallProc(cat, name, args, f)
+        Dim cat = If(IsOtherCatalog(st.Target, f), Ses.Catalog(st.Target(st.Target.Length - 3)), f.Cat)
+        Dim outs As New Dictionary(Of Integer, String)
+        For i = 0 To st.Args.Count - 1
+            If st.Args(i).Output AndAlso st.Args(i).E IsNot Nothing AndAlso st.Args(i).E.K = EK.Var Then outs(i) = st.Args(i).E.Name
+        Next
+        Dim rv = CallProc(cat, name, args, f, outs)
         If st.RetVar IsNot Nothing Then Assign(f, st.RetVar, rv)
     End Sub
 
     Public Shared ReadOnly DefaultMarker As New Object
 
     ''' <summary>Runs a stored procedure with positional (Key Nothing) or named arguments; returns its return value.</summary>
-    Public Function CallProc(cat As CatalogCtx, name As String, args As List(Of KeyValuePair(Of String, Object)), caller As Frame) As Integer
+    Private Shared Function IsOtherCatalog(parts As String(), f As Frame) As Boolean
+        Return parts.Length >= 3 AndAlso parts(parts.Length - 3) <> "" AndAlso Not String.Equals(parts(parts.Length - 3), f.Cat.Name, StringComparison.OrdinalIgnoreCase)
+    End Function
+
+    Public Function CallProc(cat As CatalogCtx, name As String, args As List(Of KeyValuePair(Of String, Object)), caller As Frame, Optional outs As Dictionary(Of Integer, String) = Nothing) As Integer
         Dim src = cat.ProcSource(name)
         If src Is Nothing Then Throw New SqlError(2812, "Could not find stored procedure '" & name & "'.")
         Dim def As Stmt = Nothing
@@ -748,7 +756,9 @@ Public Class Interpreter
         Dim given = New Object(def.Vars.Count - 1) {}
         Dim has = New Boolean(def.Vars.Count - 1) {}
         Dim pos = 0
-        For Each a In args
+        Dim argParam(args.Count - 1) As Integer
+        For ai = 0 To args.Count - 1
+            Dim a = args(ai)
             Dim idx As Integer
             If a.Key Is Nothing Then
                 idx = pos : pos += 1
@@ -757,6 +767,7 @@ Public Class Interpreter
                 idx = def.Vars.FindIndex(Function(v) v.Name.Equals(a.Key, StringComparison.OrdinalIgnoreCase))
                 If idx < 0 Then Throw New SqlError(8145, a.Key & " is not a parameter for procedure " & name & ".")
             End If
+            argParam(ai) = idx
             If a.Value IsNot DefaultMarker Then given(idx) = a.Value : has(idx) = True
         Next
         For i = 0 To def.Vars.Count - 1
@@ -780,6 +791,11 @@ Public Class Interpreter
         Finally
             Ses.NoCount = keepNoCount
         End Try
+        If outs IsNot Nothing Then
+            For Each o In outs
+                If def.Vars(argParam(o.Key)).Output Then Assign(caller, o.Value, nf.Vars(def.Vars(argParam(o.Key)).Name).Value)
+            Next
+        End If
         If Sink IsNot Nothing AndAlso (caller Is Nothing OrElse Not caller.InProc) Then
             Sink.ReturnStatus(rv)
             Sink.DoneProc(0, False)

@@ -8,8 +8,8 @@
 '   DELETE [FROM] t [FROM ...] [WHERE]; TRUNCATE TABLE; DECLARE @v type [= expr][, ...]; SET @v = | += expr;
 '   IF cond stmt [ELSE stmt]; WHILE cond stmt; BREAK; CONTINUE; BEGIN ... END; BEGIN TRY ... END TRY BEGIN
 '   CATCH ... END CATCH; RETURN [n]; PRINT; RAISERROR('msg', 16, 1) / THROW n, 'msg', 1 (error to the caller);
-'   EXEC [@rv =] [db].[dbo].proc args (positional or @name = value, DEFAULT) and the same without EXEC as the
-'   first statement of a batch; EXEC ('sql'); CREATE TABLE (T-SQL types, IDENTITY(seed,1), NULL/NOT NULL,
+'   EXEC [@rv =] [db].[dbo].proc args (positional or @name = value, DEFAULT, @v OUTPUT) and the same
+'   without EXEC as the first statement of a batch; EXEC ('sql'); CREATE TABLE (T-SQL types, IDENTITY(seed,1), NULL/NOT NULL,
 '   PRIMARY KEY, UNIQUE, DEFAULT, CONSTRAINT names; FOREIGN KEY/CHECK are read and not enforced; WITH (...)/
 '   ON [PRIMARY] ignored); ALTER TABLE t ADD col type ...[, ...] / DROP COLUMN; CREATE [UNIQUE] INDEX;
 '   CREATE [OR ALTER] VIEW; CREATE/ALTER PROCEDURE (the rest of the script batch is its body); DROP TABLE/
@@ -31,7 +31,8 @@
 '   decimal/numeric(p,s), money, bit, datetime, datetime2, smalldatetime, date (all dates come back as
 '   datetime). Values are converted to the column's type on INSERT/UPDATE.
 ' - Not supported: temporary tables and table variables, cursors, SELECT INTO, CTEs (WITH), MERGE, OUTPUT,
-'   transactions (accepted, not kept), triggers, functions created by scripts, output parameters.
+'   transactions (accepted, not kept), triggers, functions created by scripts, output parameters of RPC
+'   calls. Not checked: string lengths on INSERT (no truncation error), FOREIGN KEY and CHECK constraints.
 
 Public Class ColInfo
     Public Name As String
