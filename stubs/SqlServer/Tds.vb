@@ -353,6 +353,7 @@ Public Class TdsSession
                     Case &H10
                         Login(msg)
                     Case 1, 3, &HE
+                        If state Is Nothing Then Exit Do
                         If worker IsNot Nothing Then worker.Join()
                         If (status And &H18) <> 0 AndAlso state IsNot Nothing Then state.NoCount = False
                         Dim m = msg, t = type
@@ -377,6 +378,8 @@ Public Class TdsSession
         Catch ex As IOException
         Catch ex As SocketException
         Catch ex As ObjectDisposedException
+        Catch ex As Exception
+            Console.Error.WriteLine(ex.ToString())
         Finally
             If worker IsNot Nothing Then worker.Join()
             If state IsNot Nothing Then state.CloseAll()
