@@ -92,6 +92,22 @@ Public Module Programa
         End SyncLock
     End Function
 
+    ''' <summary>
+    ''' Starts the program as a user does: C:\CalvaTo\CalvaTo.txt points at a catalog of the SQL
+    ''' Server stand-in (a new catalog starts from the db/ scripts), AB opens, the e-mail and
+    ''' password are typed and INGRESAR pressed. Returns AB.
+    ''' </summary>
+    Public Function Entrar(catalogo As String, Optional correo As String = "admin@calvato.co", Optional clave As String = "Calvato2024", Optional codigoServidor As String = "001") As CalvaTo.AB
+        File.WriteAllText("C:\CalvaTo\CalvaTo.txt", Servidor & ";" & catalogo & ";sa;clave;" & codigoServidor & vbCrLf)
+        Dim ab = CalvaTo.My.MyProject.Forms.AB
+        ab.Show()
+        Ctl(Of TextBox)(ab, "TB_1").Text = correo
+        Ctl(Of TextBox)(ab, "TB_2").Text = clave
+        Clic(Ctl(Of Button)(ab, "Button4"))
+        Esperar()
+        Return ab
+    End Function
+
     ''' <summary>Lets the forms process what is pending for a while.</summary>
     Public Sub Esperar(Optional milisegundos As Integer = 100)
         Dim fin = DateTime.Now.AddMilliseconds(milisegundos)
@@ -130,7 +146,9 @@ Public Module Programa
         Esperar(20)
     End Sub
 
+    ''' <summary>Clicks a control, as the user can only where it is shown and enabled.</summary>
     Public Sub Clic(ctl As Control)
+        If Not ctl.Visible OrElse Not ctl.Enabled Then Exit Sub
         Invocar(ctl, "OnClick", EventArgs.Empty)
         Esperar(20)
     End Sub

@@ -1,0 +1,23 @@
+#!/usr/bin/env bash
+# Starts CalvaTo: builds it and its stand-ins, starts the SQL Server stand-in (127.0.0.1,14330,
+# data kept in .run/sqldata), then the program under Mono from its own working folder
+# .run/programa, whose C:\CalvaTo\CalvaTo.txt points at the stand-in. Without a display it runs
+# under Xvfb. The stand-ins stop when the program ends.
+set -euo pipefail
+cd "$(dirname "$0")"
+raiz=$(pwd)
+dotnet build src/CalvaTo.vbproj -nologo -v q
+dotnet build stubs/SqlServer/SqlServer.vbproj -nologo -v q
+mkdir -p .run/programa
+pids=()
+trap 'kill "${pids[@]}" 2>/dev/null || true' EXIT
+dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll --port 14330 --data .run/sqldata --scripts db > .run/sqlserver.log 2>&1 &
+pids+=($!)
+until (echo > /dev/tcp/127.0.0.1/14330) 2>/dev/null; do sleep 0.5; done
+cd .run/programa
+[ -f 'C:\CalvaTo\CalvaTo.txt' ] || printf '127.0.0.1,14330;CalvaTo;sa;clave;001\n' > 'C:\CalvaTo\CalvaTo.txt'
+if [ -n "${DISPLAY:-}" ]; then
+    mono "$raiz/src/bin/Debug/net48/CalvaTo.exe"
+else
+    xvfb-run -a -s "-screen 0 1280x1024x24" mono "$raiz/src/bin/Debug/net48/CalvaTo.exe"
+fi
