@@ -13,6 +13,7 @@ until (echo > /dev/tcp/127.0.0.1/14330) 2>/dev/null; do
     kill -0 $sqlpid 2>/dev/null || { cat .run/sqlserver.log; exit 1; }
     sleep 0.5
 done
+bash stubs/Impresora/iniciar.sh
 cd tests/bin/Debug/net48
 xvfb-run -a -s "-screen 0 1280x1024x24" \
     mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe Tests.dll -parallel none
