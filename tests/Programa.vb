@@ -158,6 +158,33 @@ Public Module Programa
         Esperar(20)
     End Sub
 
+    ''' <summary>The PDF files the CUPS-PDF printer has written so far (~/PDF).</summary>
+    Public Function Impresos() As String()
+        Dim carpetaPdf = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+        Return If(Directory.Exists(carpetaPdf), Directory.GetFiles(carpetaPdf, "*.pdf"), New String() {})
+    End Function
+
+    ''' <summary>Waits for a PDF that is not among those given and returns its text (pdftotext).</summary>
+    Public Function TextoImpreso(antes As String(), Optional segundos As Integer = 30) As String
+        Dim fin = DateTime.Now.AddSeconds(segundos)
+        Do
+            Dim nuevo = Impresos().Except(antes).FirstOrDefault()
+            If nuevo IsNot Nothing AndAlso New FileInfo(nuevo).Length > 0 Then
+                Thread.Sleep(500)
+                Return TextoPdf(nuevo)
+            End If
+            Esperar(200)
+        Loop While DateTime.Now < fin
+        Throw New TimeoutException("no PDF was printed")
+    End Function
+
+    Public Function TextoPdf(archivo As String) As String
+        Dim p = Process.Start(New ProcessStartInfo("pdftotext", "-layout """ & archivo & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim texto = p.StandardOutput.ReadToEnd()
+        p.WaitForExit()
+        Return texto
+    End Function
+
     ''' <summary>Closes what a test left open, the start form last, without questions.</summary>
     Private Sub CerrarTodo()
         For Each f As Form In Application.OpenForms.Cast(Of Form)().Reverse().ToList()
