@@ -434,7 +434,7 @@ errores:
     End Sub
     Private Sub savParam_server001(ByVal camp1 As String, ByVal camp2 As String, ByVal camp3 As String)
         On Error GoTo errores
-        datConnection3.ConnectionString = "data source = 203.0.113.10, 1975; initial catalog =<DATABASE>; user id = <DB_USER>; password = <DB_PASSWORD>"
+        datConnection3.ConnectionString = "data source = " & My.Settings.Servidor001 & "; initial catalog =<DATABASE>; user id = <DB_USER>; password = <DB_PASSWORD>"
         datConnection3.Open()
         Sql3.CommandText = "Update cr_table2 Set RUTA = @camp1, MAT_MERCANT = @camp2, ADRESS2 = @camp3 WHERE COMPANY = @company AND (TIPO = 'A' OR TIPO = 'V') AND MAIL = @mail"
         Sql3.Parameters.Add("@camp1", SqlDbType.VarChar).Value = camp1

@@ -295,7 +295,7 @@ ManejadorErrores:
     End Sub
     Private Sub Sinc_server001(f_1 As String, f_2 As String, f_3 As String)
 
-        datConnection3.ConnectionString = "data source = 203.0.113.10, 1975; initial catalog =12CON34RES2018; user id = <DB_USER>; password = <DB_PASSWORD>"
+        datConnection3.ConnectionString = "data source = " & My.Settings.Servidor001 & "; initial catalog =12CON34RES2018; user id = <DB_USER>; password = <DB_PASSWORD>"
 
         datConnection3.Open()
 

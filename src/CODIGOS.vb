@@ -505,7 +505,7 @@ SALIR:
     ''' Error handler.
     ''' </summary>
     Private Sub Sinc_server001(ByVal f_1 As String, ByVal f_2 As String, ByVal f_3 As String)
-        datConnection3.ConnectionString = "data source = 203.0.113.10, 1975; initial catalog =<DATABASE>; user id = <USER>; password = <PASSWORD>"
+        datConnection3.ConnectionString = "data source = " & My.Settings.Servidor001 & "; initial catalog =<DATABASE>; user id = <USER>; password = <PASSWORD>"
         datConnection3.Open()
         ' The parameters are passed as @f1,@f3,@f2, so Sinc_server001(codempresa, usuario, "1")
         ' runs the procedure with company, "1", user, 'W'. That is the same argument order as the

@@ -590,7 +590,7 @@ ERR1:
     ''' It has no error handler of its own, so failures go to the caller's ERR1.
     ''' </summary>
     Private Sub Sinc_server001(f_1 As String)
-        datConnection3.ConnectionString = "data source = 203.0.113.20, 1975; initial catalog =12CON34RES2018; user id = <USUARIO_BD>; password = <CLAVE_BD>"
+        datConnection3.ConnectionString = "data source = " & My.Settings.Servidor001 & "; initial catalog =12CON34RES2018; user id = <USUARIO_BD>; password = <CLAVE_BD>"
         datConnection3.Open()
         Sql3.CommandText = "UPDATE cr_table1 SET [COMENT] = @coment WHERE COMPANY = @company"
         Sql3.Parameters.Clear()

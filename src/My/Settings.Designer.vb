@@ -43,6 +43,16 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        'Address of server 001, the central server that master-data changes are mirrored to.
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("127.0.0.1,14330")> _
+        Public ReadOnly Property Servidor001() As String
+            Get
+                Return CType(Me("Servidor001"), String)
+            End Get
+        End Property
     End Class
 End Namespace
 
