@@ -77,6 +77,11 @@ Partial Public Class CLIENTE
             Activador = "1"
         End If
 
+        ' Empty date fields leave Date.MinValue, outside the DATETIME range; as in savClient they
+        ' are stored as 1910-01-01.
+        If date_birthday < CDate("1900-01-01") Then date_birthday = "1910-01-01"
+        If fecha_vigencia < CDate("1900-01-01") Then fecha_vigencia = "1910-01-01"
+
         ' If CB_33 matches none of the five texts, TIPO_CONTRATO is written as an empty string.
         Dim XX As String = ""
 
