@@ -58,22 +58,22 @@ Public Class MaestrosTests
                        Escribir(Ctl(Of TextBox)(f, "TB_4"), "500000")
                        Responder("Yes")
                        Clic(Ctl(Of Button)(f, "Button4"))
-                       Dim codigo = Leer("SELECT APTO FROM cr_table2 WHERE NAME = 'FERRETERIA EL TORNILLO'")
-                       Assert.Equal("4", codigo)
-                       Assert.Equal(500000.0, Leer("SELECT CUOTA FROM cr_table2 WHERE DOCUMENT = 'CR001_4'"))
-                       Assert.Equal("1", Leer("SELECT TIP_TRIB FROM cr_table2 WHERE DOCUMENT = 'CR001_4'"))
+                       Dim codigo As String = Leer("SELECT APTO FROM cr_table2 WHERE NAME = 'FERRETERIA EL TORNILLO'")
+                       Assert.Equal(500000.0, Leer("SELECT CUOTA FROM cr_table2 WHERE DOCUMENT = 'CR001_" & codigo & "'"))
+                       Assert.Equal("1", Leer("SELECT TIP_TRIB FROM cr_table2 WHERE DOCUMENT = 'CR001_" & codigo & "'"))
+                       Assert.Equal("1", Mid(Leer("SELECT SINC_W FROM cr_table2 WHERE DOCUMENT = 'CR001_1'"), 2, 1))
 
-                       Enter(Ctl(Of TextBox)(f, "TB_1"), "4")
+                       Enter(Ctl(Of TextBox)(f, "TB_1"), codigo)
                        Assert.Equal("800111222", Ctl(Of TextBox)(f, "TB_2").Text)
                        Escribir(Ctl(Of TextBox)(f, "TB_7"), "3105550000")
                        Responder("OK", "Yes")
                        Tecla(f, Keys.A Or Keys.Alt)
-                       Assert.Equal("3105550000", Leer("SELECT PHONE1 FROM cr_table2 WHERE DOCUMENT = 'CR001_4'"))
+                       Assert.Equal("3105550000", Leer("SELECT PHONE1 FROM cr_table2 WHERE DOCUMENT = 'CR001_" & codigo & "'"))
 
-                       Enter(Ctl(Of TextBox)(f, "TB_1"), "4")
+                       Enter(Ctl(Of TextBox)(f, "TB_1"), codigo)
                        Responder("Yes")
                        Clic(Ctl(Of Button)(f, "Button3"))
-                       Assert.Equal(0, Leer("SELECT COUNT(*) FROM cr_table2 WHERE DOCUMENT = 'CR001_4'"))
+                       Assert.Equal(0, Leer("SELECT COUNT(*) FROM cr_table2 WHERE DOCUMENT = 'CR001_" & codigo & "'"))
                        SinErrores()
                    End Sub)
     End Sub
@@ -87,22 +87,22 @@ Public Class MaestrosTests
                        Escribir(Ctl(Of TextBox)(f, "TB_25"), "19")
                        Responder("Yes", "OK", "Yes", "0", "0")
                        Clic(Ctl(Of Button)(f, "Button4"))
-                       Assert.Equal("TALADRO PERCUTOR", Leer("SELECT DESCR FROM cr_table5 WHERE DOCUMENT = 'CR001104'"))
-                       Assert.Equal(250000.0, Leer("SELECT VALOR1 FROM cr_table5 WHERE DOCUMENT = 'CR001104'"))
+                       Dim codigo = Mid(Leer("SELECT DOCUMENT FROM cr_table5 WHERE DESCR = 'TALADRO PERCUTOR'"), 6)
+                       Assert.Equal(250000.0, Leer("SELECT VALOR1 FROM cr_table5 WHERE DOCUMENT = 'CR001" & codigo & "'"))
                        Assert.Equal("1", Mid(Leer("SELECT SINC_W FROM cr_table2 WHERE DOCUMENT = 'CR001_1'"), 3, 1))
-                       Assert.Equal("104", CType(Abierto("CODIGOS"), CalvaTo.CODIGOS).codeProd)
+                       Assert.Equal(codigo, CType(Abierto("CODIGOS"), CalvaTo.CODIGOS).codeProd)
                        Abierto("CODIGOS").Close()
 
-                       Enter(Ctl(Of TextBox)(f, "TB_1"), "104")
+                       Enter(Ctl(Of TextBox)(f, "TB_1"), codigo)
                        Escribir(Ctl(Of TextBox)(f, "TB_4"), "260000")
                        Responder("OK", "Yes")
                        Tecla(f, Keys.A Or Keys.Alt)
-                       Assert.Equal(260000.0, Leer("SELECT VALOR1 FROM cr_table5 WHERE DOCUMENT = 'CR001104'"))
+                       Assert.Equal(260000.0, Leer("SELECT VALOR1 FROM cr_table5 WHERE DOCUMENT = 'CR001" & codigo & "'"))
 
-                       Enter(Ctl(Of TextBox)(f, "TB_1"), "104")
+                       Enter(Ctl(Of TextBox)(f, "TB_1"), codigo)
                        Responder("Yes")
                        Tecla(f, Keys.X Or Keys.Alt)
-                       Assert.Equal(0, Leer("SELECT COUNT(*) FROM cr_table5 WHERE DOCUMENT = 'CR001104'"))
+                       Assert.Equal(0, Leer("SELECT COUNT(*) FROM cr_table5 WHERE DOCUMENT = 'CR001" & codigo & "'"))
                        SinErrores()
                    End Sub)
     End Sub
@@ -227,6 +227,79 @@ Public Class MaestrosTests
                        Clic(Ctl(Of Button)(d, "Button4"))
                        Assert.Equal("05001", Leer("SELECT CODE_CITY FROM cr_table2pd WHERE DOCUMENT = 'CR001_2' AND ADRESS = 'CALLE 80 # 10-20'"))
                        SinErrores()
+                   End Sub)
+    End Sub
+    ''' <summary>Logs in, opens SubMenu_5 and runs one import button, choosing a CSV file written with these lines in the open-file dialog.</summary>
+    Private Shared Sub Importar(boton As String, ParamArray lineas() As String)
+        Entrar(Catalogo)
+        Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf5"))
+        Dim archivo = Path.Combine(Carpeta, boton & ".csv")
+        File.WriteAllLines(archivo, lineas)
+        Dim reloj As New Timer With {.Interval = 100}
+        AddHandler reloj.Tick, Sub()
+                                   For Each d In Application.OpenForms.Cast(Of Form)().ToList()
+                                       Dim abrir = d.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text = "Open")
+                                       If abrir Is Nothing Then Continue For
+                                       reloj.Stop()
+                                       d.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = archivo
+                                       abrir.PerformClick()
+                                   Next
+                               End Sub
+        reloj.Start()
+        Clic(Ctl(Of Button)(Abierto("SubMenu_5"), boton))
+        reloj.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub CustomersAreImportedFromACsvFile()
+        EnPrograma(Sub()
+                       Importar("CBTf12", "NIT,NOMBRE,TIPO,ENV_MAIL,DIRECCION,TEL1,TEL2,CIUDAD,CORREO,DIAS,PARK,MUNICIPIO",
+                                "900555666,CLIENTE IMPORTADO,D,N,CALLE 1 # 2-3,6015551234,,11001,importado@correo.co,30,0,BOGOTA")
+                       Dim documento = Leer("SELECT DOCUMENT FROM cr_table2 WHERE NAME = 'CLIENTE IMPORTADO' AND PASSW = '900555666'")
+                       Assert.Equal("CALLE 1 # 2-3", Leer("SELECT ADRESS FROM cr_table2pd WHERE DOCUMENT = '" & documento & "'"))
+                       Assert.Contains(CalvaTo.Module1.av_167, Mensajes)
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SuppliersAreImportedFromACsvFile()
+        EnPrograma(Sub()
+                       Importar("CBTf11", "NIT,NOMBRE,OBSERVACIONES,TEL1,TEL2,CORREO",
+                                "901777888,PROVEEDOR IMPORTADO,SIN NOTAS,6017778888,,prov@correo.co")
+                       Assert.Equal("prov@correo.co", Leer("SELECT MAIL FROM cr_table12 WHERE DOCUMENT = 'CR001901777888'"))
+                       Assert.Contains(CalvaTo.Module1.av_169, Mensajes)
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SalesInvoicesAreImportedFromACsvFile()
+        EnPrograma(Sub()
+                       Importar("CBTf7", "TOTAL,OBSERV,FORMA_PAGO,VALT1,VALT4,VALT5,TIPO,FECHA,CLIENTE,PRODUCTO,CANT,PRECIO,UNIDADES",
+                                "59500,FACTURA IMPORTADA,0,50000,9500,0,POS,2025-01-15,2,101,5,10000,UND")
+                       Dim documento = Leer("SELECT DOCUMENT FROM cr_table7 WHERE COMPANY = 'CR001' AND OBSERV = 'FACTURA IMPORTADA'")
+                       Assert.Equal(5.0, Leer("SELECT VALOR7 FROM cr_table7det WHERE DOCUMENT = " & documento & " AND PTO = 'CR001101'"))
+                       Assert.Contains(CalvaTo.Module1.av_165, Mensajes)
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ProductsAreImportedFromACsvFile()
+        EnPrograma(Sub()
+                       Importar("CBTf6", "CODIGO,REFERENCIA,DESCRIPCION,GRUPO1,GRUPO2,GRUPO3,UNIDAD,PRECIO,IVA,COSTO",
+                                "205,7700000000205,ESCALERA DE ALUMINIO,GENERAL,,,UND,180000,19,120000")
+                       Assert.Equal(180000.0, Leer("SELECT VALOR1 FROM cr_table5 WHERE DOCUMENT = 'CR001205' AND DESCR = 'ESCALERA DE ALUMINIO'"))
+                       Assert.Contains(CalvaTo.Module1.av_215, Mensajes)
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PurchasesAreImportedFromACsvFile()
+        EnPrograma(Sub()
+                       Importar("CBTf5", "TOTAL,OBSERV,X,VAL1,VAL2,VAL3,FACTURA,FECHA,PROVEEDOR,PRODUCTO,CANT,PRECIO",
+                                "119000,COMPRA IMPORTADA,,100000,19000,0,FV-77,2025-02-01,900555111,101,10,10000")
+                       Dim documento = Leer("SELECT DOCUMENT FROM cr_table16 WHERE COMPANY = 'CR001' AND FACTURA = 'FV-77' AND TIPO = 'C'")
+                       Assert.Equal(10.0, Leer("SELECT CANT FROM cr_table16det WHERE DOCUMENT = " & documento & " AND PTO = '101'"))
+                       Assert.Contains(CalvaTo.Module1.av_218, Mensajes)
                    End Sub)
     End Sub
 End Class

@@ -71,7 +71,8 @@ END
 GO
 
 -- Saves a customer of CLIENTE USUARIOS: 'N' inserts (a blank code takes the company's highest
--- numeric APTO plus one) and returns the code, 'M' updates the row unless it is a user's.
+-- numeric APTO plus one) and returns the code, 'M' updates the row unless it is a user's. Either
+-- raises the customers' sync flag (group 2), which savClient does not run itself.
 CREATE PROCEDURE spProcedimiento76W @documento VARCHAR(30), @mail VARCHAR(100), @passw VARCHAR(100), @name VARCHAR(150),
     @accion VARCHAR(1), @company VARCHAR(10), @phone1 VARCHAR(30), @phone2 VARCHAR(30), @tipo VARCHAR(2),
     @cuota VARCHAR(30), @adress VARCHAR(200), @adress2 VARCHAR(200), @park VARCHAR(30), @plataforma VARCHAR(20),
@@ -83,6 +84,7 @@ CREATE PROCEDURE spProcedimiento76W @documento VARCHAR(30), @mail VARCHAR(100), 
 AS
 BEGIN
     SET NOCOUNT ON
+    EXEC spProcedimiento21_N @company, '2', @usuario, 'W'
     DECLARE @apto VARCHAR(20) = SUBSTRING(@documento, LEN(@company) + 2, 20)
     IF @accion = 'N'
     BEGIN
