@@ -229,9 +229,8 @@ Public Class MaestrosTests
                        SinErrores()
                    End Sub)
     End Sub
-    ''' <summary>Logs in, opens SubMenu_5 and runs one import button, choosing a CSV file written with these lines in the open-file dialog.</summary>
+    ''' <summary>Opens SubMenu_5 from the main menu and runs one import button, choosing a CSV file written with these lines in the open-file dialog.</summary>
     Private Shared Sub Importar(boton As String, ParamArray lineas() As String)
-        Entrar(Catalogo)
         Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf5"))
         Dim archivo = Path.Combine(Carpeta, boton & ".csv")
         File.WriteAllLines(archivo, lineas)
@@ -253,6 +252,7 @@ Public Class MaestrosTests
     <Fact>
     Public Sub CustomersAreImportedFromACsvFile()
         EnPrograma(Sub()
+                       Entrar(Catalogo)
                        Importar("CBTf12", "NIT,NOMBRE,TIPO,ENV_MAIL,DIRECCION,TEL1,TEL2,CIUDAD,CORREO,DIAS,PARK,MUNICIPIO",
                                 "900555666,CLIENTE IMPORTADO,D,N,CALLE 1 # 2-3,6015551234,,11001,importado@correo.co,30,0,BOGOTA")
                        Dim documento = Leer("SELECT DOCUMENT FROM cr_table2 WHERE NAME = 'CLIENTE IMPORTADO' AND PASSW = '900555666'")
@@ -264,6 +264,7 @@ Public Class MaestrosTests
     <Fact>
     Public Sub SuppliersAreImportedFromACsvFile()
         EnPrograma(Sub()
+                       Entrar(Catalogo)
                        Importar("CBTf11", "NIT,NOMBRE,OBSERVACIONES,TEL1,TEL2,CORREO",
                                 "901777888,PROVEEDOR IMPORTADO,SIN NOTAS,6017778888,,prov@correo.co")
                        Assert.Equal("prov@correo.co", Leer("SELECT MAIL FROM cr_table12 WHERE DOCUMENT = 'CR001901777888'"))
@@ -274,6 +275,7 @@ Public Class MaestrosTests
     <Fact>
     Public Sub SalesInvoicesAreImportedFromACsvFile()
         EnPrograma(Sub()
+                       Entrar(Catalogo)
                        Importar("CBTf7", "TOTAL,OBSERV,FORMA_PAGO,VALT1,VALT4,VALT5,TIPO,FECHA,CLIENTE,PRODUCTO,CANT,PRECIO,UNIDADES",
                                 "59500,FACTURA IMPORTADA,0,50000,9500,0,POS,2025-01-15,2,101,5,10000,UND")
                        Dim documento = Leer("SELECT DOCUMENT FROM cr_table7 WHERE COMPANY = 'CR001' AND OBSERV = 'FACTURA IMPORTADA'")
@@ -285,6 +287,7 @@ Public Class MaestrosTests
     <Fact>
     Public Sub ProductsAreImportedFromACsvFile()
         EnPrograma(Sub()
+                       Entrar(Catalogo)
                        Importar("CBTf6", "CODIGO,REFERENCIA,DESCRIPCION,GRUPO1,GRUPO2,GRUPO3,UNIDAD,PRECIO,IVA,COSTO",
                                 "205,7700000000205,ESCALERA DE ALUMINIO,GENERAL,,,UND,180000,19,120000")
                        Assert.Equal(180000.0, Leer("SELECT VALOR1 FROM cr_table5 WHERE DOCUMENT = 'CR001205' AND DESCR = 'ESCALERA DE ALUMINIO'"))
@@ -295,11 +298,81 @@ Public Class MaestrosTests
     <Fact>
     Public Sub PurchasesAreImportedFromACsvFile()
         EnPrograma(Sub()
+                       Entrar(Catalogo)
                        Importar("CBTf5", "TOTAL,OBSERV,X,VAL1,VAL2,VAL3,FACTURA,FECHA,PROVEEDOR,PRODUCTO,CANT,PRECIO",
                                 "119000,COMPRA IMPORTADA,,100000,19000,0,FV-77,2025-02-01,900555111,101,10,10000")
                        Dim documento = Leer("SELECT DOCUMENT FROM cr_table16 WHERE COMPANY = 'CR001' AND FACTURA = 'FV-77' AND TIPO = 'C'")
                        Assert.Equal(10.0, Leer("SELECT CANT FROM cr_table16det WHERE DOCUMENT = " & documento & " AND PTO = '101'"))
                        Assert.Contains(CalvaTo.Module1.av_218, Mensajes)
+                   End Sub)
+    End Sub
+    <Fact>
+    Public Sub ARequiredFieldLeftEmptyIsRefused()
+        EnPrograma(Sub()
+                       Dim f = Abrir("CBTf17")
+                       Escribir(Ctl(Of TextBox)(f, "TB_14"), "CAJA MENOR")
+                       Clic(Ctl(Of Button)(f, "Button4"))
+                       Assert.Contains(CalvaTo.Module1.aviso9 & " " & Ctl(Of Label)(f, "rLb_1").Text & " " & CalvaTo.Module1.aviso10, Mensajes)
+                       Assert.Equal(0, Leer("SELECT COUNT(*) FROM cr_table15 WHERE DESCR = 'CAJA MENOR'"))
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TextHoldingSqlWordsIsRefused()
+        EnPrograma(Sub()
+                       Dim f = Abrir("CBTf1")
+                       Escribir(Ctl(Of TextBox)(f, "TB_14"), "X'; DROP TABLE cr_table2")
+                       Ctl(Of ComboBox)(f, "CB_32").Text = "D"
+                       Ctl(Of ComboBox)(f, "CB_30").SelectedIndex = 1
+                       Responder("Yes")
+                       Clic(Ctl(Of Button)(f, "Button4"))
+                       Assert.Equal(0, Leer("SELECT COUNT(*) FROM cr_table2 WHERE NAME LIKE 'X%DROP%'"))
+                       Assert.Contains(CalvaTo.Module1.av_154, Mensajes)
+                       Mensajes.Clear()
+                       Importar("CBTf11", "NIT,NOMBRE,OBSERVACIONES,TEL1,TEL2,CORREO", "901999000,PROVEEDOR MALO,UPDATE cr_table12 SET NAME = '',,,")
+                       Assert.Equal(0, Leer("SELECT COUNT(*) FROM cr_table12 WHERE DOCUMENT = 'CR001901999000'"))
+                       Assert.Equal({CalvaTo.Module1.av_154}, Mensajes)
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TheRowsOfUsersAreNotLoadedSavedOrDeletedAsCustomers()
+        EnPrograma(Sub()
+                       Dim f = Abrir("CBTf1")
+                       Enter(Ctl(Of TextBox)(f, "TB_1"), "1")
+                       Assert.Contains(CalvaTo.Module1.av_98, Mensajes)
+                       Assert.Equal("", Ctl(Of TextBox)(f, "TB_14").Text)
+                       Ctl(Of TextBox)(f, "TB_1").Text = "1"
+                       Responder("Yes")
+                       Clic(Ctl(Of Button)(f, "Button3"))
+                       Assert.Contains("NO SE PUEDE ELIMINAR", Mensajes)
+                       Assert.Equal("A", Leer("SELECT TIPO FROM cr_table2 WHERE DOCUMENT = 'CR001_1'"))
+                       Ctl(Of TextBox)(f, "TB_1").Text = ""
+                       Escribir(Ctl(Of TextBox)(f, "TB_14"), "OTRO ADMINISTRADOR")
+                       Ctl(Of ComboBox)(f, "CB_32").Text = "A"
+                       Ctl(Of ComboBox)(f, "CB_30").SelectedIndex = 1
+                       Ctl(Of ComboBox)(f, "CB_33").Text = "SI"
+                       Clic(Ctl(Of Button)(f, "Button4"))
+                       Assert.Contains(CalvaTo.Module1.av_99, Mensajes)
+                       Assert.Equal(0, Leer("SELECT COUNT(*) FROM cr_table2 WHERE NAME = 'OTRO ADMINISTRADOR'"))
+                       SinErrores()
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AChangeOnAnotherServerIsMirroredToServer001()
+        EnPrograma(Sub()
+                       CalvaTo.My.MySettings.Default("Servidor001") = Servidor
+                       Dim banderas = "SELECT SINC_W FROM cr_table2 WHERE DOCUMENT = 'CR001_1'"
+                       Assert.Equal("0", Mid(Leer(banderas, "12CON34RES2018"), 4, 1))
+                       Dim f = Abrir("CBTf17", servidor:="002")
+                       Escribir(Ctl(Of TextBox)(f, "TB_1"), "BANCO3")
+                       Escribir(Ctl(Of TextBox)(f, "TB_14"), "BANCO AGRARIO")
+                       Responder("Yes")
+                       Clic(Ctl(Of Button)(f, "Button4"))
+                       Assert.Equal(1, Leer("SELECT COUNT(*) FROM cr_table15 WHERE DOCUMENT = 'CR001BANCO3'"))
+                       Assert.Equal("1", Mid(Leer(banderas, "12CON34RES2018"), 4, 1))
+                       SinErrores()
                    End Sub)
     End Sub
 End Class
