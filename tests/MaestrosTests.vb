@@ -157,6 +157,7 @@ Public Class MaestrosTests
     Public Sub ANumberingSeriesAndTheMailSenderAreSaved()
         EnPrograma(Sub()
                        Dim f = Abrir("CBTf7")
+                       Assert.Equal("TIPO", Ctl(Of ListView)(f, "rLbx_2").Columns(1).Text)
                        Escribir(Ctl(Of TextBox)(f, "TB_5"), "NC")
                        Escribir(Ctl(Of TextBox)(f, "TB_1"), "1")
                        Escribir(Ctl(Of TextBox)(f, "TB_2"), "5000")
@@ -373,6 +374,23 @@ Public Class MaestrosTests
                        Assert.Equal(1, Leer("SELECT COUNT(*) FROM cr_table15 WHERE DOCUMENT = 'CR001BANCO3'"))
                        Assert.Equal("1", Mid(Leer(banderas, "12CON34RES2018"), 4, 1))
                        SinErrores()
+                   End Sub)
+    End Sub
+    <Fact>
+    Public Sub TheLocalServerSettingsAreSavedEncryptedAndMirroredToServer001()
+        EnPrograma(Sub()
+                       CalvaTo.My.MySettings.Default("Servidor001") = Servidor
+                       Dim f = Abrir("CBTf15", "agenda@calvato.co", "002")
+                       Escribir(Ctl(Of TextBox)(f, "TB_1"), Servidor)
+                       Escribir(Ctl(Of TextBox)(f, "TB_5"), "sa")
+                       Escribir(Ctl(Of TextBox)(f, "TB_6"), "clave")
+                       Responder("Yes")
+                       Clic(Ctl(Of Button)(f, "Button4"))
+                       Dim clave As New CalvaTo.Simple3Des("<ENCRYPTION_KEY>")
+                       For Each servidor001 In {Catalogo, "<DATABASE>"}
+                           Assert.Equal(Servidor, clave.DecryptData(Leer("SELECT RUTA FROM cr_table2 WHERE DOCUMENT = 'CR002_1'", servidor001)))
+                           Assert.Equal("clave", clave.DecryptData(Leer("SELECT ADRESS2 FROM cr_table2 WHERE DOCUMENT = 'CR002_1'", servidor001)))
+                       Next
                    End Sub)
     End Sub
 End Class

@@ -159,9 +159,9 @@ GO
 
 -- USUARIOS
 INSERT INTO cr_parametro VALUES
-('CR001USUARIOSrLb_3', 'CR001', 'FECHA', 19, 1150, 3, 188, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
-('CR001USUARIOSLb_3', 'CR001', '', 26, 1150, 22, 188, 0, 10, 'Arial', '2', 'Black', 'White', '', 99, 'N', 'CLIENTE'),
-('CR001USUARIOSrLb_1', 'CR001', 'CÓDIGO (ENTER CARGA)', 19, 0, 60, 150, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
+('CR001USUARIOSrLb_3', 'CR001', 'FECHA', 19, 1000, 3, 188, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
+('CR001USUARIOSLb_3', 'CR001', '', 26, 1000, 22, 188, 0, 10, 'Arial', '2', 'Black', 'White', '', 99, 'N', 'CLIENTE'),
+('CR001USUARIOSrLb_1', 'CR001', 'CÓDIGO', 19, 0, 60, 150, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
 ('CR001USUARIOSTB_1', 'CR001', '', 26, 0, 79, 150, 20, 10, 'Arial', '2', 'Black', 'White', '', 0, 'N', 'CLIENTE'),
 ('CR001USUARIOSrLb_14', 'CR001', 'NOMBRE O RAZÓN SOCIAL (ENTER BUSCA)', 19, 150, 60, 330, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
 ('CR001USUARIOSTB_14', 'CR001', '', 26, 150, 79, 330, 150, 10, 'Arial', '1', 'Black', 'White', '', 1, 'N', 'CLIENTE'),
@@ -225,13 +225,13 @@ GO
 
 -- NOVEDAD
 INSERT INTO cr_parametro VALUES
-('CR001NOVEDADrLb_3', 'CR001', 'FECHA', 19, 1150, 3, 188, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
-('CR001NOVEDADLb_3', 'CR001', '', 26, 1150, 22, 188, 0, 10, 'Arial', '2', 'Black', 'White', '', 99, 'N', 'CLIENTE'),
-('CR001NOVEDADrLb_1', 'CR001', 'CÓDIGO (ENTER CARGA)', 19, 0, 60, 150, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
+('CR001NOVEDADrLb_3', 'CR001', 'FECHA', 19, 1000, 3, 188, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
+('CR001NOVEDADLb_3', 'CR001', '', 26, 1000, 22, 188, 0, 10, 'Arial', '2', 'Black', 'White', '', 99, 'N', 'CLIENTE'),
+('CR001NOVEDADrLb_1', 'CR001', 'CÓDIGO', 19, 0, 60, 150, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
 ('CR001NOVEDADTB_1', 'CR001', '', 26, 0, 79, 150, 20, 10, 'Arial', '2', 'Black', 'White', '', 0, 'N', 'CLIENTE'),
 ('CR001NOVEDADrLb_14', 'CR001', 'DESCRIPCIÓN (ENTER BUSCA)', 19, 150, 60, 380, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
 ('CR001NOVEDADTB_14', 'CR001', '', 26, 150, 79, 380, 200, 10, 'Arial', '1', 'Black', 'White', '', 1, 'N', 'CLIENTE'),
-('CR001NOVEDADrLb_8', 'CR001', 'REFERENCIA / CÓDIGO DE BARRAS', 19, 530, 60, 220, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
+('CR001NOVEDADrLb_8', 'CR001', 'REFERENCIA', 19, 530, 60, 220, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
 ('CR001NOVEDADTB_8', 'CR001', '', 26, 530, 79, 220, 50, 10, 'Arial', '1', 'Black', 'White', '', 2, 'N', 'CLIENTE'),
 ('CR001NOVEDADrLb_4', 'CR001', 'PRECIO 1', 19, 0, 110, 150, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
 ('CR001NOVEDADTB_4', 'CR001', '', 26, 0, 129, 150, 15, 10, 'Arial', '3', 'Black', 'White', '', 3, 'N', 'CLIENTE'),
@@ -263,9 +263,9 @@ GO
 
 -- BANCO
 INSERT INTO cr_parametro VALUES
-('CR001BANCOrLb_3', 'CR001', 'FECHA', 19, 1150, 3, 188, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
-('CR001BANCOLb_3', 'CR001', '', 26, 1150, 22, 188, 0, 10, 'Arial', '2', 'Black', 'White', '', 99, 'N', 'CLIENTE'),
-('CR001BANCOrLb_1', 'CR001', 'CÓDIGO (ENTER CARGA)', 19, 0, 60, 150, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
+('CR001BANCOrLb_3', 'CR001', 'FECHA', 19, 1000, 3, 188, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
+('CR001BANCOLb_3', 'CR001', '', 26, 1000, 22, 188, 0, 10, 'Arial', '2', 'Black', 'White', '', 99, 'N', 'CLIENTE'),
+('CR001BANCOrLb_1', 'CR001', 'CÓDIGO', 19, 0, 60, 150, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
 ('CR001BANCOTB_1', 'CR001', '', 26, 0, 79, 150, 20, 10, 'Arial', '2', 'Black', 'White', '', 0, 'N', 'CLIENTE'),
 ('CR001BANCOrLb_14', 'CR001', 'NOMBRE DEL BANCO O CAJA (ENTER BUSCA)', 19, 150, 60, 400, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
 ('CR001BANCOTB_14', 'CR001', '', 26, 150, 79, 400, 200, 10, 'Arial', '1', 'Black', 'White', '', 1, 'N', 'CLIENTE'),
@@ -279,8 +279,8 @@ GO
 
 -- CONSECUTIVO
 INSERT INTO cr_parametro VALUES
-('CR001CONSECUTIVOrLb_3', 'CR001', 'FECHA', 19, 1150, 3, 188, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
-('CR001CONSECUTIVOLb_3', 'CR001', '', 26, 1150, 22, 188, 0, 10, 'Arial', '2', 'Black', 'White', '', 99, 'N', 'CLIENTE'),
+('CR001CONSECUTIVOrLb_3', 'CR001', 'FECHA', 19, 1000, 3, 188, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
+('CR001CONSECUTIVOLb_3', 'CR001', '', 26, 1000, 22, 188, 0, 10, 'Arial', '2', 'Black', 'White', '', 99, 'N', 'CLIENTE'),
 ('CR001CONSECUTIVOrLb_5', 'CR001', 'TIPO', 19, 0, 60, 150, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
 ('CR001CONSECUTIVOTB_5', 'CR001', '', 26, 0, 79, 150, 20, 10, 'Arial', '2', 'Black', 'White', '', 0, 'N', 'CLIENTE'),
 ('CR001CONSECUTIVOrLb_1', 'CR001', 'DESDE', 19, 150, 60, 150, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
@@ -327,11 +327,11 @@ GO
 
 -- PRESUP
 INSERT INTO cr_parametro VALUES
-('CR001PRESUPrLb_3', 'CR001', 'FECHA', 19, 1150, 3, 188, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
-('CR001PRESUPLb_3', 'CR001', '', 26, 1150, 22, 188, 0, 10, 'Arial', '2', 'Black', 'White', '', 99, 'N', 'CLIENTE'),
+('CR001PRESUPrLb_3', 'CR001', 'FECHA', 19, 1000, 3, 188, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
+('CR001PRESUPLb_3', 'CR001', '', 26, 1000, 22, 188, 0, 10, 'Arial', '2', 'Black', 'White', '', 99, 'N', 'CLIENTE'),
 ('CR001PRESUPrLb_14', 'CR001', 'CUENTA (ENTER BUSCA)', 19, 0, 60, 400, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
 ('CR001PRESUPTB_14', 'CR001', '', 26, 0, 79, 400, 200, 10, 'Arial', '1', 'Black', 'White', '', 0, 'N', 'CLIENTE'),
-('CR001PRESUPrLb_21', 'CR001', 'CÓDIGO DE LA CUENTA', 19, 400, 60, 150, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
+('CR001PRESUPrLb_21', 'CR001', 'CÓDIGO', 19, 400, 60, 150, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
 ('CR001PRESUPLb_21', 'CR001', '', 26, 400, 79, 150, 0, 10, 'Arial', '2', 'Black', 'White', '', 98, 'N', 'CLIENTE'),
 ('CR001PRESUPrLb_2', 'CR001', 'PERIODO (AAAA_MES)', 19, 550, 60, 150, 0, 10, 'Arial', '2', 'Black', 'Transp', '', 0, 'N', 'CLIENTE'),
 ('CR001PRESUPTB_2', 'CR001', '', 26, 550, 79, 150, 10, 10, 'Arial', '2', 'Black', 'White', '', 1, 'N', 'CLIENTE'),
