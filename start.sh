@@ -14,6 +14,9 @@ trap 'kill "${pids[@]}" 2>/dev/null || true' EXIT
 dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll --port 14330 --data .run/sqldata --scripts db > .run/sqlserver.log 2>&1 &
 pids+=($!)
 until (echo > /dev/tcp/127.0.0.1/14330) 2>/dev/null; do sleep 0.5; done
+dotnet build stubs/ApiRest/ApiRest.vbproj -nologo -v q
+dotnet stubs/ApiRest/bin/Debug/net10.0/ApiRest.dll --port 8091 > .run/apirest.log 2>&1 &
+pids+=($!)
 bash stubs/Impresora/iniciar.sh
 cd .run/programa
 [ -f 'C:\CalvaTo\CalvaTo.txt' ] || printf '127.0.0.1,14330;CalvaTo;sa;clave;001\n' > 'C:\CalvaTo\CalvaTo.txt'

@@ -8,15 +8,15 @@ Public Class ApiRestCysario
     ' Cliente HTTP estático (reutilizable)
     Private Shared ReadOnly client As New HttpClient()
 
-    ' Constantes de la API
-    Private Const URL_SR0207 As String = "http://203.0.113.10:90/Api/Clientes/SR0207"
-    Private Const URL_EnviarAOpenAI_cartera_cliente As String = "http://203.0.113.10:90/Api/Clientes/EnviarAOpenAI_cartera_cliente"
-    Private Const URL_EnviarAOpenAI_cuentas_x_pagar As String = "http://203.0.113.10:90/Api/Clientes/EnviarAOpenAI_cuentas_x_pagar"
-    Private Const URL_EnviarAOpenAI_gastos As String = "http://203.0.113.10:90/Api/Clientes/EnviarAOpenAI_gastos"
-    Private Const URL_EnviarAOpenAI_balance As String = "http://203.0.113.10:90/Api/Clientes/EnviarAOpenAI_Balance"
-    Private Const URL_EnviarAOpenAI_utilidad As String = "http://203.0.113.10:90/Api/Clientes/EnviarAOpenAI_Utilidad"
-    Private Const URL_EnviarAOpenAI_consulta_inv As String = "http://203.0.113.10:90/Api/Clientes/EnviarAOpenAI_consulta_inv"
-    Private Const URL_EnviarAOpenAI2 As String = "http://203.0.113.10:90/Api/Clientes/EnviarAOpenAI_ventas"
+    ' Constantes de la API (rutas bajo la dirección del ajuste ApiRest)
+    Private Const URL_SR0207 As String = "Api/Clientes/SR0207"
+    Private Const URL_EnviarAOpenAI_cartera_cliente As String = "Api/Clientes/EnviarAOpenAI_cartera_cliente"
+    Private Const URL_EnviarAOpenAI_cuentas_x_pagar As String = "Api/Clientes/EnviarAOpenAI_cuentas_x_pagar"
+    Private Const URL_EnviarAOpenAI_gastos As String = "Api/Clientes/EnviarAOpenAI_gastos"
+    Private Const URL_EnviarAOpenAI_balance As String = "Api/Clientes/EnviarAOpenAI_Balance"
+    Private Const URL_EnviarAOpenAI_utilidad As String = "Api/Clientes/EnviarAOpenAI_Utilidad"
+    Private Const URL_EnviarAOpenAI_consulta_inv As String = "Api/Clientes/EnviarAOpenAI_consulta_inv"
+    Private Const URL_EnviarAOpenAI2 As String = "Api/Clientes/EnviarAOpenAI_ventas"
     ' Constructor estático para configurar SSL y headers
     Shared Sub New()
         ' FORZAR PROTOCOLO TLS 1.2 (Crucial para .NET 4.8 moderno)
@@ -93,7 +93,7 @@ Public Class ApiRestCysario
     }
         Dim jsonRequest As String = JsonSerializer.Serialize(requestObj)
         Dim content As New StringContent(jsonRequest, Encoding.UTF8, "application/json")
-        Dim response As HttpResponseMessage = Await client.PostAsync(URL_EnviarAOpenAI_utilidad, content)
+        Dim response As HttpResponseMessage = Await client.PostAsync(My.Settings.ApiRest & URL_EnviarAOpenAI_utilidad, content)
         Dim responseString As String = Await response.Content.ReadAsStringAsync()
         If Not response.IsSuccessStatusCode Then
             Throw New Exception($"Error del servidor ({response.StatusCode}): {responseString}")
@@ -115,7 +115,7 @@ Public Class ApiRestCysario
     }
         Dim jsonRequest As String = JsonSerializer.Serialize(requestObj)
         Dim content As New StringContent(jsonRequest, Encoding.UTF8, "application/json")
-        Dim response As HttpResponseMessage = Await client.PostAsync(URL_EnviarAOpenAI_balance, content)
+        Dim response As HttpResponseMessage = Await client.PostAsync(My.Settings.ApiRest & URL_EnviarAOpenAI_balance, content)
         Dim responseString As String = Await response.Content.ReadAsStringAsync()
         If Not response.IsSuccessStatusCode Then
             Throw New Exception($"Error del servidor ({response.StatusCode}): {responseString}")
@@ -138,7 +138,7 @@ Public Class ApiRestCysario
     }
         Dim jsonRequest As String = JsonSerializer.Serialize(requestObj)
         Dim content As New StringContent(jsonRequest, Encoding.UTF8, "application/json")
-        Dim response As HttpResponseMessage = Await client.PostAsync(URL_EnviarAOpenAI_gastos, content)
+        Dim response As HttpResponseMessage = Await client.PostAsync(My.Settings.ApiRest & URL_EnviarAOpenAI_gastos, content)
         Dim responseString As String = Await response.Content.ReadAsStringAsync()
         If Not response.IsSuccessStatusCode Then
             Throw New Exception($"Error del servidor ({response.StatusCode}): {responseString}")
@@ -159,7 +159,7 @@ Public Class ApiRestCysario
     }
         Dim jsonRequest As String = JsonSerializer.Serialize(requestObj)
         Dim content As New StringContent(jsonRequest, Encoding.UTF8, "application/json")
-        Dim response As HttpResponseMessage = Await client.PostAsync(URL_EnviarAOpenAI2, content)
+        Dim response As HttpResponseMessage = Await client.PostAsync(My.Settings.ApiRest & URL_EnviarAOpenAI2, content)
         Dim responseString As String = Await response.Content.ReadAsStringAsync()
         If Not response.IsSuccessStatusCode Then
             Throw New Exception($"Error del servidor ({response.StatusCode}): {responseString}")
@@ -179,7 +179,7 @@ Public Class ApiRestCysario
     }
         Dim jsonRequest As String = JsonSerializer.Serialize(requestObj)
         Dim content As New StringContent(jsonRequest, Encoding.UTF8, "application/json")
-        Dim response As HttpResponseMessage = Await client.PostAsync(URL_EnviarAOpenAI_consulta_inv, content)
+        Dim response As HttpResponseMessage = Await client.PostAsync(My.Settings.ApiRest & URL_EnviarAOpenAI_consulta_inv, content)
         Dim responseString As String = Await response.Content.ReadAsStringAsync()
         If Not response.IsSuccessStatusCode Then
             Throw New Exception($"Error del servidor ({response.StatusCode}): {responseString}")
@@ -199,7 +199,7 @@ Public Class ApiRestCysario
     }
         Dim jsonRequest As String = JsonSerializer.Serialize(requestObj)
         Dim content As New StringContent(jsonRequest, Encoding.UTF8, "application/json")
-        Dim response As HttpResponseMessage = Await client.PostAsync(URL_EnviarAOpenAI_cuentas_x_pagar, content)
+        Dim response As HttpResponseMessage = Await client.PostAsync(My.Settings.ApiRest & URL_EnviarAOpenAI_cuentas_x_pagar, content)
         Dim responseString As String = Await response.Content.ReadAsStringAsync()
         If Not response.IsSuccessStatusCode Then
             Throw New Exception($"Error del servidor ({response.StatusCode}): {responseString}")
@@ -218,7 +218,7 @@ Public Class ApiRestCysario
     }
         Dim jsonRequest As String = JsonSerializer.Serialize(requestObj)
         Dim content As New StringContent(jsonRequest, Encoding.UTF8, "application/json")
-        Dim response As HttpResponseMessage = Await client.PostAsync(URL_EnviarAOpenAI_cartera_cliente, content)
+        Dim response As HttpResponseMessage = Await client.PostAsync(My.Settings.ApiRest & URL_EnviarAOpenAI_cartera_cliente, content)
         Dim responseString As String = Await response.Content.ReadAsStringAsync()
         If Not response.IsSuccessStatusCode Then
             Throw New Exception($"Error del servidor ({response.StatusCode}): {responseString}")
@@ -235,7 +235,7 @@ Public Class ApiRestCysario
     }
         Dim jsonRequest As String = JsonSerializer.Serialize(requestObj)
         Dim content As New StringContent(jsonRequest, Encoding.UTF8, "application/json")
-        Dim response As HttpResponseMessage = Await client.PostAsync(URL_SR0207, content)
+        Dim response As HttpResponseMessage = Await client.PostAsync(My.Settings.ApiRest & URL_SR0207, content)
         Dim responseString As String = Await response.Content.ReadAsStringAsync()
         If Not response.IsSuccessStatusCode Then
             Throw New Exception($"Error del servidor ({response.StatusCode}): {responseString}")

@@ -34,6 +34,10 @@ CREATE TABLE cr_table1 (
 )
 GO
 
+-- The company's tax id and its key with the vendor's AI service (read by the AI form).
+ALTER TABLE cr_table1 ADD NIT VARCHAR(20), CLAVE_IA VARCHAR(100)
+GO
+
 -- Users (TIPO 'A' administrator, 'V' seller) and clients/persons of a company. DOCUMENT is
 -- COMPANY + '_' + APTO. Order read by CLIENTE.9 (SELECT *): 1 MAIL, 3 PASSW, 4 NAME, 5 APTO,
 -- 7 PHONE1, 8 PHONE2, 9 TIPO, 10 CUOTA, 11 ADRESS, 13 PARK, 14 ENV_MAIL, 15 IMPRM, 18 FECHA_NAC.

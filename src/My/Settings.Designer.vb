@@ -53,6 +53,16 @@ Namespace My
                 Return CType(Me("Servidor001"), String)
             End Get
         End Property
+
+        'Address of the vendor's REST API (ApiRestCysario), the AI assistant's back end.
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8091/")> _
+        Public ReadOnly Property ApiRest() As String
+            Get
+                Return CType(Me("ApiRest"), String)
+            End Get
+        End Property
     End Class
 End Namespace
 
