@@ -18,6 +18,20 @@ until (echo > /dev/tcp/127.0.0.1/$CALVATO_SQL_PORT) 2>/dev/null; do
     kill -0 $sqlpid 2>/dev/null || { cat .run/sqlserver.log; exit 1; }
     sleep 0.5
 done
+# The vendor's REST API stand-in (stubs/ApiRest), the AI assistant's back end, on 127.0.0.1:8091
+# or a free port when another run holds it (the tests read CALVATO_API_PORT).
+dotnet build stubs/ApiRest/ApiRest.vbproj -nologo -v q
+export CALVATO_API_PORT=8091
+if (echo > /dev/tcp/127.0.0.1/8091) 2>/dev/null; then
+    CALVATO_API_PORT=$(python3 -c 'import socket; s = socket.socket(); s.bind(("127.0.0.1", 0)); print(s.getsockname()[1])')
+fi
+dotnet stubs/ApiRest/bin/Debug/net10.0/ApiRest.dll --port $CALVATO_API_PORT > .run/apirest.log 2>&1 &
+apipid=$!
+trap 'kill $sqlpid $apipid 2>/dev/null || true' EXIT
+until (echo > /dev/tcp/127.0.0.1/$CALVATO_API_PORT) 2>/dev/null; do
+    kill -0 $apipid 2>/dev/null || { cat .run/apirest.log; exit 1; }
+    sleep 0.5
+done
 bash stubs/Impresora/iniciar.sh
 cd tests/bin/Debug/net48
 xvfb-run -a -s "-screen 0 1280x1024x24" \
