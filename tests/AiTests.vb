@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports System.Text.Json
 Imports System.Windows.Forms
 
@@ -9,15 +8,6 @@ Public Class AiTests
     ' Opens the form with ApiRestCysario pointed at the stand-in (build.sh's port) or elsewhere.
     Private Function Asistente(Optional direccion As String = Nothing) As Form
         CalvaTo.My.MySettings.Default("ApiRest") = If(direccion, "http://127.0.0.1:" & If(Environment.GetEnvironmentVariable("CALVATO_API_PORT"), "8091") & "/")
-        ' Mono's WindowsFormsSynchronizationContext posts every Await continuation through one control
-        ' made on the first thread that made a control; a test that made forms on xunit's own thread
-        ' leaves it there, where nothing pumps. The program has one thread: make it on this one.
-        Dim enlace = GetType(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.NonPublic Or BindingFlags.Static)
-        If enlace IsNot Nothing AndAlso CType(enlace.GetValue(Nothing), Control).InvokeRequired Then
-            Dim c As New Control()
-            c.CreateControl()
-            enlace.SetValue(Nothing, c)
-        End If
         Entrar("asistente_ia")
         Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf8"))
         Return Abierto("AI")

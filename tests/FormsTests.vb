@@ -4,8 +4,12 @@ Imports System.Windows.Forms
 Public Class FormsTests
     <Fact>
     Public Sub EveryFormIsCreatedWithItsResources()
-        ' The placeholder forms AB, ABLEGAL, AI, FILTRO and RESOL_FE throw by design.
-        Dim formas As Type() = {GetType(CalvaTo.ADD_TURNO), GetType(CalvaTo.AGENDA), GetType(CalvaTo.BARCODE),
+        EnPrograma(AddressOf CrearCadaForma)
+    End Sub
+
+    Private Sub CrearCadaForma()
+        ' The placeholder forms FILTRO and RESOL_FE throw by design.
+        Dim formas As Type() = {GetType(CalvaTo.AB), GetType(CalvaTo.ABLEGAL), GetType(CalvaTo.ADD_TURNO), GetType(CalvaTo.AGENDA), GetType(CalvaTo.AI), GetType(CalvaTo.BARCODE),
             GetType(CalvaTo.CASH), GetType(CalvaTo.CHANGE_PRICES), GetType(CalvaTo.CLIENTE), GetType(CalvaTo.CODIGOS),
             GetType(CalvaTo.DETALLE), GetType(CalvaTo.DETALLES_CL), GetType(CalvaTo.DIALOGO1), GetType(CalvaTo.EVENTOS),
             GetType(CalvaTo.inicio), GetType(CalvaTo.PasarAExcel), GetType(CalvaTo.PEDIDO), GetType(CalvaTo.PLACA),
@@ -25,6 +29,10 @@ Public Class FormsTests
 
     <Fact>
     Public Sub MainMenuButtonsStandApartInsideTheForm()
+        EnPrograma(AddressOf BotonesDelMenu)
+    End Sub
+
+    Private Sub BotonesDelMenu()
         Using f As New CalvaTo.inicio()
             Dim zonas = {"CBTf2", "CBTf3", "CBTf4", "CBTf21", "CBTf16", "CBTf5", "CBTf7", "CBTf13", "CBTf8", "Button1",
                 "Button2", "Button3", "PB_hlp1", "PB_hlp2", "PB_hlp3", "PB_hlp4", "PB_hlp5", "PB_hlp6", "PB_hlp7", "PB_on"
