@@ -454,8 +454,32 @@ errores:
         If datConnection3.State = ConnectionState.Open Then datConnection3.Close()
         MsgBox("error " & Err.Description)
     End Sub
+    ''' <summary>
+    ''' Creates on the user's local server (catalog master) the local tables that are missing: the
+    ''' script db/master/01_tablas.sql that the program carries, run batch by batch.
+    ''' </summary>
     Public Sub actualizaciones_bases_de_datos()
-        Throw New NotImplementedException("issue 14 (local server): actualizaciones_bases_de_datos")
+        On Error GoTo errores
+        Dim script As String
+        Using lector As New StreamReader(GetType(CLIENTE).Assembly.GetManifestResourceStream("CalvaTo.local.sql"))
+            script = lector.ReadToEnd()
+        End Using
+        datConnection3.ConnectionString = "data source = " & ruta_local & "; initial catalog =master; user id = " & user_local & "; password = " & passw_ser_local
+        datConnection3.Open()
+        For Each lote As String In System.Text.RegularExpressions.Regex.Split(script, "^\s*GO\s*$", System.Text.RegularExpressions.RegexOptions.Multiline)
+            If lote.Trim() <> "" Then
+                Sql3.CommandText = lote
+                Sql3.Connection = datConnection3
+                recSet3 = Sql3.ExecuteReader()
+                recSet3.Close()
+            End If
+        Next
+        datConnection3.Close()
+        MsgBox("Base de datos local actualizada.", MsgBoxStyle.Information, "CalvaTo")
+        Exit Sub
+errores:
+        If datConnection3.State = ConnectionState.Open Then datConnection3.Close()
+        MsgBox("error " & Err.Description)
     End Sub
 
 End Class

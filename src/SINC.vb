@@ -603,8 +603,32 @@ ERR1:
         datConnection3.Close()
     End Sub
 
+    ''' <summary>
+    ''' Copies one group of tables from the main server to the local server, as inicio's
+    ''' sincronizar does at the start: "1" bar codes, "2" customers, "3" products, "4" banks,
+    ''' "6" numbering series, "T" all seven groups.
+    ''' </summary>
     Public Sub envio_a_sinc(grupo As String)
-        Throw New NotImplementedException("issue 14 (local server): envio_a_sinc")
+        On Error GoTo errores
+        conexionppal()
+        datConnection3.ConnectionString = "data source = " & ruta_local & "; initial catalog =master; user id = " & user_local & "; password = " & passw_ser_local
+        datConnection3.Open()
+        If grupo = "T" Then
+            For Each g As String In {"1", "2", "3", "4", "5", "6", "7"}
+                inicio.sincronizar(g)
+            Next
+        Else
+            inicio.sincronizar(grupo)
+        End If
+        datConnection3.Close()
+        datConnection.Close()
+        MessageBox.Show(av_264, "CysaRio")
+        Exit Sub
+errores:
+        Me.Cursor = Cursors.Default
+        If datConnection3.State = ConnectionState.Open Then datConnection3.Close()
+        If datConnection.State = ConnectionState.Open Then datConnection.Close()
+        MsgBox("error " & Err.Description)
     End Sub
 
     Public Sub save_logo_to_server()

@@ -1,9 +1,13 @@
 -- Local contingency catalog (master on the local server): the tables the program copies from the
 -- company database (inicio sincronizar), the invoices made offline, and the local licence row.
+-- The program carries this script and runs it on the user's local server to create the tables
+-- that are missing (CLIENTE.actualizaciones_bases_de_datos), so each table is created only when
+-- it does not exist.
 
 -- Invoices made while working only against the local server (PEDIDO.12), sent up later
 -- (PEDIDO.4). Its own spellings: Company, CAUSE_ANNUL, NOW_ANNUL, USER_ANNUL, P_VERS_ANU.
 -- CadenaFra holds the packed invoice lines.
+IF OBJECT_ID('cr_table7') IS NULL
 CREATE TABLE cr_table7 (
     DOCUMENT INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
     DOC_COMP INT,
@@ -40,6 +44,7 @@ CREATE TABLE cr_table7 (
 GO
 
 -- Banks and cash boxes of the company (DOCUMENT = COMPANY + code).
+IF OBJECT_ID('Banco') IS NULL
 CREATE TABLE Banco (
     Company VARCHAR(10),
     DOCUMENT VARCHAR(30)
@@ -47,6 +52,7 @@ CREATE TABLE Banco (
 GO
 
 -- Bar codes of products (PTO the product code without company).
+IF OBJECT_ID('Barras') IS NULL
 CREATE TABLE Barras (
     DOC_COMP INT,
     Company VARCHAR(10),
@@ -56,6 +62,7 @@ CREATE TABLE Barras (
 GO
 
 -- Clients (from cr_table2; PASSW is the client's identification number).
+IF OBJECT_ID('Cliente') IS NULL
 CREATE TABLE Cliente (
     Company VARCHAR(10),
     APTO VARCHAR(20),
@@ -76,6 +83,7 @@ CREATE TABLE Cliente (
 GO
 
 -- Local licence row: Mail and ActualUltFecha are encrypted (Simple3Des) user and expiry date.
+IF OBJECT_ID('Company') IS NULL
 CREATE TABLE Company (
     Company VARCHAR(10),
     Mail VARCHAR(200),
@@ -84,6 +92,7 @@ CREATE TABLE Company (
 GO
 
 -- Numbering series (from cr_table30) with the local counter consLocal.
+IF OBJECT_ID('Consecutivos') IS NULL
 CREATE TABLE Consecutivos (
     T_C VARCHAR(20),
     Company VARCHAR(10),
@@ -105,6 +114,7 @@ CREATE TABLE Consecutivos (
 GO
 
 -- Products (from cr_table5; DOCUMENT = COMPANY + code).
+IF OBJECT_ID('Novd') IS NULL
 CREATE TABLE Novd (
     Company VARCHAR(10),
     DOCUMENT VARCHAR(30),
@@ -127,6 +137,7 @@ CREATE TABLE Novd (
 GO
 
 -- Local copies of the invoice print layout (cr_parametro rows of form FACTURAIMP_L).
+IF OBJECT_ID('parametro') IS NULL
 CREATE TABLE parametro (
     CONTROL VARCHAR(100),
     COMPANY VARCHAR(10),
@@ -149,6 +160,7 @@ CREATE TABLE parametro (
 GO
 
 -- Local copies of the invoice print definitions (cr_parametrorep).
+IF OBJECT_ID('parametrorep') IS NULL
 CREATE TABLE parametrorep (
     [NAME] VARCHAR(150),
     COMPANY VARCHAR(10),
@@ -167,6 +179,7 @@ CREATE TABLE parametrorep (
 GO
 
 -- Local copies of the invoice print fields (cr_parametrorepdet).
+IF OBJECT_ID('parametrorepdet') IS NULL
 CREATE TABLE parametrorepdet (
     [NAME] VARCHAR(150),
     COMPANY VARCHAR(10),
