@@ -3,9 +3,10 @@ Imports System.IO
 
 ''' <summary>
 ''' The start form. It reads the main server from line 1 of C:\CalvaTo\CalvaTo.txt
-''' ("server;catalog;user;password;server code"), logs the user in against the user rows of
-''' cr_table2, sets the session and company globals, then hides itself and opens inicio. It stays
-''' open, hidden, while the program runs: closing it ends the program.
+''' ("server;catalog;user;password;server code", and ";S" to invoice only on the local server),
+''' logs the user in against the user rows of cr_table2, sets the session and company globals,
+''' then hides itself and opens inicio. It stays open, hidden, while the program runs: closing it
+''' ends the program.
 ''' </summary>
 Public Class AB
 
@@ -36,6 +37,7 @@ Public Class AB
         user = campos(2)
         passw = campos(3)
         Swb = If(campos.Length > 4, campos(4), "001")
+        ing_solo_local = If(campos.Length > 5 AndAlso campos(5) = "S", "S", "N")
         Return True
     End Function
 
@@ -100,7 +102,6 @@ Public Class AB
         End If
         hab_server_local = If(ruta_local <> "N", "S", "N")
         server_conting = hab_server_local
-        ing_solo_local = "N"
         leer_licencia()
         Me.Hide()
         ABLEGAL.Show()
