@@ -1,0 +1,53 @@
+Imports System.Data.SqlClient
+Imports System.Windows.Forms
+
+' The local contingency server (catalog master of the stand-in): its tables, the copies of the
+' company's data, and the work against it.
+Public Class LocalTests
+    Private Const Catalogo As String = "local_sinc"
+
+    Private Shared Function Consultar(catalogo As String, sql As String) As Object
+        Using c As New SqlConnection("data source = " & Servidor & "; initial catalog = " & catalogo & "; user id = sa; password = clave")
+            c.Open()
+            Return New SqlCommand(sql, c).ExecuteScalar()
+        End Using
+    End Function
+
+    ''' <summary>Gives the administrator of CR001 the stand-in as local server, as CLIENTE PARAMETRO stores it.</summary>
+    Private Shared Sub ConServidorLocal()
+        Dim cifra As New CalvaTo.Simple3Des("<ENCRYPTION_KEY>")
+        Consultar(Catalogo, "Update cr_table2 Set RUTA = '" & cifra.EncryptData(Servidor) & "', MAT_MERCANT = '" & cifra.EncryptData("sa") & "', ADRESS2 = '" & cifra.EncryptData("clave") & "' WHERE MAIL = 'admin@calvato.co'")
+    End Sub
+
+    <Fact>
+    Public Sub TheSyncWindowCopiesEachGroupToTheLocalServer()
+        EnPrograma(Sub()
+                       ConServidorLocal()
+                       Consultar("master", "DELETE FROM Cliente WHERE Company = 'CR001'")
+                       Entrar(Catalogo)
+                       Clic(Ctl(Of Button)(Abierto("inicio"), "Button3"))
+                       Dim sinc = Abierto("SINC")
+                       Clic(Ctl(Of Button)(sinc, "CBTf2"))
+                       Assert.Equal("CLIENTE DE PRUEBA", Consultar("master", "Select [NAME] from Cliente WHERE Company = 'CR001'"))
+                       Clic(Ctl(Of Button)(sinc, "CBTf5"))
+                       Assert.Equal(CLng(Consultar(Catalogo, "Select COUNT(*) from cr_table5 WHERE COMPANY = 'CR001'")), CLng(Consultar("master", "Select COUNT(*) from Novd WHERE Company = 'CR001'")))
+                       Assert.Equal(CLng(Consultar(Catalogo, "Select COUNT(*) from cr_table30 WHERE COMPANY = 'CR001'")), CLng(Consultar("master", "Select COUNT(*) from Consecutivos WHERE Company = 'CR001'")))
+                       Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error"))
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AltBMakesTheLocalTablesThatAreMissing()
+        EnPrograma(Sub()
+                       ConServidorLocal()
+                       Consultar("master", "DROP TABLE Barras")
+                       Entrar(Catalogo)
+                       Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf2"))
+                       Clic(Ctl(Of Button)(Abierto("SubMenu_1"), "CBTf15"))
+                       Tecla(Abierto("CLIENTE"), Keys.B Or Keys.Alt)
+                       Assert.NotNull(Consultar("master", "Select OBJECT_ID('Barras')"))
+                       Assert.Equal(0L, CLng(Consultar("master", "Select COUNT(*) from Barras")))
+                       Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error"))
+                   End Sub)
+    End Sub
+End Class
