@@ -391,6 +391,7 @@ Public Class MaestrosTests
                            Assert.Equal(Servidor, clave.DecryptData(Leer("SELECT RUTA FROM cr_table2 WHERE DOCUMENT = 'CR002_1'", servidor001)))
                            Assert.Equal("clave", clave.DecryptData(Leer("SELECT ADRESS2 FROM cr_table2 WHERE DOCUMENT = 'CR002_1'", servidor001)))
                        Next
+                       SinErrores()
                    End Sub)
     End Sub
 End Class
