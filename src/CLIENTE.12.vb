@@ -211,7 +211,7 @@ Partial Public Class CLIENTE
                     Dim lector As New IO.StreamReader(openFileDialog.FileName)
                     Dim origen As String = IO.Path.GetDirectoryName(openFileDialog.FileName)
                     Dim archivo As String = IO.Path.GetFileName(openFileDialog.FileName)
-                    Dim UBICACION As String = origen & "\" & archivo
+                    Dim UBICACION As String = IO.Path.Combine(origen, archivo)
                     My.Computer.FileSystem.CopyFile(UBICACION, rutaLogoDestino)
                     lector.Close()
 
@@ -238,7 +238,7 @@ Partial Public Class CLIENTE
                 Dim lector As New IO.StreamReader(openFileDialog.FileName)
                 Dim origen As String = IO.Path.GetDirectoryName(openFileDialog.FileName)
                 Dim archivo As String = IO.Path.GetFileName(openFileDialog.FileName)
-                Dim UBICACION As String = origen & "\" & archivo
+                Dim UBICACION As String = IO.Path.Combine(origen, archivo)
                 My.Computer.FileSystem.CopyFile(UBICACION, rutaLogoDestino)
                 lector.Close()
 

@@ -19,7 +19,7 @@ Public Class MaestrosTests
         Return Abierto("CLIENTE")
     End Function
 
-    Friend Shared Function Leer(sql As String, Optional catalogo As String = Catalogo) As Object
+    Private Shared Function Leer(sql As String, Optional catalogo As String = Catalogo) As Object
         Using c As New SqlConnection("Data Source=" & Servidor & ";Initial Catalog=" & catalogo & ";User ID=sa;Password=clave")
             c.Open()
             Using cmd As New SqlCommand(sql, c)
@@ -154,7 +154,7 @@ Public Class MaestrosTests
     End Sub
 
     <Fact>
-    Public Sub ANumberingSeriesAndTheMailSenderAreSaved()
+    Public Sub ANumberingSeriesItsMailSenderAndLogoAreSaved()
         EnPrograma(Sub()
                        Dim f = Abrir("CBTf7")
                        Assert.Equal("TIPO", Ctl(Of ListView)(f, "rLbx_2").Columns(1).Text)
@@ -170,6 +170,11 @@ Public Class MaestrosTests
                        Responder("facturas@calvato.co", "clave1", "clave1", "smtp.calvato.co", "587")
                        Clic(Ctl(Of Button)(f, "Button11"))
                        Assert.Equal("587", Leer("SELECT PUERTO_MAIL FROM cr_table1 WHERE COMPANY = 'CR001'"))
+                       Dim logo = Path.Combine(Carpeta, "logo.jpg")
+                       File.WriteAllBytes(logo, {&HFF, &HD8, &HFF, &HD9})
+                       Responder("OK", "10", "10", "100", "50")
+                       ConArchivo(logo, Ctl(Of Button)(f, "Button12"))
+                       Assert.Equal(4L, New FileInfo("C:\CalvaTo\CR001\Logo.jpg").Length)
                        Responder("Yes")
                        Clic(Ctl(Of Button)(f, "Button4"))
                        Assert.Equal(5000L, Leer("SELECT [HASTA#] FROM cr_table30 WHERE COMPANY = 'CR001' AND TIP_CONS = 'NC' AND SEL = '0'"))
@@ -235,6 +240,11 @@ Public Class MaestrosTests
         Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf5"))
         Dim archivo = Path.Combine(Carpeta, boton & ".csv")
         File.WriteAllLines(archivo, lineas)
+        ConArchivo(archivo, Ctl(Of Button)(Abierto("SubMenu_5"), boton))
+    End Sub
+
+    ''' <summary>Clicks a button that asks for a file, and chooses this file in the open-file dialog.</summary>
+    Private Shared Sub ConArchivo(archivo As String, boton As Button)
         Dim reloj As New Timer With {.Interval = 100}
         AddHandler reloj.Tick, Sub()
                                    For Each d In Application.OpenForms.Cast(Of Form)().ToList()
@@ -246,7 +256,7 @@ Public Class MaestrosTests
                                    Next
                                End Sub
         reloj.Start()
-        Clic(Ctl(Of Button)(Abierto("SubMenu_5"), boton))
+        Clic(boton)
         reloj.Dispose()
     End Sub
 
