@@ -176,7 +176,8 @@ Partial Public Class CLIENTE
                                 etiqueta = miArray(2)
                                 ' Field 10 is the column alignment code, read through arriba.
                                 arriba = miArray(10)
-                                ' As a number the width picks Columns.Add(text, width, alignment), not (key, text, width).
+                                ' As a number the width picks Columns.Add(text, width, alignment), not
+                                ' Columns.Add(key, text, width).
                                 ancho = CInt(miArray(6))
                                 ' 1 is left and 2 is centre. Anything else gives right.
                                 If arriba = 1 Then

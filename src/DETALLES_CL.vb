@@ -131,7 +131,8 @@ Public Class DETALLES_CL
                         If Mid(miArray(0), 1, letras_text + 5) = codempresa & nameform & "CLV2_" And rLbx_2.Visible = True Then
                             etiqueta = miArray(2)
                             arriba = miArray(10)
-                            ' As a number the width picks Columns.Add(text, width, alignment), not (key, text, width).
+                            ' As a number the width picks Columns.Add(text, width, alignment), not
+                            ' Columns.Add(key, text, width).
                             ancho = CInt(miArray(6))
                             If arriba = 1 Then
                                 arriba = HorizontalAlignment.Left

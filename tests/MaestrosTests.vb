@@ -215,6 +215,7 @@ Public Class MaestrosTests
 
                        Clic(Ctl(Of Button)(f, "Button7"))
                        Dim d = Abierto("DETALLES_CL")
+                       Assert.Equal("NOMBRE", Ctl(Of ListView)(d, "rLbx_2").Columns(1).Text)
                        Escribir(Ctl(Of TextBox)(d, "TB_1"), "ANA PEREZ")
                        Escribir(Ctl(Of TextBox)(d, "TB_2"), "COMPRAS")
                        Escribir(Ctl(Of TextBox)(d, "TB_3"), "ana@correo.co")
