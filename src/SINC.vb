@@ -631,8 +631,28 @@ errores:
         MsgBox("error " & Err.Description)
     End Sub
 
+    ''' <summary>
+    ''' Uploads rutahelp\codempresa\Logo.jpg in Base64, the inverse of Read_logo_from_server, and
+    ''' shows the server's reply.
+    ''' </summary>
     Public Sub save_logo_to_server()
-        Throw New NotImplementedException("issue 15 (series settings): save_logo_to_server")
+        On Error GoTo ERR1
+        titulo = Me.Text
+        Dim l_filename As String = rutahelp & codempresa & "\Logo.jpg"
+        If IO.File.Exists(l_filename) = False Then
+            MessageBox.Show("No hay un logo en este equipo para subir.", "POS Mobile", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
+        End If
+        Me.Text = "POS Mobile saving logo to server..."
+        Dim gen_factu As New GeneraXmlData
+        Dim url_ser As String
+        url_ser = "http://203.0.113.10/webService_21/WebService_FE_21.asmx"
+        MessageBox.Show(gen_factu.Add_logo_to_server(ConvertFileToBase64(l_filename), codempresa, "SERVICE_KEY_PLACEHOLDER", "Save_img", url_ser, "http://203.0.113.10/webService_21/"), "POS Mobile", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Me.Text = titulo
+        Exit Sub
+ERR1:
+        Me.Text = titulo
+        MsgBox("error " & Err.Description)
     End Sub
 
 End Class

@@ -832,7 +832,8 @@ GO
 
 -- Numbering series (CONSECUTIVO). SEL '1' marks the company's default series; HAB_CysaRio
 -- 'N' POS invoice, 'S' electronic invoice, 'D' support document, 'E' electronic payroll;
--- T_AMB the e-document environment.
+-- T_AMB the e-document environment; FECHA_RES and CLAVE_TECNICA the tax authority's resolution
+-- date and technical key (RESOL_FE).
 CREATE TABLE cr_table30 (
     TIP_CONS VARCHAR(20) NOT NULL,
     COMPANY VARCHAR(10) NOT NULL,
@@ -853,7 +854,9 @@ CREATE TABLE cr_table30 (
     T_AMB VARCHAR(1),
     CERTIFICADO_FIRMA VARCHAR(MAX),
     STRING1 VARCHAR(MAX),
-    FECHA_CAD_CERTIFI DATETIME
+    FECHA_CAD_CERTIFI DATETIME,
+    FECHA_RES DATETIME,
+    CLAVE_TECNICA VARCHAR(100)
 )
 GO
 
