@@ -50,4 +50,20 @@ Public Class LocalTests
                        Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error"))
                    End Sub)
     End Sub
+
+    <Fact>
+    Public Sub AtTheStartTheFlaggedGroupsOnlyAreCopiedAndTheFlagsCleared()
+        EnPrograma(Sub()
+                       ConServidorLocal()
+                       Consultar(Catalogo, "Update cr_table2 Set SINC_W = '0100000' WHERE MAIL = 'admin@calvato.co'")
+                       Consultar("master", "DELETE FROM Cliente WHERE Company = 'CR001'")
+                       Consultar("master", "DELETE FROM Novd WHERE Company = 'CR001'")
+                       Responder("Yes")
+                       Entrar(Catalogo)
+                       Assert.Equal(1L, CLng(Consultar("master", "Select COUNT(*) from Cliente WHERE Company = 'CR001'")))
+                       Assert.Equal(0L, CLng(Consultar("master", "Select COUNT(*) from Novd WHERE Company = 'CR001'")))
+                       Assert.Equal("0000000", Consultar(Catalogo, "Select SINC_W from cr_table2 WHERE MAIL = 'admin@calvato.co'"))
+                       Assert.Contains(CalvaTo.av_264, Mensajes)
+                   End Sub)
+    End Sub
 End Class
