@@ -304,8 +304,8 @@ ssql40:
         Try
             Dim pgSetting As New Printing.PageSettings
             ' The page settings from PageSetupDialog1 are applied on every print, so its chosen
-            ' page (or its defaults) governs the layout.
-            PrintDocument1.DefaultPageSettings = PageSetupDialog1.PageSettings
+            ' page (or, when none was chosen, pgSetting's defaults) governs the layout.
+            PrintDocument1.DefaultPageSettings = If(PageSetupDialog1.PageSettings, pgSetting)
             Dim i As Integer = 0
             If TextBox52.Text = "" Then
                 ' Each Print call prints one copy, so copias copies are printed; copias is set
@@ -360,7 +360,10 @@ ssql40:
     Private Sub PrintDocument1_PrintPage(sender As Object, e As Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
         anchopapel = PrintDocument1.DefaultPageSettings.PaperSize.Width
         altopapel = PrintDocument1.DefaultPageSettings.PaperSize.Height
-        Dim format As New StringFormat
+        ' NoClip: libgdiplus (Mono) clips text drawn into a box of a printer page at the wrong
+        ' place and drops it, so on the ticket the boxes only lay the text out.
+        Dim format As New StringFormat(StringFormatFlags.NoClip)
+        Dim sinRecorte As New StringFormat(StringFormatFlags.NoClip)
         conexionppal()
         ' The receipt reads columns by position from the procedure's result, so a change in its
         ' column order shifts what is printed. Any imprime_ped_fact other than "factura" prints
@@ -406,7 +409,7 @@ ssql40:
                 pFont = New Font("Arial", 10, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
-                e.Graphics.DrawString(recSet(6) + recSet(0).ToString(), pFont, Brushes.Black, R)
+                e.Graphics.DrawString(recSet(6) + recSet(0).ToString(), pFont, Brushes.Black, R, sinRecorte)
                 izq = 0
                 arr = 170
                 ancho = 287
@@ -414,7 +417,7 @@ ssql40:
                 pFont = New Font("Arial", 10, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
-                e.Graphics.DrawString("Hora Ingreso " + recSet(11).ToString(), pFont, Brushes.Black, R)
+                e.Graphics.DrawString("Hora Ingreso " + recSet(11).ToString(), pFont, Brushes.Black, R, sinRecorte)
                 izq = 0
                 arr = 190
                 ancho = 287
@@ -422,7 +425,7 @@ ssql40:
                 pFont = New Font("Arial", 10, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
-                e.Graphics.DrawString("Hora Salida   " + recSet(8).ToString(), pFont, Brushes.Black, R)
+                e.Graphics.DrawString("Hora Salida   " + recSet(8).ToString(), pFont, Brushes.Black, R, sinRecorte)
                 izq = 0
                 arr = 210
                 ancho = 287
@@ -432,7 +435,7 @@ ssql40:
                 e.Graphics.DrawRectangle(Pens.White, R)
                 ' Only the first 8 characters are kept. For example, "01:23:45.5000000" prints as
                 ' "01:23:45".
-                e.Graphics.DrawString("Duración: => HH:MM:SS " + Mid(recSet(12).ToString(), 1, 8), pFont, Brushes.Black, R)
+                e.Graphics.DrawString("Duración: => HH:MM:SS " + Mid(recSet(12).ToString(), 1, 8), pFont, Brushes.Black, R, sinRecorte)
                 izq = 0
                 arr = 230
                 ancho = 287
@@ -453,7 +456,7 @@ ssql40:
                 pFont = New Font("Arial", 7, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
-                e.Graphics.DrawString(recSet(2).ToString(), pFont, Brushes.Black, R)
+                e.Graphics.DrawString(recSet(2).ToString(), pFont, Brushes.Black, R, sinRecorte)
                 izq = 0
                 arr = 290
                 ancho = 287
@@ -461,7 +464,7 @@ ssql40:
                 pFont = New Font("Arial", 8, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
-                e.Graphics.DrawString("Cajero: " + recSet(16).ToString(), pFont, Brushes.Black, R)
+                e.Graphics.DrawString("Cajero: " + recSet(16).ToString(), pFont, Brushes.Black, R, sinRecorte)
                 izq = 0
                 arr = 310
                 ancho = 287
@@ -522,7 +525,7 @@ ssql40:
                 pFont = New Font("Arial", 10, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
-                e.Graphics.DrawString("Hora Ingreso " + recSet(8).ToString(), pFont, Brushes.Black, R)
+                e.Graphics.DrawString("Hora Ingreso " + recSet(8).ToString(), pFont, Brushes.Black, R, sinRecorte)
                 Dim objFuente As Font
                 Dim cllFuentes As New Drawing.Text.PrivateFontCollection
                 ' The barcode is drawn only if the font file exists at this fixed path; otherwise
@@ -549,7 +552,7 @@ ssql40:
                 pFont = New Font("Arial", 10, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
-                e.Graphics.DrawString("Ubicación " + recSet(11).ToString(), pFont, Brushes.Black, R)
+                e.Graphics.DrawString("Ubicación " + recSet(11).ToString(), pFont, Brushes.Black, R, sinRecorte)
                 izq = 0
                 arr = 310
                 ancho = 287
@@ -557,7 +560,7 @@ ssql40:
                 pFont = New Font("Arial", 7, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
-                e.Graphics.DrawString(recSet(3).ToString(), pFont, Brushes.Black, R)
+                e.Graphics.DrawString(recSet(3).ToString(), pFont, Brushes.Black, R, sinRecorte)
                 izq = 0
                 arr = 450
                 ancho = 287
@@ -565,7 +568,7 @@ ssql40:
                 pFont = New Font("Arial", 8, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
-                e.Graphics.DrawString("Cajero: " + recSet(12).ToString(), pFont, Brushes.Black, R)
+                e.Graphics.DrawString("Cajero: " + recSet(12).ToString(), pFont, Brushes.Black, R, sinRecorte)
                 izq = 0
                 arr = 470
                 ancho = 287
