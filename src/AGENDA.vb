@@ -111,73 +111,73 @@ Public Class AGENDA
             col_rep = 0
             While recSet.Read()
                 ' Each row from spProcedimiento171 names grid columns 1 to 10. An empty name hides
-                ' that column with width 0. Every row rewrites the same columns, so the last row
-                ' read decides the headers.
+                ' that column (a width of 0 is below a column's minimum width and throws). Every
+                ' row rewrites the same columns, so the last row read decides the headers.
                 If recSet(0) = "" Then
-                    DataGridView1.Columns(1).Width = Val("0")
+                    DataGridView1.Columns(1).Visible = False
                 Else
                     DataGridView1.Columns(1).HeaderText = recSet(0)
                     DataGridView1.Columns(1).Width = Val("200")
                     DataGridView1.Columns(1).DefaultCellStyle.Alignment = DataGridViewContentAlignment.TopLeft
                 End If
                 If recSet(1) = "" Then
-                    DataGridView1.Columns(2).Width = Val("0")
+                    DataGridView1.Columns(2).Visible = False
                 Else
                     DataGridView1.Columns(2).HeaderText = recSet(1)
                     DataGridView1.Columns(2).Width = Val("200")
                     DataGridView1.Columns(2).DefaultCellStyle.Alignment = DataGridViewContentAlignment.TopLeft
                 End If
                 If recSet(2) = "" Then
-                    DataGridView1.Columns(3).Width = Val("0")
+                    DataGridView1.Columns(3).Visible = False
                 Else
                     DataGridView1.Columns(3).HeaderText = recSet(2)
                     DataGridView1.Columns(3).Width = Val("200")
                     DataGridView1.Columns(3).DefaultCellStyle.Alignment = DataGridViewContentAlignment.TopLeft
                 End If
                 If recSet(3) = "" Then
-                    DataGridView1.Columns(4).Width = Val("0")
+                    DataGridView1.Columns(4).Visible = False
                 Else
                     DataGridView1.Columns(4).HeaderText = recSet(3)
                     DataGridView1.Columns(4).Width = Val("200")
                     DataGridView1.Columns(4).DefaultCellStyle.Alignment = DataGridViewContentAlignment.TopLeft
                 End If
                 If recSet(4) = "" Then
-                    DataGridView1.Columns(5).Width = Val("0")
+                    DataGridView1.Columns(5).Visible = False
                 Else
                     DataGridView1.Columns(5).HeaderText = recSet(4)
                     DataGridView1.Columns(5).Width = Val("200")
                     DataGridView1.Columns(5).DefaultCellStyle.Alignment = DataGridViewContentAlignment.TopLeft
                 End If
                 If recSet(5) = "" Then
-                    DataGridView1.Columns(6).Width = Val("0")
+                    DataGridView1.Columns(6).Visible = False
                 Else
                     DataGridView1.Columns(6).HeaderText = recSet(5)
                     DataGridView1.Columns(6).Width = Val("200")
                     DataGridView1.Columns(6).DefaultCellStyle.Alignment = DataGridViewContentAlignment.TopLeft
                 End If
                 If recSet(6) = "" Then
-                    DataGridView1.Columns(7).Width = Val("0")
+                    DataGridView1.Columns(7).Visible = False
                 Else
                     DataGridView1.Columns(7).HeaderText = recSet(6)
                     DataGridView1.Columns(7).Width = Val("200")
                     DataGridView1.Columns(7).DefaultCellStyle.Alignment = DataGridViewContentAlignment.TopLeft
                 End If
                 If recSet(7) = "" Then
-                    DataGridView1.Columns(8).Width = Val("0")
+                    DataGridView1.Columns(8).Visible = False
                 Else
                     DataGridView1.Columns(8).HeaderText = recSet(7)
                     DataGridView1.Columns(8).Width = Val("200")
                     DataGridView1.Columns(8).DefaultCellStyle.Alignment = DataGridViewContentAlignment.TopLeft
                 End If
                 If recSet(8) = "" Then
-                    DataGridView1.Columns(9).Width = Val("0")
+                    DataGridView1.Columns(9).Visible = False
                 Else
                     DataGridView1.Columns(9).HeaderText = recSet(8)
                     DataGridView1.Columns(9).Width = Val("200")
                     DataGridView1.Columns(9).DefaultCellStyle.Alignment = DataGridViewContentAlignment.TopLeft
                 End If
                 If recSet(9) = "" Then
-                    DataGridView1.Columns(10).Width = Val("0")
+                    DataGridView1.Columns(10).Visible = False
                 Else
                     DataGridView1.Columns(10).HeaderText = recSet(9)
                     DataGridView1.Columns(10).Width = Val("200")

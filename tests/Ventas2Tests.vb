@@ -1,5 +1,6 @@
 Imports System.Data.SqlClient
 Imports System.Windows.Forms
+Imports CalvaTo.Module1
 
 ' Selling, part 2: car park plates, the agenda, advances applied to invoices, invoice notes.
 Public Class Ventas2Tests
@@ -33,6 +34,32 @@ Public Class Ventas2Tests
 
     Private Shared Sub SinErrores()
         Assert.DoesNotContain(Mensajes, Function(m) m.ToLower().Contains("error"))
+    End Sub
+
+    Private Shared Function Agenda(catalogo As String) As DataGridView
+        Entrar(catalogo, "agenda@calvato.co")
+        Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf3"))
+        Clic(Ctl(Of Button)(Abierto("SubMenu_2"), "CBTf21"))
+        Return Ctl(Of DataGridView)(Abierto("AGENDA"), "DataGridView1")
+    End Function
+
+    ' Puts the cursor on a cell of the agenda (row = slot - 1, column = employee).
+    Private Shared Sub Celda(grilla As DataGridView, fila As Integer, columna As Integer, Optional doble As Boolean = False)
+        grilla.CurrentCell = grilla(columna, fila)
+        If doble Then
+            grilla.GetType().GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grilla, {New DataGridViewCellEventArgs(columna, fila)})
+            Esperar()
+        End If
+    End Sub
+
+    ' Types a search text in a box of the form, presses Enter and picks the first match.
+    Private Shared Sub Buscar(form As Form, caja As String, texto As String)
+        Dim tb = Ctl(Of TextBox)(form, caja)
+        tb.Text = texto
+        Tecla(tb, Keys.Enter)
+        Dim lista = Ctl(Of ListView)(form, "rrLbx_3")
+        lista.Items(0).Selected = True
+        Tecla(lista, Keys.Enter)
     End Sub
 
     Private Shared Function Placas(catalogo As String) As Form
@@ -79,6 +106,74 @@ Public Class Ventas2Tests
                        Responder("Yes")
                        Escribir(Ctl(Of TextBox)(placa, "TB_1"), "XYZ12A")
                        Assert.Equal("CR0081", Filas("ventas2_placa", "select B.PTO from cr_table22 A, cr_table22det B where A.DOCUMENT = B.DOCUMENT and A.O_COMPRA = 'XYZ12A'").Single()(0))
+                       SinErrores()
+                   End Sub)
+    End Sub
+
+    ' Books the cell's slot for the test client and the service, as ADD_TURNO does with Alt+A.
+    Private Shared Sub Reservar(grilla As DataGridView, fila As Integer, columna As Integer)
+        Celda(grilla, fila, columna, doble:=True)
+        Dim turno = Abierto("ADD_TURNO")
+        Buscar(turno, "TB_14", "CLIENTE")
+        Buscar(turno, "TB_16", "SERVICIO")
+        Responder("Yes")
+        Tecla(turno, Keys.A Or Keys.Alt)
+    End Sub
+
+    Private Const Citas = "select HORA, EMPLEADO, CLIENTE, PTO from cr_table25 where COMPANY = 'CR002' order by HORA"
+
+    <Fact>
+    Public Sub AnAppointmentIsBookedMovedInvoicedAndCancelled()
+        EnPrograma(Sub()
+                       Dim grilla = Agenda("ventas2_agenda")
+                       Assert.StartsWith("[01]", grilla.Columns(1).HeaderText)
+                       Reservar(grilla, 0, 1)
+                       Assert.Equal({"CR0021", "01", "CR002_2", "CR002103"}, Filas("ventas2_agenda", Citas).Single().Cast(Of String)())
+                       Assert.Contains("CLIENTE DE PRUEBA", grilla(1, 0).Value.ToString())
+
+                       Celda(grilla, 0, 1)
+                       Tecla(grilla, Keys.Control Or Keys.X)
+                       Celda(grilla, 2, 2)
+                       Tecla(grilla, Keys.Control Or Keys.V)
+                       Assert.Equal({"CR0023", "02"}, Filas("ventas2_agenda", Citas).Single().Take(2).Cast(Of String)())
+                       Assert.Equal("", grilla(1, 0).Value.ToString())
+
+                       Celda(grilla, 2, 2)
+                       Tecla(grilla, Keys.F Or Keys.Alt)
+                       Dim pedido = CType(Abierto("PEDIDO"), CalvaTo.PEDIDO)
+                       Assert.Equal("FACTURA", pedido.nameform)
+                       Assert.Equal("CLIENTE DE PRUEBA", pedido.TB_14.Text)
+                       Assert.Equal("103", pedido.rLbx_2.Items(0).SubItems(1).Text)
+                       pedido.Close()
+
+                       Celda(grilla, 2, 2, doble:=True)
+                       Dim turno = Abierto("ADD_TURNO")
+                       Assert.Equal("CLIENTE DE PRUEBA", Ctl(Of TextBox)(turno, "TB_14").Text)
+                       Responder("Yes")
+                       Tecla(turno, Keys.X Or Keys.Alt)
+                       Assert.Empty(Filas("ventas2_agenda", Citas))
+                       SinErrores()
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AnAppointmentNeedsAClientAndIsNotMovedOntoAnOccupiedSlot()
+        EnPrograma(Sub()
+                       Dim grilla = Agenda("ventas2_agenda2")
+                       Celda(grilla, 1, 1, doble:=True)
+                       Tecla(Abierto("ADD_TURNO"), Keys.A Or Keys.Alt)
+                       Assert.Contains(aviso9 & " ", Mensajes.Last())
+                       Assert.Empty(Filas("ventas2_agenda2", Citas))
+                       Abierto("ADD_TURNO").Close()
+
+                       Reservar(grilla, 0, 1)
+                       Reservar(grilla, 0, 2)
+                       Celda(grilla, 0, 1)
+                       Tecla(grilla, Keys.Control Or Keys.X)
+                       Celda(grilla, 0, 2)
+                       Tecla(grilla, Keys.Control Or Keys.V)
+                       Assert.Equal(av_120, Mensajes.Last())
+                       Assert.Equal({"01", "02"}, Filas("ventas2_agenda2", Citas).Select(Function(f) CStr(f(1))).OrderBy(Function(x) x))
                        SinErrores()
                    End Sub)
     End Sub

@@ -182,3 +182,83 @@ BEGIN
     ORDER BY A22.DOCUMENT DESC
 END
 GO
+
+-- AGENDA headers: one row naming grid columns 1 to 10 with the company's employees (up to
+-- ten, by code), "[code] name"; AGENDA takes the employee code from characters 2 and 3. An
+-- empty text hides the column.
+CREATE PROCEDURE spProcedimiento171
+    @emp VARCHAR(10)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT
+        ISNULL((SELECT '[' + E.APTO + '] ' + E.NAME FROM (SELECT APTO, NAME, ROW_NUMBER() OVER (ORDER BY APTO) AS N FROM cr_table2 WHERE COMPANY = @emp AND TIPO = 'V' AND ISNULL(ACTIVO, '1') = '1') E WHERE E.N = 1), '') AS E1,
+        ISNULL((SELECT '[' + E.APTO + '] ' + E.NAME FROM (SELECT APTO, NAME, ROW_NUMBER() OVER (ORDER BY APTO) AS N FROM cr_table2 WHERE COMPANY = @emp AND TIPO = 'V' AND ISNULL(ACTIVO, '1') = '1') E WHERE E.N = 2), '') AS E2,
+        ISNULL((SELECT '[' + E.APTO + '] ' + E.NAME FROM (SELECT APTO, NAME, ROW_NUMBER() OVER (ORDER BY APTO) AS N FROM cr_table2 WHERE COMPANY = @emp AND TIPO = 'V' AND ISNULL(ACTIVO, '1') = '1') E WHERE E.N = 3), '') AS E3,
+        ISNULL((SELECT '[' + E.APTO + '] ' + E.NAME FROM (SELECT APTO, NAME, ROW_NUMBER() OVER (ORDER BY APTO) AS N FROM cr_table2 WHERE COMPANY = @emp AND TIPO = 'V' AND ISNULL(ACTIVO, '1') = '1') E WHERE E.N = 4), '') AS E4,
+        ISNULL((SELECT '[' + E.APTO + '] ' + E.NAME FROM (SELECT APTO, NAME, ROW_NUMBER() OVER (ORDER BY APTO) AS N FROM cr_table2 WHERE COMPANY = @emp AND TIPO = 'V' AND ISNULL(ACTIVO, '1') = '1') E WHERE E.N = 5), '') AS E5,
+        ISNULL((SELECT '[' + E.APTO + '] ' + E.NAME FROM (SELECT APTO, NAME, ROW_NUMBER() OVER (ORDER BY APTO) AS N FROM cr_table2 WHERE COMPANY = @emp AND TIPO = 'V' AND ISNULL(ACTIVO, '1') = '1') E WHERE E.N = 6), '') AS E6,
+        ISNULL((SELECT '[' + E.APTO + '] ' + E.NAME FROM (SELECT APTO, NAME, ROW_NUMBER() OVER (ORDER BY APTO) AS N FROM cr_table2 WHERE COMPANY = @emp AND TIPO = 'V' AND ISNULL(ACTIVO, '1') = '1') E WHERE E.N = 7), '') AS E7,
+        ISNULL((SELECT '[' + E.APTO + '] ' + E.NAME FROM (SELECT APTO, NAME, ROW_NUMBER() OVER (ORDER BY APTO) AS N FROM cr_table2 WHERE COMPANY = @emp AND TIPO = 'V' AND ISNULL(ACTIVO, '1') = '1') E WHERE E.N = 8), '') AS E8,
+        ISNULL((SELECT '[' + E.APTO + '] ' + E.NAME FROM (SELECT APTO, NAME, ROW_NUMBER() OVER (ORDER BY APTO) AS N FROM cr_table2 WHERE COMPANY = @emp AND TIPO = 'V' AND ISNULL(ACTIVO, '1') = '1') E WHERE E.N = 9), '') AS E9,
+        ISNULL((SELECT '[' + E.APTO + '] ' + E.NAME FROM (SELECT APTO, NAME, ROW_NUMBER() OVER (ORDER BY APTO) AS N FROM cr_table2 WHERE COMPANY = @emp AND TIPO = 'V' AND ISNULL(ACTIVO, '1') = '1') E WHERE E.N = 10), '') AS E10
+END
+GO
+
+-- AGENDA grid of one day (date as yyyy/MM/dd): one row per time slot (cr_table24 by ORDEN;
+-- row n is the slot whose appointments have HORA = company + n), column 0 the hour, columns
+-- 1 to 10 the appointment of each employee of spProcedimiento171 in that slot (client and
+-- service), empty when free.
+CREATE PROCEDURE spProcedimiento170
+    @emp VARCHAR(10), @fecha VARCHAR(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @e1 VARCHAR(30) = '', @e2 VARCHAR(30) = '', @e3 VARCHAR(30) = '', @e4 VARCHAR(30) = '', @e5 VARCHAR(30) = ''
+    DECLARE @e6 VARCHAR(30) = '', @e7 VARCHAR(30) = '', @e8 VARCHAR(30) = '', @e9 VARCHAR(30) = '', @e10 VARCHAR(30) = ''
+    DECLARE @n INT = 0, @codigo VARCHAR(30)
+    WHILE @n < 10
+    BEGIN
+        SET @n = @n + 1
+        SET @codigo = ''
+        SELECT @codigo = E.APTO FROM (SELECT APTO, ROW_NUMBER() OVER (ORDER BY APTO) AS N FROM cr_table2 WHERE COMPANY = @emp AND TIPO = 'V' AND ISNULL(ACTIVO, '1') = '1') E WHERE E.N = @n
+        IF @n = 1 SET @e1 = @codigo
+        IF @n = 2 SET @e2 = @codigo
+        IF @n = 3 SET @e3 = @codigo
+        IF @n = 4 SET @e4 = @codigo
+        IF @n = 5 SET @e5 = @codigo
+        IF @n = 6 SET @e6 = @codigo
+        IF @n = 7 SET @e7 = @codigo
+        IF @n = 8 SET @e8 = @codigo
+        IF @n = 9 SET @e9 = @codigo
+        IF @n = 10 SET @e10 = @codigo
+    END
+    SELECT A24.HORA AS HORA,
+        ISNULL((SELECT TOP 1 A2.NAME + ' - ' + A5.DESCR FROM cr_table25 B, cr_table2 A2, cr_table5 A5 WHERE B.COMPANY = @emp AND B.FECHA = @fecha AND B.HORA = A24.DOCUMENT AND B.EMPLEADO = @e1 AND A2.DOCUMENT = B.CLIENTE AND A5.DOCUMENT = B.PTO), '') AS E1,
+        ISNULL((SELECT TOP 1 A2.NAME + ' - ' + A5.DESCR FROM cr_table25 B, cr_table2 A2, cr_table5 A5 WHERE B.COMPANY = @emp AND B.FECHA = @fecha AND B.HORA = A24.DOCUMENT AND B.EMPLEADO = @e2 AND A2.DOCUMENT = B.CLIENTE AND A5.DOCUMENT = B.PTO), '') AS E2,
+        ISNULL((SELECT TOP 1 A2.NAME + ' - ' + A5.DESCR FROM cr_table25 B, cr_table2 A2, cr_table5 A5 WHERE B.COMPANY = @emp AND B.FECHA = @fecha AND B.HORA = A24.DOCUMENT AND B.EMPLEADO = @e3 AND A2.DOCUMENT = B.CLIENTE AND A5.DOCUMENT = B.PTO), '') AS E3,
+        ISNULL((SELECT TOP 1 A2.NAME + ' - ' + A5.DESCR FROM cr_table25 B, cr_table2 A2, cr_table5 A5 WHERE B.COMPANY = @emp AND B.FECHA = @fecha AND B.HORA = A24.DOCUMENT AND B.EMPLEADO = @e4 AND A2.DOCUMENT = B.CLIENTE AND A5.DOCUMENT = B.PTO), '') AS E4,
+        ISNULL((SELECT TOP 1 A2.NAME + ' - ' + A5.DESCR FROM cr_table25 B, cr_table2 A2, cr_table5 A5 WHERE B.COMPANY = @emp AND B.FECHA = @fecha AND B.HORA = A24.DOCUMENT AND B.EMPLEADO = @e5 AND A2.DOCUMENT = B.CLIENTE AND A5.DOCUMENT = B.PTO), '') AS E5,
+        ISNULL((SELECT TOP 1 A2.NAME + ' - ' + A5.DESCR FROM cr_table25 B, cr_table2 A2, cr_table5 A5 WHERE B.COMPANY = @emp AND B.FECHA = @fecha AND B.HORA = A24.DOCUMENT AND B.EMPLEADO = @e6 AND A2.DOCUMENT = B.CLIENTE AND A5.DOCUMENT = B.PTO), '') AS E6,
+        ISNULL((SELECT TOP 1 A2.NAME + ' - ' + A5.DESCR FROM cr_table25 B, cr_table2 A2, cr_table5 A5 WHERE B.COMPANY = @emp AND B.FECHA = @fecha AND B.HORA = A24.DOCUMENT AND B.EMPLEADO = @e7 AND A2.DOCUMENT = B.CLIENTE AND A5.DOCUMENT = B.PTO), '') AS E7,
+        ISNULL((SELECT TOP 1 A2.NAME + ' - ' + A5.DESCR FROM cr_table25 B, cr_table2 A2, cr_table5 A5 WHERE B.COMPANY = @emp AND B.FECHA = @fecha AND B.HORA = A24.DOCUMENT AND B.EMPLEADO = @e8 AND A2.DOCUMENT = B.CLIENTE AND A5.DOCUMENT = B.PTO), '') AS E8,
+        ISNULL((SELECT TOP 1 A2.NAME + ' - ' + A5.DESCR FROM cr_table25 B, cr_table2 A2, cr_table5 A5 WHERE B.COMPANY = @emp AND B.FECHA = @fecha AND B.HORA = A24.DOCUMENT AND B.EMPLEADO = @e9 AND A2.DOCUMENT = B.CLIENTE AND A5.DOCUMENT = B.PTO), '') AS E9,
+        ISNULL((SELECT TOP 1 A2.NAME + ' - ' + A5.DESCR FROM cr_table25 B, cr_table2 A2, cr_table5 A5 WHERE B.COMPANY = @emp AND B.FECHA = @fecha AND B.HORA = A24.DOCUMENT AND B.EMPLEADO = @e10 AND A2.DOCUMENT = B.CLIENTE AND A5.DOCUMENT = B.PTO), '') AS E10
+    FROM cr_table24 A24
+    WHERE A24.COMPANY = @emp
+    ORDER BY A24.ORDEN
+END
+GO
+
+-- shared with ventas1 (part 1 owns it; minimal version so that PEDIDO opens in FACTURA mode
+-- from the agenda): the numbering series of the company for CB_39, default (SEL 1) last.
+-- Read: 0 series, 6 VAT, 15 kind ('E' payroll and 'D' support documents are left out).
+CREATE PROCEDURE spProcedimiento220
+    @emp VARCHAR(10), @usr VARCHAR(100)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TIP_CONS, [DESDE#], [HASTA#], RESOLUCION, [#COPIAS], SEL, IVA, VIGENCIA, TEXTO1, TEXTO2, TEXTO3, TITULO, NEIFRA, CONTABILIDAD, T_AMB, ISNULL(HAB_CysaRio, 'N')
+    FROM cr_table30 WHERE COMPANY = @emp ORDER BY SEL ASC
+END
+GO
