@@ -177,4 +177,91 @@ Public Class Ventas2Tests
                        SinErrores()
                    End Sub)
     End Sub
+
+    Private Shared Function Pedido(boton As String, Optional menu As String = "CBTf3", Optional submenu As String = "SubMenu_2") As CalvaTo.PEDIDO
+        Clic(Ctl(Of Button)(Abierto("inicio"), menu))
+        If boton <> "" Then Clic(Ctl(Of Button)(Abierto(submenu), boton))
+        Return CType(Abierto("PEDIDO"), CalvaTo.PEDIDO)
+    End Function
+
+    ' An invoice on credit (No. 7, 50,000) and an advance (No. 3, 20,000) of the test client.
+    Private Shared Sub FacturaYAnticipo(catalogo As String)
+        Filas(catalogo, "insert into cr_table7 (DOC_COMP, COMPANY, ANNUL, TIP_CONS, CLIENTE, VENDEDOR, FECHA_FRA, FORMA_PAGO, TOTAL_FACT) values (7, 'CR001', '', 'POS', '2', 'ad', GETDATE(), '30', 50000)")
+        Filas(catalogo, "insert into cr_table8 (DOC_COMP, COMPANY, ANNUL, FECHAPAGO, BANK, NIT_CLIENT, USUARIO) values (3, 'CR001', '', GETDATE(), 'CR001CAJA', '2', 'admin@calvato.co')")
+        Filas(catalogo, "insert into cr_table8det (DOCUMENT, COMPANY, FACTURA, VR_1, VR_2, VR_3, VR_4, VR_5, VR_6, TIP_CONS) select max(DOCUMENT), 'CR001', 0, 20000, 0, 0, 0, 0, 0, '' from cr_table8")
+    End Sub
+
+    ' CRUCE_CL: the client, its advance (Enter, Yes) and its invoice (Enter); returns the form.
+    Private Shared Function CruceDelCliente(catalogo As String) As CalvaTo.PEDIDO
+        Entrar(catalogo)
+        FacturaYAnticipo(catalogo)
+        Dim cruce = Pedido("CBTf6")
+        Assert.True(cruce.TB_14.Visible AndAlso cruce.rLbx_1.Visible AndAlso cruce.TB_5.Visible AndAlso cruce.rLbx_2.Visible)
+        Buscar(cruce, "TB_14", "CLIENTE")
+        Assert.Equal("3", cruce.rLbx_1.Items(0).SubItems(1).Text)
+        cruce.rLbx_1.Items(0).Selected = True
+        Responder("Yes")
+        Tecla(cruce.rLbx_1, Keys.Enter)
+        Assert.Equal("7", cruce.rLbx_1.Items(0).SubItems(1).Text)
+        cruce.rLbx_1.Items(0).Selected = True
+        Tecla(cruce.rLbx_1, Keys.Enter)
+        Return cruce
+    End Function
+
+    <Fact>
+    Public Sub AnAdvanceIsAppliedToAnInvoice()
+        EnPrograma(Sub()
+                       Dim cruce = CruceDelCliente("ventas2_cruce")
+                       Assert.Equal("50,000.00", cruce.TB_5.Text)
+                       Escribir(cruce.TB_5, "20000")
+                       Responder("Yes")
+                       Tecla(cruce, Keys.A Or Keys.Alt)
+                       Dim fila = Filas("ventas2_cruce", "select C.FACTURA, C.TIP_CONS, C.VR_1, A.DOC_COMP from cr_table8det_cr C, cr_table8 A where A.DOCUMENT = C.DOCUMENT").Single()
+                       Assert.Equal({"7", "POS"}, fila.Take(2).Cast(Of String)())
+                       Assert.Equal(20000.0, CDbl(fila(2)))
+                       Assert.Equal(3, CInt(fila(3)))
+
+                       cruce.TextBox52.Text = Filas("ventas2_cruce", "select DOCUMENT from cr_table8det_cr").Single()(0).ToString()
+                       Tecla(cruce.TextBox52, Keys.Enter)
+                       Assert.Equal("7", cruce.rLbx_2.Items.Cast(Of ListViewItem)().Single().SubItems(1).Text)
+                       SinErrores()
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AnAdvanceCoversNoMoreThanItsBalanceAndAnEmptyCrossingIsNotSaved()
+        EnPrograma(Sub()
+                       Dim cruce = CruceDelCliente("ventas2_cruce2")
+                       Escribir(cruce.TB_5, "25000")
+                       Assert.StartsWith(av_159, Mensajes.Last())
+                       Assert.Empty(cruce.rLbx_2.Items)
+                       Tecla(cruce, Keys.A Or Keys.Alt)
+                       Assert.Equal(av_105, Mensajes.Last())
+                       Assert.Empty(Filas("ventas2_cruce2", "select DOCUMENT from cr_table8det_cr"))
+                       SinErrores()
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ANoteIsFiledAgainstAnInvoiceAndLoaded()
+        EnPrograma(Sub()
+                       Entrar("ventas2_gestion")
+                       Dim gestion = Pedido("", "CBTf7")
+                       Assert.True(gestion.TB_1.Visible AndAlso gestion.TB_10.Visible)
+                       Tecla(gestion, Keys.A Or Keys.Alt)
+                       Assert.Equal(aviso9 & " FACTURA No. " & aviso10, Mensajes.Last())
+                       Escribir(gestion.TB_1, "7")
+                       Escribir(gestion.TB_10, "Promete pagar el viernes")
+                       Responder("Yes")
+                       Tecla(gestion, Keys.A Or Keys.Alt)
+                       Assert.Equal({"7", "Promete pagar el viernes"}, Filas("ventas2_gestion", "select FACTURA, OBSERV from cr_table10 where COMPANY = 'CR001' and DOC_COMP = 1").Single().Cast(Of String)())
+                       Assert.Equal("", gestion.TB_1.Text)
+
+                       gestion.TextBox52.Text = "1"
+                       Tecla(gestion.TextBox52, Keys.Enter)
+                       Assert.Equal("7", gestion.TB_1.Text)
+                       Assert.Equal("Promete pagar el viernes", gestion.TB_10.Text)
+                       SinErrores()
+                   End Sub)
+    End Sub
 End Class
