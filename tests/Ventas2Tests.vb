@@ -243,6 +243,22 @@ Public Class Ventas2Tests
     End Sub
 
     <Fact>
+    Public Sub AnInvoiceOffersWhatIsLeftOfTheCustomersAdvance()
+        EnPrograma(Sub()
+                       Entrar("ventas2_anticipo")
+                       FacturaYAnticipo("ventas2_anticipo")
+                       Filas("ventas2_anticipo", "insert into cr_table8det_cr (DOCUMENT, COMPANY, FACTURA, TIP_CONS, VR_1, USUARIO) select max(DOCUMENT), 'CR001', '7', 'POS', 5000, 'admin@calvato.co' from cr_table8")
+                       Dim factura = Pedido("CBTf4")
+                       Responder("Yes")
+                       Buscar(factura, "TB_14", "CLIENTE")
+                       Assert.Equal(av_248, Mensajes.Last())
+                       Assert.Equal("15,000.00", factura.rrLbx_4.Items.Cast(Of ListViewItem)().Single().SubItems(5).Text)
+                       Assert.Equal("15,000.00", factura.Lb_47.Text)
+                       SinErrores()
+                   End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ANoteIsFiledAgainstAnInvoiceAndLoaded()
         EnPrograma(Sub()
                        Entrar("ventas2_gestion")

@@ -336,6 +336,46 @@ BEGIN
 END
 GO
 
+-- NC / NDE TB_1: the lines of the invoice (number, series) still to be returned: the invoiced
+-- quantity less what earlier credit notes returned. Columns: 0 invoice, 1 product code, 2
+-- description, 3 quantity, 4 price, 5 series, 6 VAT rate of the line.
+CREATE PROCEDURE spProcedimiento159
+    @emp VARCHAR(10), @factura VARCHAR(20), @tipcons VARCHAR(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT A7.DOC_COMP, SUBSTRING(B7.PTO, 6, 30), ISNULL(A5.DESCR, ''),
+           B7.VALOR7 - ISNULL((SELECT SUM(B9.VR_5) FROM cr_table9 A9, cr_table9det B9 WHERE A9.DOCUMENT = B9.DOCUMENT AND A9.COMPANY = A7.COMPANY AND ISNULL(A9.ANNUL, '') <> 'S'
+                                AND B9.FACTURA = A7.DOC_COMP AND ISNULL(B9.TIP_CONS, '') = ISNULL(A7.TIP_CONS, '') AND B9.PTO = B7.PTO), 0) AS CANTIDAD,
+           B7.VALOR1, ISNULL(A7.TIP_CONS, ''), ISNULL(B7.IVA_PTO, 0)
+    FROM cr_table7 A7
+    INNER JOIN cr_table7det B7 ON B7.DOCUMENT = A7.DOCUMENT
+    LEFT JOIN cr_table5 A5 ON A5.DOCUMENT = B7.PTO
+    WHERE A7.COMPANY = @emp AND A7.DOC_COMP = @factura AND ISNULL(A7.TIP_CONS, '') = @tipcons AND ISNULL(A7.ANNUL, '') <> 'S'
+      AND B7.VALOR7 - ISNULL((SELECT SUM(B9.VR_5) FROM cr_table9 A9, cr_table9det B9 WHERE A9.DOCUMENT = B9.DOCUMENT AND A9.COMPANY = A7.COMPANY AND ISNULL(A9.ANNUL, '') <> 'S'
+                                AND B9.FACTURA = A7.DOC_COMP AND ISNULL(B9.TIP_CONS, '') = ISNULL(A7.TIP_CONS, '') AND B9.PTO = B7.PTO), 0) > 0
+    ORDER BY ISNULL(B7.ORDENPTOS, 0)
+END
+GO
+
+-- PAGOPRESTAMO: the loans of the person (cr_table2 DOCUMENT, or its APTO in EMPLEADO) still
+-- owed. Columns: 0 loan number, 1 amount lent, 2 repaid, 3 date, 4 instalments, 5 instalment
+-- value, 6 interest.
+CREATE PROCEDURE spProcedimiento97
+    @emp VARCHAR(10), @persona VARCHAR(40)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT A32.DOC_COMP, ISNULL(A32.VALOR, 0),
+           ISNULL((SELECT SUM(B33.ABONO) FROM cr_table33 A33, cr_table33det B33 WHERE A33.DOCUMENT = B33.DOCUMENT AND A33.COMPANY = A32.COMPANY AND ISNULL(A33.ANNUL, '') <> 'S'
+                   AND B33.PRESTAMO = CAST(A32.DOC_COMP AS VARCHAR(20))), 0),
+           CONVERT(VARCHAR(10), A32.FECHA, 120), ISNULL(A32.CUOTAS, 0), ISNULL(A32.VALOR_CUOTA, 0), ISNULL(A32.INTERES, 0)
+    FROM cr_table32 A32
+    WHERE A32.COMPANY = @emp AND ISNULL(A32.ANNUL, '') <> 'S' AND (A32.EMPLEADO = @persona OR A32.COMPANY + '_' + A32.EMPLEADO = @persona)
+    ORDER BY A32.DOC_COMP
+END
+GO
+
 -- CRUCE_CL: the customer's advances (call_ant_pen appends "AND A2.APTO = @camp1" to the
 -- criteria). Columns: 0 number, 1 amount, 2 crossed, 3 pending (rows with 0 are left out),
 -- 4 date, 5 the advance's DOCUMENT (the key of its crossings in cr_table8det_cr).
