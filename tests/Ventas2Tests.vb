@@ -224,6 +224,9 @@ Public Class Ventas2Tests
                        cruce.TextBox52.Text = Filas("ventas2_cruce", "select DOCUMENT from cr_table8det_cr").Single()(0).ToString()
                        Tecla(cruce.TextBox52, Keys.Enter)
                        Assert.Equal("7", cruce.rLbx_2.Items.Cast(Of ListViewItem)().Single().SubItems(1).Text)
+                       Responder("Yes", "Anticipo devuelto")
+                       Tecla(cruce, Keys.X Or Keys.Alt)
+                       Assert.Equal("S", Filas("ventas2_cruce", "select ANNUL from cr_table8det_cr").Single()(0))
                        SinErrores()
                    End Sub)
     End Sub
