@@ -51,6 +51,26 @@ Public Class VentasTests
         Return Not Mensajes.Any(Function(m) m.StartsWith("error", StringComparison.OrdinalIgnoreCase))
     End Function
 
+    ''' <summary>A cash invoice of the test client with these lines (product, quantity); its number.</summary>
+    Private Shared Function Facturar(f As Form, ParamArray lineas() As String) As Integer
+        Buscar(f, "TB_14", "PRUEBA")
+        Ctl(Of ComboBox)(f, "CB_31").Text = "0"
+        Ctl(Of ComboBox)(f, "CB_30").Text = "CAJA"
+        For i = 0 To lineas.Length - 1 Step 2
+            Linea(f, lineas(i), lineas(i + 1))
+        Next
+        Responder("Yes")
+        Tecla(f, Keys.A Or Keys.Alt)
+        Return CInt(Leer("SELECT MAX(DOC_COMP) FROM cr_table7 WHERE COMPANY = 'CR001' AND TIP_CONS = 'POS'").Rows(0)(0))
+    End Function
+
+    ''' <summary>Types a document number into TextBox52 and presses Enter.</summary>
+    Private Shared Sub Cargar(f As Form, numero As Integer)
+        Dim tb = Ctl(Of TextBox)(f, "TextBox52")
+        tb.Text = numero.ToString()
+        Tecla(tb, Keys.Enter)
+    End Sub
+
     <Fact>
     Public Sub AnInvoiceWithTwoLinesIsSavedWithItsTotalsAndPrinted()
         EnPrograma(Sub()
@@ -77,6 +97,151 @@ Public Class VentasTests
                        Assert.Equal(2.0, CDbl(det.Rows(0)("VALOR7")))
                        Assert.Contains("PRODUCTO GRAVADO", impreso)
                        Assert.True(impreso.Contains("28,800.00"), String.Join(" | ", Mensajes))
+                   End Sub)
+    End Sub
+    <Fact>
+    Public Sub AnInvoiceIsLoadedByNumberReprintedEditedAndCleared()
+        EnPrograma(Sub()
+                       Dim f = Abrir("CBTf4")
+                       Dim n = Facturar(f, "GRAVADO", "2", "EXCLUIDO", "1")
+                       Cargar(f, n)
+                       Dim lineas = Ctl(Of ListView)(f, "rLbx_2")
+                       Assert.Equal(2, lineas.Items.Count)
+                       Assert.Equal("CLIENTE DE PRUEBA", Ctl(Of TextBox)(f, "TB_14").Text)
+                       Assert.Equal(FormatNumber(28800, 2), Ctl(Of Label)(f, "Lb_15").Text)
+                       Dim antes = Impresos()
+                       Responder("Yes")
+                       Tecla(f, Keys.I Or Keys.Alt)
+                       Assert.Contains("FACTURA DE VENTA POS No. " & n, TextoImpreso(antes))
+                       lineas.Items(0).Selected = True
+                       Escribir(Ctl(Of TextBox)(f, "TB_8"), "3")
+                       lineas.Items(1).Selected = True
+                       Tecla(lineas, Keys.Delete)
+                       Assert.Equal(FormatNumber(35700, 2), Ctl(Of Label)(f, "Lb_15").Text)
+                       Responder("OK", "Yes")
+                       Tecla(f, Keys.A Or Keys.Alt)
+                       Assert.True(SinErrores(), String.Join(" | ", Mensajes))
+                       Dim det = Leer("SELECT B.VALOR7, A.TOTAL_FACT FROM cr_table7 A, cr_table7det B WHERE B.DOCUMENT = A.DOCUMENT AND A.COMPANY = 'CR001' AND A.TIP_CONS = 'POS' AND A.DOC_COMP = @p0", n)
+                       Assert.Equal(1, det.Rows.Count)
+                       Assert.Equal(3.0, CDbl(det.Rows(0)(0)))
+                       Assert.Equal(35700.0, CDbl(det.Rows(0)(1)))
+                       Buscar(f, "TB_14", "PRUEBA")
+                       Linea(f, "GRAVADO", "1")
+                       Tecla(f, Keys.L Or Keys.Alt)
+                       Assert.Equal(0, lineas.Items.Count)
+                       Assert.Equal("", Ctl(Of TextBox)(f, "TB_14").Text)
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AVoidedInvoiceIsRecovered()
+        EnPrograma(Sub()
+                       Dim f = Abrir("CBTf4")
+                       Dim n = Facturar(f, "GRAVADO", "1")
+                       Cargar(f, n)
+                       Responder("Yes", "ERROR DE DIGITACION")
+                       Tecla(f, Keys.X Or Keys.Alt)
+                       Dim estado = Function() Leer("SELECT ISNULL(ANNUL, ''), [CAUSE ANNUL] FROM cr_table7 WHERE COMPANY = 'CR001' AND TIP_CONS = 'POS' AND DOC_COMP = @p0", n).Rows(0)
+                       Assert.Equal("S", estado()(0))
+                       Assert.Equal("ERROR DE DIGITACION", estado()(1))
+                       Cargar(f, n)
+                       Assert.Contains(Mensajes, Function(m) m.Contains("ERROR DE DIGITACION"))
+                       Responder("Yes")
+                       Clic(Ctl(Of Button)(f, "Button1"))
+                       Assert.Equal("", estado()(0))
+                       Assert.True(SinErrores(), String.Join(" | ", Mensajes))
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub InvoicesAreNumberedPerSeriesAndTheLastOneMovesToAnotherSeries()
+        EnPrograma(Sub()
+                       Dim f = Abrir("CBTf4")
+                       Dim a = Facturar(f, "GRAVADO", "1")
+                       Dim b = Facturar(f, "EXCLUIDO", "1")
+                       Assert.Equal(a + 1, b)
+                       Dim fe = CInt(Leer("SELECT ISNULL(MAX(DOC_COMP), 0) FROM cr_table7 WHERE COMPANY = 'CR001' AND TIP_CONS = 'FE'").Rows(0)(0)) + 1
+                       Cargar(f, b)
+                       Ctl(Of ComboBox)(f, "CB_39").SelectedItem = "FE"
+                       Responder("Yes")
+                       Tecla(f, Keys.T Or Keys.Alt)
+                       Assert.Contains("El nuevo consecutivo de esta venta es el " & fe, Mensajes)
+                       Assert.Equal(1, Leer("SELECT COUNT(*) FROM cr_table7 WHERE COMPANY = 'CR001' AND TIP_CONS = 'FE' AND DOC_COMP = @p0", fe).Rows(0)(0))
+                       Tecla(f, Keys.L Or Keys.Alt)
+                       Ctl(Of ComboBox)(f, "CB_39").SelectedItem = "POS"
+                       Assert.Equal(b, Facturar(f, "GRAVADO", "1"))
+                       Cargar(f, a)
+                       Ctl(Of ComboBox)(f, "CB_39").SelectedItem = "FE"
+                       Tecla(f, Keys.T Or Keys.Alt)
+                       Assert.Contains(av_225, Mensajes)
+                       Assert.True(SinErrores(), String.Join(" | ", Mensajes))
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CashGivesTheChangeStoredWithTheInvoice()
+        EnPrograma(Sub()
+                       Dim f = Abrir("CBTf4")
+                       Buscar(f, "TB_14", "PRUEBA")
+                       Linea(f, "GRAVADO", "1")
+                       Tecla(f, Keys.D4 Or Keys.Alt)
+                       Dim caja = Abierto("CASH")
+                       Assert.Equal(FormatNumber(11900, 0), Ctl(Of Label)(caja, "Lb_1").Text)
+                       Dim pago = Ctl(Of TextBox)(caja, "TB_2")
+                       pago.Text = "20000"
+                       Tecla(pago, Keys.Enter)
+                       Assert.Equal(FormatNumber(8100, 0), Ctl(Of Label)(caja, "Lb_3").Text)
+                       Tecla(caja, Keys.Q Or Keys.Alt)
+                       Ctl(Of ComboBox)(f, "CB_31").Text = "0"
+                       Ctl(Of ComboBox)(f, "CB_30").Text = "CAJA"
+                       Responder("Yes")
+                       Tecla(f, Keys.A Or Keys.Alt)
+                       Assert.Equal(20000.0, CDbl(Leer("SELECT TOP 1 VALT3 FROM cr_table7 WHERE COMPANY = 'CR001' ORDER BY DOCUMENT DESC").Rows(0)(0)))
+                       Assert.True(SinErrores(), String.Join(" | ", Mensajes))
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AnInvoiceWithoutLinesOrWithoutItsBankIsRefused()
+        EnPrograma(Sub()
+                       Dim f = Abrir("CBTf4")
+                       Dim cuenta = Function() CInt(Leer("SELECT COUNT(*) FROM cr_table7").Rows(0)(0))
+                       Dim antes = cuenta()
+                       Buscar(f, "TB_14", "PRUEBA")
+                       Tecla(f, Keys.A Or Keys.Alt)
+                       Assert.Contains(av_105, Mensajes)
+                       Linea(f, "GRAVADO", "1")
+                       Ctl(Of ComboBox)(f, "CB_31").Text = "0"
+                       Tecla(f, Keys.A Or Keys.Alt)
+                       Assert.Contains(aviso9 & " BANCO " & aviso10, Mensajes)
+                       Assert.Equal(antes, cuenta())
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AProductWithoutStockIsNotSoldWhereStockIsControlled()
+        EnPrograma(Sub()
+                       Leer("UPDATE cr_table1 SET TIP_INV = 'C' WHERE COMPANY = 'CR024'")
+                       Dim f = Abrir("CBTf4", "etiquetas@calvato.co")
+                       Buscar(f, "TB_14", "PRUEBA")
+                       Linea(f, "GRAVADO", "1")
+                       Assert.Contains(av_245, Mensajes)
+                       Assert.Equal(0, Ctl(Of ListView)(f, "rLbx_2").Items.Count)
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub F8ChangesTheLastLineWhereTheBusinessAllowsIt()
+        EnPrograma(Sub()
+                       Dim f = Abrir("CBTf4", "precios@calvato.co")
+                       Buscar(f, "TB_14", "PRUEBA")
+                       Linea(f, "GRAVADO", "1")
+                       Responder("3")
+                       Tecla(f, Keys.F8)
+                       Dim fila = Ctl(Of ListView)(f, "rLbx_2").Items(0)
+                       Assert.Equal(FormatNumber(3, 2), fila.SubItems(3).Text)
+                       Assert.Equal(FormatNumber(30000, 2), fila.SubItems(5).Text)
+                       Assert.Equal(FormatNumber(35700, 2), Ctl(Of Label)(f, "Lb_15").Text)
                    End Sub)
     End Sub
 End Class
