@@ -47,6 +47,30 @@ Public Class VentasTests
         If precio IsNot Nothing Then Escribir(Ctl(Of TextBox)(f, "TB_9"), precio)
     End Sub
 
+    ''' <summary>
+    ''' Runs an action that prints through the print dialog and the preview: the user accepts the
+    ''' printer and prints from the preview.
+    ''' </summary>
+    Private Shared Sub ConDialogoDeImpresion(accion As Action)
+        Dim reloj As New Timer With {.Interval = 100}
+        AddHandler reloj.Tick, Sub()
+                                   For Each x As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                       If TypeOf x Is PrintPreviewDialog Then
+                                           ' Mono's preview has no working print button: print its document as that button does.
+                                           Dim documento = CType(x, PrintPreviewDialog).Document
+                                           documento.PrintController = New Drawing.Printing.StandardPrintController()
+                                           documento.Print()
+                                           x.Close()
+                                       ElseIf x.GetType().Name = "DialogForm" Then
+                                           x.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                                       End If
+                                   Next
+                               End Sub
+        reloj.Start()
+        accion()
+        reloj.Stop()
+    End Sub
+
     Private Shared Function SinErrores() As Boolean
         Return Not Mensajes.Any(Function(m) m.StartsWith("error", StringComparison.OrdinalIgnoreCase))
     End Function
@@ -242,6 +266,31 @@ Public Class VentasTests
                        Assert.Equal(FormatNumber(3, 2), fila.SubItems(3).Text)
                        Assert.Equal(FormatNumber(30000, 2), fila.SubItems(5).Text)
                        Assert.Equal(FormatNumber(35700, 2), Ctl(Of Label)(f, "Lb_15").Text)
+                   End Sub)
+    End Sub
+    <Fact>
+    Public Sub AnOrderIsSavedLoadedPrintedAndVoided()
+        EnPrograma(Sub()
+                       Dim f = Abrir("CBTf21")
+                       Buscar(f, "TB_14", "PRUEBA")
+                       Linea(f, "GRAVADO", "2", "10000")
+                       Responder("Yes")
+                       Tecla(f, Keys.A Or Keys.Alt)
+                       Dim n = CInt(Leer("SELECT MAX(DOC_COMP) FROM cr_table22 WHERE COMPANY = 'CR001'").Rows(0)(0))
+                       Cargar(f, n)
+                       Assert.Equal(1, Ctl(Of ListView)(f, "rLbx_2").Items.Count)
+                       Dim antes = Impresos()
+                       ConDialogoDeImpresion(Sub() Tecla(f, Keys.I Or Keys.Alt))
+                       Dim impreso = TextoImpreso(antes)
+                       Assert.Contains("PEDIDO No. " & n, impreso)
+                       Assert.Contains("20,000.00", impreso)
+                       Responder("Yes", "CLIENTE CANCELA")
+                       Tecla(f, Keys.X Or Keys.Alt)
+                       Dim cab = Leer("SELECT ANNUL, TOTAL_PED, CLIENTE FROM cr_table22 WHERE COMPANY = 'CR001' AND DOC_COMP = @p0", n).Rows(0)
+                       Assert.Equal("S", cab(0))
+                       Assert.Equal(20000.0, CDbl(cab(1)))
+                       Assert.Equal("2", cab(2))
+                       Assert.True(SinErrores(), String.Join(" | ", Mensajes))
                    End Sub)
     End Sub
 End Class
