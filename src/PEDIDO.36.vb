@@ -130,7 +130,7 @@ Partial Public Class PEDIDO
             Sql.Parameters.Clear()
             If recSet.HasRows Then
                 recSet.Read()
-                Me.TB_14.Text = recSet().Item(0)
+                Me.TB_14.Text = recSet.Item(0)
             End If
             recSet.Close()
         End If
@@ -420,35 +420,35 @@ Partial Public Class PEDIDO
 
         If recSet.HasRows Then
             recSet.Read()
-            consec_id = recSet().Item(0)
+            consec_id = recSet.Item(0)
 
-            If Not IsDBNull(recSet().Item(3)) Then
-                If recSet().Item(3) = "S" Then
-                    Dim descr As Object = recSet().Item(2)
+            If Not IsDBNull(recSet.Item(3)) Then
+                If recSet.Item(3) = "S" Then
+                    Dim descr As Object = recSet.Item(2)
                     MsgBox(aviso16 & descr, MsgBoxStyle.Exclamation, "CalvaTo")
                 End If
             End If
 
-            Me.Lb_3.Text = Format(recSet().Item(1), "yyyy/MM/dd")
-            Me.TB_10.Text = recSet().Item(4)
+            Me.Lb_3.Text = Format(recSet.Item(1), "yyyy/MM/dd")
+            Me.TB_10.Text = recSet.Item(4)
             ' CB_30 shows BANK from its sixth character, while NumBanco keeps the full value.
-            Me.CB_30.Text = Trim(Mid(recSet().Item(5), 6, 14))
+            Me.CB_30.Text = Trim(Mid(recSet.Item(5), 6, 14))
             ' CodCliente must be set before llamardatos runs, because its NC and NDE branch keys
             ' the customer lookup as codempresa & "_" & CodCliente.
-            CodCliente = recSet().Item(7)
+            CodCliente = recSet.Item(7)
             code_client = CodCliente
             Me.Lb_12.Text = CodCliente
 
-            NumBanco = recSet().Item(5)
-            NumForma_pago = recSet().Item(6)
+            NumBanco = recSet.Item(5)
+            NumForma_pago = recSet.Item(6)
 
-            If IsDBNull(recSet().Item(8)) = False Then
-                Me.CB_51.SelectedIndex = recSet().Item(8) - 1
+            If IsDBNull(recSet.Item(8)) = False Then
+                Me.CB_51.SelectedIndex = recSet.Item(8) - 1
             Else
                 Me.CB_51.SelectedIndex = 1
             End If
 
-            custo_ID = recSet().Item(9)
+            custo_ID = recSet.Item(9)
 
             ' Only "30" and "32" map to CB_57 entries; any other value leaves its selection
             ' unchanged.
@@ -468,7 +468,7 @@ Partial Public Class PEDIDO
             rLbx_2.Items.Clear()
 
             Sql.CommandText = "Select B9.DOCUMENT, B9.COMPANY, B9.FACTURA, B9.PTO, B9.VR_1, B9.VR_2, B9.VR_3, B9.VR_4, B9.VR_5, " &
-                               "A5.DESCR, A9.[TOTAL_ND], A9.[IVA], IsNull(B9.TIP_CONS,'') from [cr_table34] A9, [cr_table34det] B9, [cr_table5] A5 " &
+                               "A5.DESCR, A9.[TOTAL_ND], A9.[IVA], IsNull(B9.TIP_CONS,''), IsNull(A5.IVA, 0) from [cr_table34] A9, [cr_table34det] B9, [cr_table5] A5 " &
                                "WHERE A9.DOCUMENT = B9.DOCUMENT AND A5.DOCUMENT = B9.PTO AND A9.DOC_COMP = @camp1 AND A9.COMPANY =  @camp2"
 
             Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = Me.TextBox52.Text
@@ -483,39 +483,41 @@ Partial Public Class PEDIDO
                 While recSet.Read
 
                     it4 = New ListViewItem(rLbx_2.Items.Count + 1)
-                    it4.SubItems.Add(recSet().Item(2))
-                    it4.SubItems.Add(Trim(Mid(recSet().Item(3), 6, 10)))
-                    it4.SubItems.Add(recSet().Item(9))
+                    it4.SubItems.Add(recSet.Item(2))
+                    it4.SubItems.Add(Trim(Mid(recSet.Item(3), 6, 10)))
+                    it4.SubItems.Add(recSet.Item(9))
                     ' VR_4 is shown with no decimals; the other amounts use two.
-                    it4.SubItems.Add(FormatNumber(recSet().Item(7), 0))
-                    it4.SubItems.Add(FormatNumber(recSet().Item(8), 2))
-                    it4.SubItems.Add(FormatNumber(recSet().Item(4), 2))
+                    it4.SubItems.Add(FormatNumber(recSet.Item(7), 0))
+                    it4.SubItems.Add(FormatNumber(recSet.Item(8), 2))
+                    it4.SubItems.Add(FormatNumber(recSet.Item(4), 2))
 
                     ' The item already holds seven entries (row number plus six subitems), so
-                    ' TIP_CONS is added only when the list has an eighth column.
+                    ' TIP_CONS and the product's VAT rate, which calcpaque reads, are added only when
+                    ' the list has an eighth column.
                     If rLbx_2.Columns.Count > 7 Then
-                        it4.SubItems.Add(recSet().Item(12))
+                        it4.SubItems.Add(recSet.Item(12))
+                        it4.SubItems.Add(recSet.Item(13))
                     End If
 
                     rLbx_2.Items.Add(it4)
 
-                    If Not IsDBNull(recSet().Item(11)) Then
-                        porc_iva = recSet().Item(11)
+                    If Not IsDBNull(recSet.Item(11)) Then
+                        porc_iva = recSet.Item(11)
                     Else
                         porc_iva = 0
                     End If
                     TB_7.Text = FormatNumber(porc_iva, 2)
-                    TB_1.Text = recSet().Item(2)
+                    TB_1.Text = recSet.Item(2)
 
-                    If Not IsDBNull(recSet().Item(5)) Then
-                        Me.rte_fte = recSet().Item(5)
+                    If Not IsDBNull(recSet.Item(5)) Then
+                        Me.rte_fte = recSet.Item(5)
                         Me.TB_36.Text = FormatNumber(Me.rte_fte, 2)
                     Else
                         Me.rte_fte = 0
                     End If
 
-                    If Not IsDBNull(recSet().Item(6)) Then
-                        Me.rte_iva = recSet().Item(6)
+                    If Not IsDBNull(recSet.Item(6)) Then
+                        Me.rte_iva = recSet.Item(6)
                         Me.TB_37.Text = rte_iva
                     Else
                         Me.rte_iva = 0

@@ -293,4 +293,39 @@ Public Class VentasTests
                        Assert.True(SinErrores(), String.Join(" | ", Mensajes))
                    End Sub)
     End Sub
+    <Fact>
+    Public Sub CreditAndDebitNotesTakeTheInvoiceLinesAndAreVoided()
+        EnPrograma(Sub()
+                       Dim n = Facturar(Abrir("CBTf4"), "GRAVADO", "2", "EXCLUIDO", "1")
+                       For Each nota In {New With {.Boton = "CBTf5", .Tabla = "cr_table9", .Total = "TOTAL_NC"},
+                                         New With {.Boton = "CBTf8", .Tabla = "cr_table34", .Total = "TOTAL_ND"}}
+                           Abierto("PEDIDO").Close()
+                           Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf3"))
+                           Clic(Ctl(Of Button)(Abierto("SubMenu_2"), nota.Boton))
+                           Dim f = Abierto("PEDIDO")
+                           Dim factura = Ctl(Of TextBox)(f, "TB_1")
+                           factura.Text = n.ToString()
+                           Responder("Yes")
+                           Tecla(factura, Keys.Enter)
+                           Assert.Equal(2, Ctl(Of ListView)(f, "rLbx_2").Items.Count)
+                           Assert.Equal(FormatNumber(28800, 2), Ctl(Of Label)(f, "Lb_15").Text)
+                           Ctl(Of ComboBox)(f, "CB_51").SelectedIndex = 0
+                           Responder("Yes")
+                           Tecla(f, Keys.A Or Keys.Alt)
+                           Dim cab = Leer("SELECT TOP 1 DOC_COMP, CLIENTE, " & nota.Total & ", DOCUMENT FROM " & nota.Tabla & " WHERE COMPANY = 'CR001' ORDER BY DOCUMENT DESC").Rows(0)
+                           Assert.Equal("2", cab(1))
+                           Assert.Equal(28800.0, CDbl(cab(2)))
+                           Dim det = Leer("SELECT FACTURA, PTO FROM " & nota.Tabla & "det WHERE DOCUMENT = @p0", cab(3))
+                           Assert.Equal(2, det.Rows.Count)
+                           Assert.Equal(n.ToString(), det.Rows(0)(0))
+                           Abierto("DIALOGO1")?.Close()
+                           Cargar(f, CInt(cab(0)))
+                           Assert.Equal(FormatNumber(28800, 2), Ctl(Of Label)(f, "Lb_15").Text)
+                           Responder("Yes", "DEVOLUCION ERRADA")
+                           Tecla(f, Keys.X Or Keys.Alt)
+                           Assert.Equal("S", Leer("SELECT ANNUL FROM " & nota.Tabla & " WHERE DOCUMENT = @p0", cab(3)).Rows(0)(0))
+                       Next
+                       Assert.True(SinErrores(), String.Join(" | ", Mensajes))
+                   End Sub)
+    End Sub
 End Class
