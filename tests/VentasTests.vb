@@ -243,6 +243,27 @@ Public Class VentasTests
     End Sub
 
     <Fact>
+    Public Sub DiscountAndWithholdingLowerTheTotalAndAnUnknownCustomerOffersItsForm()
+        EnPrograma(Sub()
+                       Dim f = Abrir("CBTf4")
+                       Buscar(f, "TB_14", "PRUEBA")
+                       Linea(f, "GRAVADO", "2")
+                       Linea(f, "EXCLUIDO", "1")
+                       Escribir(Ctl(Of TextBox)(f, "TB_42"), "10")
+                       Escribir(Ctl(Of TextBox)(f, "TB_36"), "2.5")
+                       Assert.Equal(FormatNumber(22500, 2), Ctl(Of Label)(f, "Lb_43").Text)
+                       Assert.Equal(FormatNumber(3420, 2), Ctl(Of Label)(f, "Lb_18").Text)
+                       Assert.Equal(FormatNumber(25357.5, 2), Ctl(Of Label)(f, "Lb_15").Text)
+                       Tecla(f, Keys.L Or Keys.Alt)
+                       Responder("Yes")
+                       Buscar(f, "TB_14", "NADIE")
+                       Dim cliente = CType(Abierto("CLIENTE"), CalvaTo.CLIENTE)
+                       Assert.Equal("USUARIOS", cliente.nameform)
+                       Assert.Equal("NADIE", newClient)
+                   End Sub)
+    End Sub
+
+    <Fact>
     Public Sub AProductWithoutStockIsNotSoldWhereStockIsControlled()
         EnPrograma(Sub()
                        Leer("UPDATE cr_table1 SET TIP_INV = 'C' WHERE COMPANY = 'CR024'")
