@@ -500,21 +500,6 @@ BEGIN
 END
 GO
 
--- Marks a group of master data ('1' barcodes ... '7' layouts) for the other users of the company
--- to download again; group '0' clears the user's own marks. Answers nothing.
--- shared with issue 10
-CREATE PROCEDURE spProcedimiento21_N @camp1 VARCHAR(10), @camp2 VARCHAR(1), @camp3 VARCHAR(100), @camp4 VARCHAR(1)
-AS
-BEGIN
-    SET NOCOUNT ON
-    IF @camp2 = '0'
-        UPDATE cr_table2 SET SINC_W = '0000000' WHERE COMPANY = @camp1 AND MAIL = @camp3
-    ELSE
-        UPDATE cr_table2 SET SINC_W = SUBSTRING(ISNULL(SINC_W, '0000000') + '0000000', 1, CAST(@camp2 AS INT) - 1) + '1' + SUBSTRING(ISNULL(SINC_W, '0000000') + '0000000', CAST(@camp2 AS INT) + 1, 7 - CAST(@camp2 AS INT))
-        WHERE COMPANY = @camp1 AND (TIPO = 'A' OR TIPO = 'V') AND MAIL <> @camp3
-END
-GO
-
 -- Screen layout of PEDIDO in the mode FACTURA (sales invoice): captions above their fields, the
 -- lines in rLbx_2 (the program adds the VAT column), the totals on the right.
 INSERT INTO cr_parametro (CONTROL, COMPANY, NOMBRE, [HEIGHT], [LEFT], [TOP], [WIDTH], CARACT, TAMLETRA, TIPFONT, ALIGNMENT, TEXTCOLOR, BackColor, TIPDATO, INDEX_C, TEXTOHELP, FORMULARIO) VALUES
