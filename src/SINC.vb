@@ -479,10 +479,11 @@ ERR1:
         recSet = Sql.ExecuteReader
         If recSet.HasRows = True Then
             recSet.Read()
-            cert_pass = recSet(0)
-            cert_str1 = recSet(1)
-            fecha_cad = recSet(2)
-            cert_amb = recSet(3)
+            ' A series saved by CLIENTE has none of these yet (NULL).
+            cert_pass = recSet(0) & ""
+            cert_str1 = recSet(1) & ""
+            fecha_cad = If(IsDBNull(recSet(2)), "2020-01-01", recSet(2))
+            cert_amb = recSet(3) & ""
         Else
             cert_pass = ""
             cert_str1 = ""

@@ -84,11 +84,13 @@ Public Class SeriesTests
     <Fact>
     Public Sub TheCertificateDataAreSaved()
         EnPrograma(Sub()
-                       Dim s = Abrir("FE")
+                       ' A series as CLIENTE saves it: no certificate data and no environment yet.
+                       Leer("INSERT INTO cr_table30 (TIP_CONS, COMPANY, [DESDE#], [HASTA#], RESOLUCION, [#COPIAS], IVA, SEL, VIGENCIA, CONTABILIDAD) VALUES ('FX', 'CR001', 1, 10, '0', 1, 19, '0', '20301231', 'N')")
+                       Dim s = Abrir("FX")
                        Responder("clave-firma", "certificado.p12", "2031-06-30", "1")
                        Clic(Ctl(Of Button)(s, "CBTf4"))
-                       Assert.Equal("certificado.p12", Leer("SELECT STRING1 FROM cr_table30 WHERE COMPANY = 'CR001' AND TIP_CONS = 'FE' AND CERTIFICADO_FIRMA = 'clave-firma'"))
-                       Assert.Equal(New DateTime(2031, 6, 30), Leer("SELECT FECHA_CAD_CERTIFI FROM cr_table30 WHERE COMPANY = 'CR001' AND TIP_CONS = 'FE'"))
+                       Assert.Equal("certificado.p12", Leer("SELECT STRING1 FROM cr_table30 WHERE COMPANY = 'CR001' AND TIP_CONS = 'FX' AND CERTIFICADO_FIRMA = 'clave-firma'"))
+                       Assert.Equal(New DateTime(2031, 6, 30), Leer("SELECT FECHA_CAD_CERTIFI FROM cr_table30 WHERE COMPANY = 'CR001' AND TIP_CONS = 'FX'"))
                        Assert.Contains(CalvaTo.Module1.av_350, Mensajes)
                        SinErrores()
                    End Sub)
