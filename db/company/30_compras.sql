@@ -1,0 +1,504 @@
+-- Buying and stock (issue 9, part 1): the procedures of PEDIDO's purchase modes (O_COMPRA,
+-- COMPRA, ND, AJUSTE, TRASLADO, CRUCE_PV, ASIGNNOV) and of CODIGOS, their screen layouts and
+-- print layouts. Procedures marked "shared with issue N" are minimal copies of procedures that
+-- another issue owns, written here because these jobs call them.
+
+-- spProcedimiento53: a new supplier purchase (PEDIDO COMPRA; CODIGOS' opening purchase of a
+-- product). Header in cr_table16 (TIPO 'C', the company's next DOC_COMP), one cr_table16det row
+-- per packed line of @campfinal: "1~code¬qty¬price¬value3¬2~code¬...¬3~¤¤count". Returns the new
+-- DOC_COMP (CODIGOS reads it as the return value) and selects nothing.
+CREATE PROCEDURE spProcedimiento53
+    @emp VARCHAR(10), @factura VARCHAR(50), @cero VARCHAR(10), @prov VARCHAR(30), @bank VARCHAR(30),
+    @forma VARCHAR(20), @observ VARCHAR(500), @valtotal FLOAT, @cufe VARCHAR(200), @iva FLOAT,
+    @usu VARCHAR(100), @campfinal VARCHAR(MAX), @rte_fte FLOAT, @rte_iva FLOAT, @fecha VARCHAR(20),
+    @bodega VARCHAR(30), @version VARCHAR(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @doc_comp INT, @id INT, @pos INT, @fin INT, @linea VARCHAR(500)
+    DECLARE @p1 INT, @p2 INT, @p3 INT, @p4 INT
+    SELECT @doc_comp = ISNULL(MAX(DOC_COMP), 0) + 1 FROM cr_table16 WHERE COMPANY = @emp AND TIPO = 'C'
+    INSERT INTO cr_table16 (DOC_COMP, COMPANY, FACTURA, VALOR1, PROVEEDOR, VALOR2, BANK, FORMA_PAGO, OBSERV,
+        VAL_1, VAL_2, VAL_3, VAL_TOTAL, FECHA_M, CUFE, TIPO, USUARIO, ESTADO, PLATAFORMA_VERSION)
+    VALUES (@doc_comp, @emp, @factura, @valtotal, @prov, @valtotal * @iva / 100, @bank, @forma, @observ,
+        @iva, @rte_fte, @rte_iva,
+        @valtotal * (1 + @iva / 100) - @valtotal * @rte_fte / 100 - @valtotal * (@iva / 100) * (@rte_iva / 100),
+        @fecha, @cufe, 'C', @usu, @bodega, @version)
+    SET @id = SCOPE_IDENTITY()
+    SET @pos = CHARINDEX('~', @campfinal) + 1
+    SET @fin = CHARINDEX('~', @campfinal, @pos)
+    WHILE @fin > 0
+    BEGIN
+        SET @linea = SUBSTRING(@campfinal, @pos, @fin - @pos)
+        SET @p1 = CHARINDEX('¬', @linea)
+        SET @p2 = CHARINDEX('¬', @linea, @p1 + 1)
+        SET @p3 = CHARINDEX('¬', @linea, @p2 + 1)
+        SET @p4 = CHARINDEX('¬', @linea, @p3 + 1)
+        INSERT INTO cr_table16det (DOCUMENT, COMPANY, PTO, CANT, PRECIO, VALOR3, DOC_COMP)
+        VALUES (@id, @emp, LEFT(@linea, @p1 - 1),
+            CAST(SUBSTRING(@linea, @p1 + 1, @p2 - @p1 - 1) AS FLOAT),
+            CAST(SUBSTRING(@linea, @p2 + 1, @p3 - @p2 - 1) AS FLOAT),
+            CAST(SUBSTRING(@linea, @p3 + 1, @p4 - @p3 - 1) AS FLOAT), @doc_comp)
+        SET @pos = @fin + 1
+        SET @fin = CHARINDEX('~', @campfinal, @pos)
+    END
+    RETURN @doc_comp
+END
+GO
+
+-- spProcedimiento123_TEMP: the header of an edited purchase (PEDIDO COMPRA on a loaded number;
+-- the caller then rewrites its lines). Answers 'S', or the reason it was not saved.
+CREATE PROCEDURE spProcedimiento123_TEMP
+    @doc VARCHAR(20), @emp VARCHAR(10), @pagtotal FLOAT, @iva FLOAT, @factura VARCHAR(50),
+    @usu VARCHAR(100), @forma VARCHAR(20), @observ VARCHAR(500), @bank VARCHAR(30), @rte_fte FLOAT,
+    @rte_iva FLOAT, @prov VARCHAR(30), @fecha VARCHAR(20), @tipo VARCHAR(1), @origen VARCHAR(20),
+    @cufe VARCHAR(200), @bodega VARCHAR(30), @version VARCHAR(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF NOT EXISTS (SELECT 1 FROM cr_table16 WHERE COMPANY = @emp AND DOC_COMP = @doc AND TIPO = @tipo)
+    BEGIN
+        SELECT 'no existe la ' + @origen + ' ' + @doc
+        RETURN
+    END
+    IF EXISTS (SELECT 1 FROM cr_table16 WHERE COMPANY = @emp AND DOC_COMP = @doc AND TIPO = @tipo AND ANNUL = 'S')
+    BEGIN
+        SELECT 'la ' + @origen + ' ' + @doc + ' está anulada'
+        RETURN
+    END
+    UPDATE cr_table16 SET FACTURA = @factura, PROVEEDOR = @prov, BANK = @bank, FORMA_PAGO = @forma,
+        OBSERV = @observ, VAL_1 = @iva, VAL_2 = @rte_fte, VAL_3 = @rte_iva, VAL_TOTAL = @pagtotal,
+        FECHA_M = @fecha, CUFE = @cufe, ESTADO = @bodega, [USER MODIFIC] = @usu, [NOW MODIFI] = GETDATE(),
+        P_VERS_MODIF = @version
+    WHERE COMPANY = @emp AND DOC_COMP = @doc AND TIPO = @tipo
+    SELECT 'S'
+END
+GO
+
+-- spProcedimiento13: the search pop-ups of PEDIDO, five rows from row @fila. @from 'TB_16' lists
+-- products (accounts for expenses and payroll), 'TB_14' lists the document's party: suppliers,
+-- products (ASIGNNOV), accounts (GASTO) or clients. Shared with issue 8.
+CREATE PROCEDURE spProcedimiento13
+    @opcion VARCHAR(20), @emp VARCHAR(10), @texto VARCHAR(100), @lb12 VARCHAR(30), @tipoemp VARCHAR(10),
+    @fila VARCHAR(10), @from VARCHAR(10)
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF @from = 'TB_16' AND @opcion IN ('PAGO2', 'NUEVO_GASTO', 'AJUSTE_ANE')
+        SELECT CODIGO, DESCR FROM (SELECT SUBSTRING(DOCUMENT, LEN(COMPANY) + 1, 30) AS CODIGO, DESCR,
+            ROW_NUMBER() OVER (ORDER BY DESCR) AS FILA FROM cr_table11
+            WHERE COMPANY = CASE WHEN @tipoemp = 'NOMIN' THEN 'NOMIN' ELSE @emp END AND ISNULL(ACTIVO, '1') = '1'
+            AND (DESCR LIKE @texto OR DOCUMENT LIKE @texto)) AS T
+        WHERE FILA > CAST(@fila AS INT) AND FILA <= CAST(@fila AS INT) + 5
+    ELSE IF @from = 'TB_16' OR @opcion = 'ASIGNNOV'
+        SELECT CODIGO, DESCR,
+            CASE WHEN @opcion IN ('FACTURA', 'PEDIDO') THEN VALOR1 ELSE EXISTENCIA END,
+            CASE WHEN @opcion IN ('FACTURA', 'PEDIDO') THEN VALOR2 ELSE IVA END,
+            CASE WHEN @opcion IN ('FACTURA', 'PEDIDO') THEN EXISTENCIA ELSE COSTO END, IVA
+        FROM (SELECT SUBSTRING(A5.DOCUMENT, 6, 15) AS CODIGO, A5.DESCR, A5.VALOR1, A5.VALOR2, ISNULL(A5.IVA, 0) AS IVA,
+            ISNULL((SELECT SUM(V.CANT) FROM cr_view1 V WHERE V.PTO = A5.DOCUMENT), 0) AS EXISTENCIA,
+            ISNULL((SELECT TOP 1 B16.PRECIO FROM cr_table16 A16, cr_table16det B16 WHERE A16.DOCUMENT = B16.DOCUMENT
+                AND A16.COMPANY = A5.COMPANY AND A16.TIPO = 'C' AND A16.COMPANY + B16.PTO = A5.DOCUMENT
+                AND (A16.ANNUL IS NULL OR A16.ANNUL <> 'S') ORDER BY A16.DOC_COMP DESC), 0) AS COSTO,
+            ROW_NUMBER() OVER (ORDER BY A5.DESCR) AS FILA
+            FROM cr_table5 A5 WHERE A5.COMPANY = @emp AND ISNULL(A5.ACTIVO, '1') = '1'
+            AND (A5.DESCR LIKE @texto OR A5.DOCUMENT LIKE @texto OR A5.REFERENCIA LIKE @texto)) AS T
+        WHERE FILA > CAST(@fila AS INT) AND FILA <= CAST(@fila AS INT) + 5
+    ELSE IF @opcion IN ('COMPRA', 'O_COMPRA', 'ND', 'PAGO', 'PAGO2', 'CRUCE_PV', 'ANTICIPO_PV', 'NUEVO_GASTO')
+        SELECT CODIGO, NAME, TIPO FROM (SELECT SUBSTRING(DOCUMENT, 6, 25) AS CODIGO, NAME, TIPO,
+            ROW_NUMBER() OVER (ORDER BY NAME) AS FILA FROM cr_table12
+            WHERE COMPANY = @emp AND ISNULL(ACTIVO, '1') = '1' AND (NAME LIKE @texto OR DOCUMENT LIKE @texto)) AS T
+        WHERE FILA > CAST(@fila AS INT) AND FILA <= CAST(@fila AS INT) + 5
+    ELSE IF @opcion = 'GASTO'
+        SELECT CODIGO, DESCR, TIPO FROM (SELECT SUBSTRING(DOCUMENT, LEN(COMPANY) + 1, 30) AS CODIGO, DESCR, TIPO,
+            ROW_NUMBER() OVER (ORDER BY DESCR) AS FILA FROM cr_table11
+            WHERE COMPANY = @emp AND ISNULL(ACTIVO, '1') = '1' AND (DESCR LIKE @texto OR DOCUMENT LIKE @texto)) AS T
+        WHERE FILA > CAST(@fila AS INT) AND FILA <= CAST(@fila AS INT) + 5
+    ELSE
+        SELECT APTO, NAME, TIPO, PASSW, DCTO_CCIAL, DAYS_PAYMENT, 0, 0, 0, TIP_TRIB
+        FROM (SELECT APTO, NAME, TIPO, PASSW, ISNULL(DCTO_CCIAL, 0) AS DCTO_CCIAL, ISNULL(DAYS_PAYMENT, 0) AS DAYS_PAYMENT,
+            ISNULL(TIP_TRIB, '1') AS TIP_TRIB, ROW_NUMBER() OVER (ORDER BY NAME) AS FILA FROM cr_table2
+            WHERE COMPANY = @emp AND TIPO <> 'A' AND TIPO <> 'V' AND (NAME LIKE @texto OR PASSW LIKE @texto)) AS T
+        WHERE FILA > CAST(@fila AS INT) AND FILA <= CAST(@fila AS INT) + 5
+END
+GO
+
+-- spProcedimiento95: the product (or account) whose code is typed in TB_16, in the columns of
+-- spProcedimiento13. Shared with issue 8.
+CREATE PROCEDURE spProcedimiento95
+    @opcion VARCHAR(20), @emp VARCHAR(10), @texto VARCHAR(100), @lb12 VARCHAR(30), @tipoemp VARCHAR(10),
+    @from VARCHAR(10)
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF @opcion IN ('PAGO2', 'NUEVO_GASTO', 'AJUSTE_ANE')
+        SELECT SUBSTRING(DOCUMENT, LEN(COMPANY) + 1, 30), DESCR FROM cr_table11
+        WHERE COMPANY = @emp AND DOCUMENT = @emp + @texto
+    ELSE
+        SELECT SUBSTRING(A5.DOCUMENT, 6, 15), A5.DESCR,
+            CASE WHEN @opcion IN ('FACTURA', 'PEDIDO') THEN A5.VALOR1
+                ELSE ISNULL((SELECT SUM(V.CANT) FROM cr_view1 V WHERE V.PTO = A5.DOCUMENT), 0) END,
+            A5.VALOR2, ISNULL((SELECT SUM(V.CANT) FROM cr_view1 V WHERE V.PTO = A5.DOCUMENT), 0), ISNULL(A5.IVA, 0)
+        FROM cr_table5 A5 WHERE A5.COMPANY = @emp AND ISNULL(A5.ACTIVO, '1') = '1'
+        AND (A5.DOCUMENT = @emp + @texto OR A5.REFERENCIA = @texto)
+END
+GO
+
+-- spProcedimiento139: the cash boxes and banks of the company (PEDIDO's CB_30). Shared with
+-- issue 8.
+CREATE PROCEDURE spProcedimiento139 @company VARCHAR(10), @usuario VARCHAR(100)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT RTRIM(SUBSTRING(DOCUMENT, 6, 14)) FROM cr_table15
+    WHERE COMPANY = @company AND ISNULL(ACTIVO, '1') = '1' ORDER BY DOCUMENT
+END
+GO
+
+-- spProcedimiento183: after a save that failed half way, tells whether the document reached the
+-- database: '3' and its number when the user's last document of the day has this total (and
+-- line count), else '1' and a request to save again. @modo '1' purchases, '2' invoices. Shared
+-- with issue 8.
+CREATE PROCEDURE spProcedimiento183
+    @emp VARCHAR(10), @usu VARCHAR(100), @total FLOAT, @lineas INT, @tipo VARCHAR(20), @tercero VARCHAR(30),
+    @modo VARCHAR(1)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @doc INT
+    IF @modo = '1'
+        SELECT TOP 1 @doc = A16.DOC_COMP FROM cr_table16 A16
+        WHERE A16.COMPANY = @emp AND A16.USUARIO = @usu AND A16.TIPO = @tipo AND A16.PROVEEDOR = @tercero
+        AND A16.VALOR1 = @total AND DATEDIFF(day, A16.[NOW], GETDATE()) = 0
+        AND (SELECT COUNT(*) FROM cr_table16det B16 WHERE B16.DOCUMENT = A16.DOCUMENT) = @lineas
+        ORDER BY A16.DOC_COMP DESC
+    ELSE
+        SELECT TOP 1 @doc = A7.DOC_COMP FROM cr_table7 A7
+        WHERE A7.COMPANY = @emp AND A7.TIP_CONS = @tipo AND A7.CLIENTE = @tercero
+        AND DATEDIFF(day, A7.[NOW], GETDATE()) = 0
+        AND (SELECT COUNT(*) FROM cr_table7det B7 WHERE B7.DOCUMENT = A7.DOCUMENT) = @lineas
+        ORDER BY A7.DOC_COMP DESC
+    IF @doc IS NULL
+        SELECT '1', 'El documento no quedó guardado: guárdelo de nuevo.'
+    ELSE
+        SELECT '3', 'El documento ya quedó guardado con el número ' + CAST(@doc AS VARCHAR(20)) + '.'
+END
+GO
+
+-- spProcedimiento46: voids a document: 'venta' an invoice of series @tipcons, 'compra' a
+-- purchase (refused while a payment applies to it), 'gasto'/'nomina' an expense or payroll
+-- document, 'prestamo' a loan. Answers 'S' or the reason. Shared with issue 8.
+CREATE PROCEDURE spProcedimiento46
+    @doc VARCHAR(20), @emp VARCHAR(10), @causa VARCHAR(200), @clase VARCHAR(20), @tipcons VARCHAR(20),
+    @usu VARCHAR(100)
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF @clase = 'venta'
+    BEGIN
+        IF NOT EXISTS (SELECT 1 FROM cr_table7 WHERE COMPANY = @emp AND DOC_COMP = @doc AND ISNULL(TIP_CONS, '') = @tipcons)
+        BEGIN
+            SELECT 'no existe la factura ' + @doc
+            RETURN
+        END
+        UPDATE cr_table7 SET ANNUL = 'S', [CAUSE ANNUL] = @causa, [NOW ANNUL] = GETDATE(), [USER ANNUL] = @usu
+        WHERE COMPANY = @emp AND DOC_COMP = @doc AND ISNULL(TIP_CONS, '') = @tipcons
+    END
+    ELSE IF @clase = 'prestamo'
+    BEGIN
+        IF NOT EXISTS (SELECT 1 FROM cr_table32 WHERE COMPANY = @emp AND DOC_COMP = @doc)
+        BEGIN
+            SELECT 'no existe el préstamo ' + @doc
+            RETURN
+        END
+        UPDATE cr_table32 SET ANNUL = 'S', [CAUSE ANNUL] = @causa, [NOW ANNUL] = GETDATE()
+        WHERE COMPANY = @emp AND DOC_COMP = @doc
+    END
+    ELSE
+    BEGIN
+        IF NOT EXISTS (SELECT 1 FROM cr_table16 WHERE COMPANY = @emp AND DOC_COMP = @doc
+            AND ((@clase = 'compra' AND TIPO = 'C') OR (@clase <> 'compra' AND TIPO <> 'C')))
+        BEGIN
+            SELECT 'no existe el documento ' + @doc
+            RETURN
+        END
+        IF @clase = 'compra' AND EXISTS (SELECT 1 FROM cr_table19 A19, cr_table19det B19 WHERE A19.DOCUMENT = B19.DOCUMENT
+            AND A19.COMPANY = @emp AND B19.COMPANY = @emp AND B19.COMPRA = @doc AND B19.TIPO = 'C'
+            AND (A19.ANNUL IS NULL OR A19.ANNUL <> 'S'))
+        BEGIN
+            SELECT 'la compra ' + @doc + ' tiene pagos registrados'
+            RETURN
+        END
+        UPDATE cr_table16 SET ANNUL = 'S', [CAUSE ANNUL] = @causa, [NOW ANNUL] = GETDATE(), [USER ANNUL] = @usu
+        WHERE COMPANY = @emp AND DOC_COMP = @doc
+        AND ((@clase = 'compra' AND TIPO = 'C') OR (@clase <> 'compra' AND TIPO <> 'C' AND ISNULL(TIP_CONS, '') = @tipcons))
+    END
+    SELECT 'S'
+END
+GO
+
+-- spProcedimiento2: a supplier's purchases and expenses on credit with what applies to them:
+-- DOC_COMP, date, supplier invoice, total, paid, debit notes, advances applied, TIPO. Shared
+-- with issue 8.
+CREATE PROCEDURE spProcedimiento2 @emp VARCHAR(10), @prov VARCHAR(30)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT A16.DOC_COMP, A16.FECHA_M, ISNULL(A16.FACTURA, ''), ISNULL(A16.VAL_TOTAL, 0),
+        ISNULL((SELECT SUM(B19.VR_1) FROM cr_table19 A19, cr_table19det B19 WHERE A19.DOCUMENT = B19.DOCUMENT
+            AND B19.COMPANY = A16.COMPANY AND A19.COMPANY = A16.COMPANY AND B19.COMPRA = A16.DOC_COMP
+            AND B19.TIPO = A16.TIPO AND (A19.ANNUL IS NULL OR A19.ANNUL <> 'S')), 0),
+        ISNULL((SELECT SUM(B17.PRECIO * B17.CANT) FROM cr_table17 A17, cr_table17det B17 WHERE A17.DOCUMENT = B17.DOCUMENT
+            AND A17.COMPANY = A16.COMPANY AND B17.COMPANY = A16.COMPANY AND B17.COMPRA = CAST(A16.DOC_COMP AS VARCHAR(20))
+            AND A16.TIPO = 'C' AND (A17.ANNUL IS NULL OR A17.ANNUL <> 'S')), 0),
+        ISNULL((SELECT SUM(C19.VR_1) FROM cr_table19det_cr C19 WHERE C19.COMPANY = A16.COMPANY
+            AND C19.COMPRA = A16.DOC_COMP AND C19.TIPO = A16.TIPO AND (C19.ANNUL IS NULL OR C19.ANNUL <> 'S')), 0),
+        A16.TIPO
+    FROM cr_table16 A16
+    WHERE A16.COMPANY = @emp AND A16.PROVEEDOR = @prov AND A16.TIPO IN ('C', 'G')
+    AND (A16.ANNUL IS NULL OR A16.ANNUL <> 'S') AND ISNULL(A16.FORMA_PAGO, '0') <> '0'
+    ORDER BY A16.DOC_COMP
+END
+GO
+
+-- spProcedimiento21_N: marks a data group (1 codes, 2 customers, 3 products, ...) for the other
+-- users of the company to download again (SINC_W); group '0' clears the user's own marks.
+-- Selects nothing. Shared with issue 10.
+CREATE PROCEDURE spProcedimiento21_N @emp VARCHAR(10), @grupo VARCHAR(1), @usu VARCHAR(100), @origen VARCHAR(1)
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF @grupo = '0'
+        UPDATE cr_table2 SET SINC_W = '0000000' WHERE COMPANY = @emp AND MAIL = @usu
+    ELSE
+        UPDATE cr_table2 SET SINC_W = LEFT(ISNULL(SINC_W, '0000000') + '0000000', CAST(@grupo AS INT) - 1) + '1'
+            + SUBSTRING(ISNULL(SINC_W, '0000000') + '0000000', CAST(@grupo AS INT) + 1, 7 - CAST(@grupo AS INT))
+        WHERE COMPANY = @emp AND TIPO IN ('A', 'V') AND MAIL <> @usu
+END
+GO
+
+-- Screen layouts of the purchase modes (company CR001; 99_copias.sql copies them): a caption
+-- (rLb_n) over each field, the lines entered below them, the list and its columns (CLVn_), the
+-- totals on the right.
+
+-- COMPRA
+INSERT INTO cr_parametro (CONTROL, NOMBRE, [HEIGHT], [LEFT], [TOP], [WIDTH], CARACT, ALIGNMENT, BackColor, INDEX_C, FORMULARIO) VALUES
+('CR001COMPRArLb_3', 'Fecha', 22, 460, 5, 150, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRALb_3', '', 26, 460, 28, 150, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRArLb_11', 'Número', 22, 620, 5, 150, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRALb_11', '', 26, 620, 28, 150, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRArLb_14', 'Proveedor', 22, 10, 60, 400, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRATB_14', '', 26, 10, 84, 400, 100, '1', 'White', 1, 'COMPRA'),
+('CR001COMPRArLb_12', 'Código del proveedor', 22, 420, 60, 150, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRALb_12', '', 26, 420, 84, 150, 100, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRArLb_1', 'Factura del proveedor', 22, 580, 60, 140, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRATB_1', '', 26, 580, 84, 140, 20, '1', 'White', 2, 'COMPRA'),
+('CR001COMPRArLb_4', 'Fecha de pago', 22, 730, 60, 130, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRATB_4', '', 26, 730, 84, 130, 10, '1', 'White', 3, 'COMPRA'),
+('CR001COMPRArLb_31', 'Plazo (días)', 22, 870, 60, 90, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRACB_31', '', 26, 870, 84, 90, 4, '1', 'White', 4, 'COMPRA'),
+('CR001COMPRArLb_30', 'Caja o banco', 22, 970, 60, 170, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRACB_30', '', 26, 970, 84, 170, 14, '1', 'White', 5, 'COMPRA'),
+('CR001COMPRArLb_10', 'Observaciones', 22, 10, 120, 560, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRATB_10', '', 26, 10, 144, 560, 500, '1', 'White', 6, 'COMPRA'),
+('CR001COMPRArLb_7', '% IVA', 22, 580, 120, 90, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRATB_7', '', 26, 580, 144, 90, 6, '3', 'White', 7, 'COMPRA'),
+('CR001COMPRArLb_36', '% Retefuente', 22, 680, 120, 110, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRATB_36', '', 26, 680, 144, 110, 6, '3', 'White', 8, 'COMPRA'),
+('CR001COMPRArLb_16', 'Producto', 22, 10, 180, 560, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRATB_16', '', 26, 10, 204, 560, 100, '1', 'White', 9, 'COMPRA'),
+('CR001COMPRArLb_8', 'Cantidad', 22, 580, 180, 120, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRATB_8', '', 26, 580, 204, 120, 12, '3', 'White', 10, 'COMPRA'),
+('CR001COMPRArLb_9', 'Costo unitario', 22, 710, 180, 150, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRATB_9', '', 26, 710, 204, 150, 15, '3', 'White', 11, 'COMPRA'),
+('CR001COMPRArLbx_2', '', 330, 10, 245, 1000, 0, '1', 'White', 30, 'COMPRA'),
+('CR001COMPRACLV2_1', 'Item', 0, 0, 0, 50, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRACLV2_2', 'Código', 0, 0, 0, 120, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRACLV2_3', 'Descripción', 0, 0, 0, 420, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRACLV2_4', 'Cantidad', 0, 0, 0, 110, 0, '3', 'Transp', 0, 'COMPRA'),
+('CR001COMPRACLV2_5', 'Costo unitario', 0, 0, 0, 140, 0, '3', 'Transp', 0, 'COMPRA'),
+('CR001COMPRACLV2_6', 'Total', 0, 0, 0, 140, 0, '3', 'Transp', 0, 'COMPRA'),
+('CR001COMPRArLb_13', 'Subtotal', 22, 1030, 245, 200, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRALb_13', '', 26, 1030, 269, 200, 100, '3', 'Transp', 0, 'COMPRA'),
+('CR001COMPRArLb_18', 'IVA', 22, 1030, 305, 200, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRALb_18', '', 26, 1030, 329, 200, 100, '3', 'Transp', 0, 'COMPRA'),
+('CR001COMPRArLb_33', 'Retefuente', 22, 1030, 365, 200, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRALb_33', '', 26, 1030, 389, 200, 100, '3', 'Transp', 0, 'COMPRA'),
+('CR001COMPRArLb_15', 'Total a pagar', 22, 1030, 425, 200, 0, '1', 'Transp', 0, 'COMPRA'),
+('CR001COMPRALb_15', '', 26, 1030, 449, 200, 100, '3', 'Transp', 0, 'COMPRA')
+GO
+
+
+-- O_COMPRA
+INSERT INTO cr_parametro (CONTROL, NOMBRE, [HEIGHT], [LEFT], [TOP], [WIDTH], CARACT, ALIGNMENT, BackColor, INDEX_C, FORMULARIO) VALUES
+('CR001O_COMPRArLb_3', 'Fecha', 22, 460, 5, 150, 0, '1', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRALb_3', '', 26, 460, 28, 150, 0, '1', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRArLb_11', 'Número', 22, 620, 5, 150, 0, '1', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRALb_11', '', 26, 620, 28, 150, 0, '1', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRArLb_14', 'Proveedor', 22, 10, 60, 400, 0, '1', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRATB_14', '', 26, 10, 84, 400, 100, '1', 'White', 1, 'O_COMPRA'),
+('CR001O_COMPRArLb_12', 'Código del proveedor', 22, 420, 60, 150, 0, '1', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRALb_12', '', 26, 420, 84, 150, 100, '1', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRArLb_4', 'Fecha de entrega', 22, 580, 60, 130, 0, '1', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRATB_4', '', 26, 580, 84, 130, 10, '1', 'White', 2, 'O_COMPRA'),
+('CR001O_COMPRArLb_31', 'Plazo (días)', 22, 720, 60, 90, 0, '1', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRACB_31', '', 26, 720, 84, 90, 4, '1', 'White', 3, 'O_COMPRA'),
+('CR001O_COMPRArLb_10', 'Observaciones', 22, 10, 120, 560, 0, '1', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRATB_10', '', 26, 10, 144, 560, 500, '1', 'White', 4, 'O_COMPRA'),
+('CR001O_COMPRArLb_16', 'Producto', 22, 10, 180, 560, 0, '1', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRATB_16', '', 26, 10, 204, 560, 100, '1', 'White', 5, 'O_COMPRA'),
+('CR001O_COMPRArLb_8', 'Cantidad', 22, 580, 180, 120, 0, '1', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRATB_8', '', 26, 580, 204, 120, 12, '3', 'White', 6, 'O_COMPRA'),
+('CR001O_COMPRArLbx_2', '', 330, 10, 245, 1000, 0, '1', 'White', 30, 'O_COMPRA'),
+('CR001O_COMPRACLV2_1', 'Item', 0, 0, 0, 50, 0, '1', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRACLV2_2', 'Código', 0, 0, 0, 100, 0, '1', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRACLV2_3', 'Descripción', 0, 0, 0, 330, 0, '1', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRACLV2_4', 'Cantidad', 0, 0, 0, 90, 0, '3', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRACLV2_5', 'Último costo', 0, 0, 0, 110, 0, '3', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRACLV2_6', 'Total', 0, 0, 0, 120, 0, '3', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRACLV2_7', 'Último proveedor', 0, 0, 0, 180, 0, '1', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRACLV2_8', 'Existencia', 0, 0, 0, 90, 0, '3', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRArLb_15', 'Total', 22, 1030, 245, 200, 0, '1', 'Transp', 0, 'O_COMPRA'),
+('CR001O_COMPRALb_15', '', 26, 1030, 269, 200, 100, '3', 'Transp', 0, 'O_COMPRA')
+GO
+
+
+-- ND
+INSERT INTO cr_parametro (CONTROL, NOMBRE, [HEIGHT], [LEFT], [TOP], [WIDTH], CARACT, ALIGNMENT, BackColor, INDEX_C, FORMULARIO) VALUES
+('CR001NDrLb_3', 'Fecha', 22, 460, 5, 150, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDLb_3', '', 26, 460, 28, 150, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDrLb_11', 'Número', 22, 620, 5, 150, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDLb_11', '', 26, 620, 28, 150, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDrLb_1', 'Compra No.', 22, 10, 60, 140, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDTB_1', '', 26, 10, 84, 140, 10, '1', 'White', 1, 'ND'),
+('CR001NDrLb_14', 'Proveedor', 22, 160, 60, 400, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDTB_14', '', 26, 160, 84, 400, 100, '1', 'White', 0, 'ND'),
+('CR001NDrLb_12', 'Código del proveedor', 22, 570, 60, 150, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDLb_12', '', 26, 570, 84, 150, 100, '1', 'Transp', 0, 'ND'),
+('CR001NDrLb_10', 'Observaciones', 22, 10, 120, 560, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDTB_10', '', 26, 10, 144, 560, 500, '1', 'White', 2, 'ND'),
+('CR001NDrLb_7', '% IVA', 22, 580, 120, 90, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDTB_7', '', 26, 580, 144, 90, 6, '3', 'White', 3, 'ND'),
+('CR001NDrLb_36', '% Retefuente', 22, 680, 120, 110, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDTB_36', '', 26, 680, 144, 110, 6, '3', 'White', 4, 'ND'),
+('CR001NDrLb_16', 'Producto', 22, 10, 180, 560, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDTB_16', '', 26, 10, 204, 560, 100, '1', 'White', 5, 'ND'),
+('CR001NDrLb_8', 'Cantidad', 22, 580, 180, 120, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDTB_8', '', 26, 580, 204, 120, 12, '3', 'White', 6, 'ND'),
+('CR001NDrLb_9', 'Costo unitario', 22, 710, 180, 150, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDTB_9', '', 26, 710, 204, 150, 15, '3', 'White', 7, 'ND'),
+('CR001NDrLbx_2', '', 330, 10, 245, 1000, 0, '1', 'White', 30, 'ND'),
+('CR001NDCLV2_1', 'Item', 0, 0, 0, 50, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDCLV2_2', 'Compra', 0, 0, 0, 90, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDCLV2_3', 'Código', 0, 0, 0, 100, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDCLV2_4', 'Descripción', 0, 0, 0, 380, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDCLV2_5', 'Cantidad', 0, 0, 0, 110, 0, '3', 'Transp', 0, 'ND'),
+('CR001NDCLV2_6', 'Costo unitario', 0, 0, 0, 140, 0, '3', 'Transp', 0, 'ND'),
+('CR001NDrLb_13', 'Subtotal', 22, 1030, 245, 200, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDLb_13', '', 26, 1030, 269, 200, 100, '3', 'Transp', 0, 'ND'),
+('CR001NDrLb_18', 'IVA', 22, 1030, 305, 200, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDLb_18', '', 26, 1030, 329, 200, 100, '3', 'Transp', 0, 'ND'),
+('CR001NDrLb_33', 'Retefuente', 22, 1030, 365, 200, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDLb_33', '', 26, 1030, 389, 200, 100, '3', 'Transp', 0, 'ND'),
+('CR001NDrLb_15', 'Total', 22, 1030, 425, 200, 0, '1', 'Transp', 0, 'ND'),
+('CR001NDLb_15', '', 26, 1030, 449, 200, 100, '3', 'Transp', 0, 'ND')
+GO
+
+
+-- AJUSTE
+INSERT INTO cr_parametro (CONTROL, NOMBRE, [HEIGHT], [LEFT], [TOP], [WIDTH], CARACT, ALIGNMENT, BackColor, INDEX_C, FORMULARIO) VALUES
+('CR001AJUSTErLb_3', 'Fecha', 22, 460, 5, 150, 0, '1', 'Transp', 0, 'AJUSTE'),
+('CR001AJUSTELb_3', '', 26, 460, 28, 150, 0, '1', 'Transp', 0, 'AJUSTE'),
+('CR001AJUSTErLb_11', 'Número', 22, 620, 5, 150, 0, '1', 'Transp', 0, 'AJUSTE'),
+('CR001AJUSTELb_11', '', 26, 620, 28, 150, 0, '1', 'Transp', 0, 'AJUSTE'),
+('CR001AJUSTErLb_10', 'Observaciones', 22, 10, 60, 560, 0, '1', 'Transp', 0, 'AJUSTE'),
+('CR001AJUSTETB_10', '', 26, 10, 84, 560, 500, '1', 'White', 1, 'AJUSTE'),
+('CR001AJUSTErLb_16', 'Producto', 22, 10, 180, 560, 0, '1', 'Transp', 0, 'AJUSTE'),
+('CR001AJUSTETB_16', '', 26, 10, 204, 560, 100, '1', 'White', 2, 'AJUSTE'),
+('CR001AJUSTErLb_9', 'Cantidad (+ entra / - sale)', 22, 580, 180, 180, 0, '1', 'Transp', 0, 'AJUSTE'),
+('CR001AJUSTETB_9', '', 26, 580, 204, 180, 12, '3', 'White', 3, 'AJUSTE'),
+('CR001AJUSTErLbx_2', '', 330, 10, 245, 1000, 0, '1', 'White', 30, 'AJUSTE'),
+('CR001AJUSTECLV2_1', 'Item', 0, 0, 0, 50, 0, '1', 'Transp', 0, 'AJUSTE'),
+('CR001AJUSTECLV2_2', 'Código', 0, 0, 0, 120, 0, '1', 'Transp', 0, 'AJUSTE'),
+('CR001AJUSTECLV2_3', 'Descripción', 0, 0, 0, 420, 0, '1', 'Transp', 0, 'AJUSTE'),
+('CR001AJUSTECLV2_4', 'Compra', 0, 0, 0, 100, 0, '3', 'Transp', 0, 'AJUSTE'),
+('CR001AJUSTECLV2_5', 'Cantidad', 0, 0, 0, 120, 0, '3', 'Transp', 0, 'AJUSTE')
+GO
+
+
+-- TRASLADO
+INSERT INTO cr_parametro (CONTROL, NOMBRE, [HEIGHT], [LEFT], [TOP], [WIDTH], CARACT, ALIGNMENT, BackColor, INDEX_C, FORMULARIO) VALUES
+('CR001TRASLADOrLb_3', 'Fecha', 22, 460, 5, 150, 0, '1', 'Transp', 0, 'TRASLADO'),
+('CR001TRASLADOLb_3', '', 26, 460, 28, 150, 0, '1', 'Transp', 0, 'TRASLADO'),
+('CR001TRASLADOrLb_11', 'Número', 22, 620, 5, 150, 0, '1', 'Transp', 0, 'TRASLADO'),
+('CR001TRASLADOLb_11', '', 26, 620, 28, 150, 0, '1', 'Transp', 0, 'TRASLADO'),
+('CR001TRASLADOrLb_4', 'Fecha', 22, 10, 60, 130, 0, '1', 'Transp', 0, 'TRASLADO'),
+('CR001TRASLADOTB_4', '', 26, 10, 84, 130, 10, '1', 'White', 1, 'TRASLADO'),
+('CR001TRASLADOrLb_10', 'Observaciones', 22, 10, 120, 560, 0, '1', 'Transp', 0, 'TRASLADO'),
+('CR001TRASLADOTB_10', '', 26, 10, 144, 560, 500, '1', 'White', 4, 'TRASLADO'),
+('CR001TRASLADOrLb_16', 'Producto', 22, 10, 180, 560, 0, '1', 'Transp', 0, 'TRASLADO'),
+('CR001TRASLADOTB_16', '', 26, 10, 204, 560, 100, '1', 'White', 5, 'TRASLADO'),
+('CR001TRASLADOrLb_9', 'Cantidad', 22, 580, 180, 150, 0, '1', 'Transp', 0, 'TRASLADO'),
+('CR001TRASLADOTB_9', '', 26, 580, 204, 150, 12, '3', 'White', 6, 'TRASLADO'),
+('CR001TRASLADOrLbx_2', '', 330, 10, 245, 1000, 0, '1', 'White', 30, 'TRASLADO'),
+('CR001TRASLADOCLV2_1', 'Item', 0, 0, 0, 50, 0, '1', 'Transp', 0, 'TRASLADO'),
+('CR001TRASLADOCLV2_2', 'Código', 0, 0, 0, 120, 0, '1', 'Transp', 0, 'TRASLADO'),
+('CR001TRASLADOCLV2_3', 'Descripción', 0, 0, 0, 420, 0, '1', 'Transp', 0, 'TRASLADO'),
+('CR001TRASLADOCLV2_4', 'Cantidad', 0, 0, 0, 120, 0, '3', 'Transp', 0, 'TRASLADO')
+GO
+
+
+-- CRUCE_PV
+INSERT INTO cr_parametro (CONTROL, NOMBRE, [HEIGHT], [LEFT], [TOP], [WIDTH], CARACT, ALIGNMENT, BackColor, INDEX_C, FORMULARIO) VALUES
+('CR001CRUCE_PVrLb_3', 'Fecha', 22, 460, 5, 150, 0, '1', 'Transp', 0, 'CRUCE_PV'),
+('CR001CRUCE_PVLb_3', '', 26, 460, 28, 150, 0, '1', 'Transp', 0, 'CRUCE_PV'),
+('CR001CRUCE_PVrLb_14', 'Proveedor', 22, 10, 60, 400, 0, '1', 'Transp', 0, 'CRUCE_PV'),
+('CR001CRUCE_PVTB_14', '', 26, 10, 84, 400, 100, '1', 'White', 1, 'CRUCE_PV'),
+('CR001CRUCE_PVrLb_15', 'Código del proveedor', 22, 420, 60, 150, 0, '1', 'Transp', 0, 'CRUCE_PV'),
+('CR001CRUCE_PVLb_15', '', 26, 420, 84, 150, 100, '1', 'Transp', 0, 'CRUCE_PV'),
+('CR001CRUCE_PVrLbx_1', '', 200, 10, 125, 1000, 0, '1', 'White', 30, 'CRUCE_PV'),
+('CR001CRUCE_PVCLV1_1', 'Item', 0, 0, 0, 0, 0, '1', 'Transp', 0, 'CRUCE_PV'),
+('CR001CRUCE_PVCLV1_2', 'No. anticipo', 0, 0, 0, 120, 0, '1', 'Transp', 0, 'CRUCE_PV'),
+('CR001CRUCE_PVCLV1_3', 'Valor anticipo', 0, 0, 0, 150, 0, '3', 'Transp', 0, 'CRUCE_PV'),
+('CR001CRUCE_PVCLV1_4', 'Valor cruzado', 0, 0, 0, 150, 0, '3', 'Transp', 0, 'CRUCE_PV'),
+('CR001CRUCE_PVCLV1_5', 'Pendiente', 0, 0, 0, 150, 0, '3', 'Transp', 0, 'CRUCE_PV'),
+('CR001CRUCE_PVCLV1_6', 'Fecha', 0, 0, 0, 150, 0, '1', 'Transp', 0, 'CRUCE_PV'),
+('CR001CRUCE_PVCLV1_7', 'Consecutivo', 0, 0, 0, 0, 0, '1', 'Transp', 0, 'CRUCE_PV'),
+('CR001CRUCE_PVrLb_5', 'Valor a cruzar', 22, 10, 335, 150, 0, '1', 'Transp', 0, 'CRUCE_PV'),
+('CR001CRUCE_PVTB_5', '', 26, 10, 359, 150, 15, '3', 'White', 2, 'CRUCE_PV'),
+('CR001CRUCE_PVrLbx_2', '', 200, 10, 400, 1000, 0, '1', 'White', 30, 'CRUCE_PV'),
+('CR001CRUCE_PVCLV2_1', 'Item', 0, 0, 0, 50, 0, '1', 'Transp', 0, 'CRUCE_PV'),
+('CR001CRUCE_PVCLV2_2', 'Compra', 0, 0, 0, 100, 0, '1', 'Transp', 0, 'CRUCE_PV'),
+('CR001CRUCE_PVCLV2_3', 'Factura', 0, 0, 0, 150, 0, '1', 'Transp', 0, 'CRUCE_PV'),
+('CR001CRUCE_PVCLV2_4', 'Valor', 0, 0, 0, 150, 0, '3', 'Transp', 0, 'CRUCE_PV'),
+('CR001CRUCE_PVCLV2_5', 'Anticipo', 0, 0, 0, 100, 0, '1', 'Transp', 0, 'CRUCE_PV'),
+('CR001CRUCE_PVCLV2_6', 'Tipo', 0, 0, 0, 60, 0, '1', 'Transp', 0, 'CRUCE_PV'),
+('CR001CRUCE_PVrLb_13', 'Total cruzado', 22, 1030, 400, 200, 0, '1', 'Transp', 0, 'CRUCE_PV'),
+('CR001CRUCE_PVLb_13', '', 26, 1030, 424, 200, 100, '3', 'Transp', 0, 'CRUCE_PV')
+GO
+
+
+-- ASIGNNOV
+INSERT INTO cr_parametro (CONTROL, NOMBRE, [HEIGHT], [LEFT], [TOP], [WIDTH], CARACT, ALIGNMENT, BackColor, INDEX_C, FORMULARIO) VALUES
+('CR001ASIGNNOVrLb_3', 'Fecha', 22, 460, 5, 150, 0, '1', 'Transp', 0, 'ASIGNNOV'),
+('CR001ASIGNNOVLb_3', '', 26, 460, 28, 150, 0, '1', 'Transp', 0, 'ASIGNNOV'),
+('CR001ASIGNNOVrLb_11', 'Número', 22, 620, 5, 150, 0, '1', 'Transp', 0, 'ASIGNNOV'),
+('CR001ASIGNNOVLb_11', '', 26, 620, 28, 150, 0, '1', 'Transp', 0, 'ASIGNNOV'),
+('CR001ASIGNNOVrLb_14', 'Producto compuesto', 22, 10, 60, 400, 0, '1', 'Transp', 0, 'ASIGNNOV'),
+('CR001ASIGNNOVTB_14', '', 26, 10, 84, 400, 100, '1', 'White', 1, 'ASIGNNOV'),
+('CR001ASIGNNOVrLb_12', 'Código', 22, 420, 60, 150, 0, '1', 'Transp', 0, 'ASIGNNOV'),
+('CR001ASIGNNOVLb_12', '', 26, 420, 84, 150, 100, '1', 'Transp', 0, 'ASIGNNOV'),
+('CR001ASIGNNOVrLb_16', 'Componente', 22, 10, 180, 560, 0, '1', 'Transp', 0, 'ASIGNNOV'),
+('CR001ASIGNNOVTB_16', '', 26, 10, 204, 560, 100, '1', 'White', 2, 'ASIGNNOV'),
+('CR001ASIGNNOVrLb_9', 'Cantidad', 22, 580, 180, 150, 0, '1', 'Transp', 0, 'ASIGNNOV'),
+('CR001ASIGNNOVTB_9', '', 26, 580, 204, 150, 12, '3', 'White', 3, 'ASIGNNOV'),
+('CR001ASIGNNOVrLbx_2', '', 330, 10, 245, 1000, 0, '1', 'White', 30, 'ASIGNNOV'),
+('CR001ASIGNNOVCLV2_1', 'Item', 0, 0, 0, 50, 0, '1', 'Transp', 0, 'ASIGNNOV'),
+('CR001ASIGNNOVCLV2_2', 'Código', 0, 0, 0, 120, 0, '1', 'Transp', 0, 'ASIGNNOV'),
+('CR001ASIGNNOVCLV2_3', 'Descripción', 0, 0, 0, 420, 0, '1', 'Transp', 0, 'ASIGNNOV'),
+('CR001ASIGNNOVCLV2_4', 'Cantidad', 0, 0, 0, 120, 0, '3', 'Transp', 0, 'ASIGNNOV')
+GO
+
+UPDATE cr_parametro SET COMPANY = 'CR001', TAMLETRA = 10, TIPFONT = 'Microsoft Sans Serif', TEXTCOLOR = 'Black', TIPDATO = 'T', TEXTOHELP = 'N'
+WHERE COMPANY IS NULL AND FORMULARIO IN ('COMPRA', 'O_COMPRA', 'ND', 'AJUSTE', 'TRASLADO', 'CRUCE_PV', 'ASIGNNOV')
+GO
