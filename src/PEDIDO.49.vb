@@ -277,6 +277,12 @@ Partial Public Class PEDIDO
                     If PrintDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
                         PrintDocument1.PrinterSettings = PrintDialog1.PrinterSettings
                         PrintPreviewDialog1.Document = PrintDocument1
+                        ' Mono's preview keeps its print button on a ToolBar whose click only writes to
+                        ' the console, so it is wired here to print the document (.NET's has none).
+                        For Each barra In PrintPreviewDialog1.Controls.OfType(Of ToolBar)()
+                            RemoveHandler barra.ButtonClick, AddressOf PrintPreviewDialog1_Imprimir
+                            AddHandler barra.ButtonClick, AddressOf PrintPreviewDialog1_Imprimir
+                        Next
                         PrintPreviewDialog1.ShowDialog()
                     End If
                 End If
@@ -289,6 +295,15 @@ Partial Public Class PEDIDO
                 End If
                 MsgBox("Printing Operation Failed" & vbCrLf & ex.Message)
             End Try
+        End If
+    End Sub
+
+    Private Sub PrintPreviewDialog1_Imprimir(sender As Object, e As ToolBarButtonClickEventArgs)
+        ' The first button prints the document shown on the printer chosen in PrintDialog1, with a
+        ' controller of its own instead of the one the preview left on the document.
+        If e.Button Is CType(sender, ToolBar).Buttons(0) Then
+            PrintDocument1.PrintController = New StandardPrintController()
+            PrintDocument1.Print()
         End If
     End Sub
 End Class

@@ -42,6 +42,35 @@ Public Class ComprasTests
         Next
     End Sub
 
+    ' Runs the action answering the print dialog with OK and pressing the preview's print button
+    ' (the first of its tool bar), then Close, as the user does; returns the text printed.
+    Private Shared Function Imprimir(accion As Action, esperado As String) As String
+        Dim antes = Impresos()
+        Dim reloj As New Timer With {.Interval = 200}
+        AddHandler reloj.Tick, Sub()
+                                   For Each f In Application.OpenForms.OfType(Of Form)().ToList()
+                                       If TypeOf f Is PrintPreviewDialog AndAlso f.Visible Then
+                                           reloj.Stop()
+                                           Dim barra = f.Controls.OfType(Of ToolBar)().First()
+                                           barra.GetType().GetMethod("OnButtonClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(barra, {New ToolBarButtonClickEventArgs(barra.Buttons(0))})
+                                           f.Close()
+                                       ElseIf f.GetType().Name = "DialogForm" AndAlso f.Text = "Print" Then
+                                           f.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                                       End If
+                                   Next
+                               End Sub
+        reloj.Start()
+        accion()
+        reloj.Stop()
+        ' Other programs may print to the same queue meanwhile: the PDF holding the text is ours.
+        Dim texto As String
+        Do
+            texto = TextoImpreso(antes)
+            antes = Impresos()
+        Loop Until texto.Contains(esperado)
+        Return texto
+    End Function
+
     <Fact>
     Public Sub APurchaseWithTwoLinesRaisesTheStock()
         EnPrograma(Sub()
@@ -53,8 +82,9 @@ Public Class ComprasTests
                        Ctl(Of ComboBox)(p, "CB_30").Text = "CAJA"
                        Linea(p, "GRAVADO", "2", "5000")
                        Linea(p, "EXCLUIDO", "3", "2000")
-                       Responder("Yes", "No", "OK", "Yes")
-                       Tecla(p, Keys.A Or Keys.Alt)
+                       Responder("Yes", "Yes", "OK", "Yes")
+                       Dim impreso = Imprimir(Sub() Tecla(p, Keys.A Or Keys.Alt), "COMPRA A PROVEEDOR")
+                       Console.WriteLine(impreso)
                        Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error"))
                        Assert.Equal(16000.0, Valor("SELECT VALOR1 FROM cr_table16 WHERE COMPANY = 'CR001' AND DOC_COMP = 1 AND PROVEEDOR = '900555111'"))
                        Assert.Equal(2.0, Valor("SELECT SUM(CANT) FROM cr_view1 WHERE PTO = 'CR001101'"))

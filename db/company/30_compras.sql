@@ -502,3 +502,110 @@ GO
 UPDATE cr_parametro SET COMPANY = 'CR001', TAMLETRA = 10, TIPFONT = 'Microsoft Sans Serif', TEXTCOLOR = 'Black', TIPDATO = 'T', TEXTOHELP = 'N'
 WHERE COMPANY IS NULL AND FORMULARIO IN ('COMPRA', 'O_COMPRA', 'ND', 'AJUSTE', 'TRASLADO', 'CRUCE_PV', 'ASIGNNOV')
 GO
+
+-- Print layouts (PEDIDO.imp, PrintDocument1): the header (<form>IMP), lines (<form>IMPDET) and
+-- totals (<form>IMPFIN) queries in cr_parametrorep/cr_parametrorepdet; each field is value,
+-- position ("left top width height font size box"), format, alignment, within an A4 page.
+
+INSERT INTO cr_parametrorep (NAME, COMPANY, CLASS, TABLESREPORT, CRITERIAREPORT, ORDERBYREPORT, TITTLE, SUBDETALLE, ORDEN) VALUES ('CR001COMPRAIMP', 'CR001', 'IMP', 'from cr_table16 A7 LEFT JOIN cr_table12 A12 ON A12.DOCUMENT = A7.COMPANY + A7.PROVEEDOR', 'where A7.TIPO = ''C'' AND A7.COMPANY = ''CR001''', '', 'COMPRAIMP', '1', 0)
+INSERT INTO cr_parametrorepdet (NAME, COMPANY, ORDER_REPORT, FIELD_REPORT, FORMAT_REPORT, ALIGNMENT_REPORT) VALUES
+('CR001COMPRAIMP', 'CR001', 1, '''COMPRA A PROVEEDOR'', ''050 0020 500 020 NEG 14 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001COMPRAIMP', 'CR001', 2, '''Compra No. '' + CAST(A7.DOC_COMP AS VARCHAR(20)), ''050 0060 250 020 NEG 11 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001COMPRAIMP', 'CR001', 3, '''Fecha: '' + CONVERT(VARCHAR(10), A7.[NOW], 120), ''330 0060 220 020 NOR 10 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001COMPRAIMP', 'CR001', 4, '''Proveedor: '' + ISNULL(A12.NAME, '''') + '' ('' + ISNULL(A7.PROVEEDOR, '''') + '')'', ''050 0085 500 020 NOR 10 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001COMPRAIMP', 'CR001', 5, '''Bodega: '' + ISNULL(A7.ESTADO, ''''), ''050 0110 250 020 NOR 10 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001COMPRAIMP', 'CR001', 6, '''Factura: '' + ISNULL(A7.FACTURA, ''''), ''330 0110 220 020 NOR 10 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001COMPRAIMP', 'CR001', 7, '''Observaciones: '' + ISNULL(A7.OBSERV, ''''), ''050 0135 500 020 NOR 10 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001COMPRAIMP', 'CR001', 8, '''Código'', ''050 0165 060 020 NEG 09 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001COMPRAIMP', 'CR001', 9, '''Descripción'', ''110 0165 200 020 NEG 09 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001COMPRAIMP', 'CR001', 10, '''Cantidad'', ''310 0165 070 020 NEG 09 SSNN'', '''', ''xlRight''', '', ''),
+('CR001COMPRAIMP', 'CR001', 11, '''Costo'', ''380 0165 080 020 NEG 09 SSNN'', '''', ''xlRight''', '', ''),
+('CR001COMPRAIMP', 'CR001', 12, '''Total'', ''460 0165 090 020 NEG 09 SSNN'', '''', ''xlRight''', '', '')
+GO
+INSERT INTO cr_parametrorep (NAME, COMPANY, CLASS, TABLESREPORT, CRITERIAREPORT, ORDERBYREPORT, TITTLE, SUBDETALLE, ORDEN) VALUES ('CR001COMPRAIMPDET', 'CR001', 'IMP', 'from cr_table16 A7, cr_table16det B16, cr_table5 A5', 'where A7.DOCUMENT = B16.DOCUMENT AND A7.TIPO = ''C'' AND A7.COMPANY = ''CR001'' AND A5.DOCUMENT = A7.COMPANY + B16.PTO', ' ORDER BY B16.PTO', 'COMPRAIMPDET', '1', 0)
+INSERT INTO cr_parametrorepdet (NAME, COMPANY, ORDER_REPORT, FIELD_REPORT, FORMAT_REPORT, ALIGNMENT_REPORT) VALUES
+('CR001COMPRAIMPDET', 'CR001', 1, 'B16.PTO, ''050 190 060 020 NOR 09 SS'', '''', ''xlLeft''', '', ''),
+('CR001COMPRAIMPDET', 'CR001', 2, 'A5.DESCR, ''110 190 200 020 NOR 09 SS'', '''', ''xlLeft''', '', ''),
+('CR001COMPRAIMPDET', 'CR001', 3, 'B16.CANT, ''310 190 070 020 NOR 09 SS'', ''#,##0.00'', ''xlRight''', '', ''),
+('CR001COMPRAIMPDET', 'CR001', 4, 'B16.PRECIO, ''380 190 080 020 NOR 09 SS'', ''#,##0.00'', ''xlRight''', '', ''),
+('CR001COMPRAIMPDET', 'CR001', 5, 'B16.CANT * B16.PRECIO, ''460 190 090 020 NOR 09 SS'', ''#,##0.00'', ''xlRight''', '', '')
+GO
+INSERT INTO cr_parametrorep (NAME, COMPANY, CLASS, TABLESREPORT, CRITERIAREPORT, ORDERBYREPORT, TITTLE, SUBDETALLE, ORDEN) VALUES ('CR001COMPRAIMPFIN', 'CR001', 'IMP', 'from cr_table16 A7', 'where A7.TIPO = ''C'' AND A7.COMPANY = ''CR001''', '', 'COMPRAIMPFIN', '1', 0)
+INSERT INTO cr_parametrorepdet (NAME, COMPANY, ORDER_REPORT, FIELD_REPORT, FORMAT_REPORT, ALIGNMENT_REPORT) VALUES
+('CR001COMPRAIMPFIN', 'CR001', 1, '''Subtotal'', ''330 0030 120 020 NOR 10 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001COMPRAIMPFIN', 'CR001', 2, 'A7.VALOR1, ''430 0030 120 020 NOR 10 SSNN'', ''#,##0.00'', ''xlRight''', '', ''),
+('CR001COMPRAIMPFIN', 'CR001', 3, '''IVA'', ''330 0055 120 020 NOR 10 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001COMPRAIMPFIN', 'CR001', 4, 'A7.VALOR2, ''430 0055 120 020 NOR 10 SSNN'', ''#,##0.00'', ''xlRight''', '', ''),
+('CR001COMPRAIMPFIN', 'CR001', 5, '''Total a pagar'', ''330 0080 120 020 NEG 10 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001COMPRAIMPFIN', 'CR001', 6, 'A7.VAL_TOTAL, ''430 0080 120 020 NEG 10 SSNN'', ''#,##0.00'', ''xlRight''', '', '')
+GO
+INSERT INTO cr_parametrorep (NAME, COMPANY, CLASS, TABLESREPORT, CRITERIAREPORT, ORDERBYREPORT, TITTLE, SUBDETALLE, ORDEN) VALUES ('CR001O_COMPRAIMP', 'CR001', 'IMP', 'from cr_table29 A7 LEFT JOIN cr_table12 A12 ON A12.DOCUMENT = A7.COMPANY + A7.PROVEEDOR', 'where A7.COMPANY = ''CR001''', '', 'O_COMPRAIMP', '1', 0)
+INSERT INTO cr_parametrorepdet (NAME, COMPANY, ORDER_REPORT, FIELD_REPORT, FORMAT_REPORT, ALIGNMENT_REPORT) VALUES
+('CR001O_COMPRAIMP', 'CR001', 1, '''ORDEN DE COMPRA'', ''050 0020 500 020 NEG 14 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001O_COMPRAIMP', 'CR001', 2, '''Orden No. '' + CAST(A7.DOC_COMP AS VARCHAR(20)), ''050 0060 250 020 NEG 11 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001O_COMPRAIMP', 'CR001', 3, '''Fecha: '' + CONVERT(VARCHAR(10), A7.[NOW], 120), ''330 0060 220 020 NOR 10 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001O_COMPRAIMP', 'CR001', 4, '''Proveedor: '' + ISNULL(A12.NAME, '''') + '' ('' + ISNULL(A7.PROVEEDOR, '''') + '')'', ''050 0085 500 020 NOR 10 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001O_COMPRAIMP', 'CR001', 5, '''Plazo (días): '' + ISNULL(A7.FORMA_PAGO, ''''), ''050 0110 250 020 NOR 10 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001O_COMPRAIMP', 'CR001', 6, '''Observaciones: '' + ISNULL(A7.OBSERV, ''''), ''050 0135 500 020 NOR 10 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001O_COMPRAIMP', 'CR001', 7, '''Código'', ''050 0165 060 020 NEG 09 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001O_COMPRAIMP', 'CR001', 8, '''Descripción'', ''110 0165 200 020 NEG 09 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001O_COMPRAIMP', 'CR001', 9, '''Cantidad'', ''310 0165 070 020 NEG 09 SSNN'', '''', ''xlRight''', '', ''),
+('CR001O_COMPRAIMP', 'CR001', 10, '''Costo'', ''380 0165 080 020 NEG 09 SSNN'', '''', ''xlRight''', '', ''),
+('CR001O_COMPRAIMP', 'CR001', 11, '''Total'', ''460 0165 090 020 NEG 09 SSNN'', '''', ''xlRight''', '', '')
+GO
+INSERT INTO cr_parametrorep (NAME, COMPANY, CLASS, TABLESREPORT, CRITERIAREPORT, ORDERBYREPORT, TITTLE, SUBDETALLE, ORDEN) VALUES ('CR001O_COMPRAIMPDET', 'CR001', 'IMP', 'from cr_table29 A7, cr_table29det B29', 'where A7.DOCUMENT = B29.DOCUMENT AND A7.COMPANY = ''CR001''', ' ORDER BY B29.PTO', 'O_COMPRAIMPDET', '1', 0)
+INSERT INTO cr_parametrorepdet (NAME, COMPANY, ORDER_REPORT, FIELD_REPORT, FORMAT_REPORT, ALIGNMENT_REPORT) VALUES
+('CR001O_COMPRAIMPDET', 'CR001', 1, 'B29.PTO, ''050 190 060 020 NOR 09 SS'', '''', ''xlLeft''', '', ''),
+('CR001O_COMPRAIMPDET', 'CR001', 2, 'B29.DESCR, ''110 190 200 020 NOR 09 SS'', '''', ''xlLeft''', '', ''),
+('CR001O_COMPRAIMPDET', 'CR001', 3, 'B29.CANT, ''310 190 070 020 NOR 09 SS'', ''#,##0.00'', ''xlRight''', '', ''),
+('CR001O_COMPRAIMPDET', 'CR001', 4, 'B29.PRECIO, ''380 190 080 020 NOR 09 SS'', ''#,##0.00'', ''xlRight''', '', ''),
+('CR001O_COMPRAIMPDET', 'CR001', 5, 'B29.CANT * B29.PRECIO, ''460 190 090 020 NOR 09 SS'', ''#,##0.00'', ''xlRight''', '', '')
+GO
+INSERT INTO cr_parametrorep (NAME, COMPANY, CLASS, TABLESREPORT, CRITERIAREPORT, ORDERBYREPORT, TITTLE, SUBDETALLE, ORDEN) VALUES ('CR001O_COMPRAIMPFIN', 'CR001', 'IMP', 'from cr_table29 A7', 'where A7.COMPANY = ''CR001''', '', 'O_COMPRAIMPFIN', '1', 0)
+INSERT INTO cr_parametrorepdet (NAME, COMPANY, ORDER_REPORT, FIELD_REPORT, FORMAT_REPORT, ALIGNMENT_REPORT) VALUES
+('CR001O_COMPRAIMPFIN', 'CR001', 1, '''Total'', ''330 0030 120 020 NEG 10 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001O_COMPRAIMPFIN', 'CR001', 2, 'A7.VAL_TOTAL, ''430 0030 120 020 NEG 10 SSNN'', ''#,##0.00'', ''xlRight''', '', '')
+GO
+INSERT INTO cr_parametrorep (NAME, COMPANY, CLASS, TABLESREPORT, CRITERIAREPORT, ORDERBYREPORT, TITTLE, SUBDETALLE, ORDEN) VALUES ('CR001NDIMP', 'CR001', 'IMP', 'from cr_table17 A7 LEFT JOIN cr_table12 A12 ON A12.DOCUMENT = A7.COMPANY + A7.PROVEEDOR', 'where A7.COMPANY = ''CR001''', '', 'NDIMP', '1', 0)
+INSERT INTO cr_parametrorepdet (NAME, COMPANY, ORDER_REPORT, FIELD_REPORT, FORMAT_REPORT, ALIGNMENT_REPORT) VALUES
+('CR001NDIMP', 'CR001', 1, '''NOTA DÉBITO A PROVEEDOR'', ''050 0020 500 020 NEG 14 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001NDIMP', 'CR001', 2, '''Nota débito No. '' + CAST(A7.DOC_COMP AS VARCHAR(20)), ''050 0060 250 020 NEG 11 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001NDIMP', 'CR001', 3, '''Fecha: '' + CONVERT(VARCHAR(10), A7.[NOW], 120), ''330 0060 220 020 NOR 10 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001NDIMP', 'CR001', 4, '''Proveedor: '' + ISNULL(A12.NAME, '''') + '' ('' + ISNULL(A7.PROVEEDOR, '''') + '')'', ''050 0085 500 020 NOR 10 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001NDIMP', 'CR001', 5, '''Observaciones: '' + ISNULL(A7.OBSERV, ''''), ''050 0135 500 020 NOR 10 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001NDIMP', 'CR001', 6, '''Compra'', ''050 0165 060 020 NEG 09 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001NDIMP', 'CR001', 7, '''Descripción'', ''110 0165 200 020 NEG 09 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001NDIMP', 'CR001', 8, '''Cantidad'', ''310 0165 070 020 NEG 09 SSNN'', '''', ''xlRight''', '', ''),
+('CR001NDIMP', 'CR001', 9, '''Costo'', ''380 0165 080 020 NEG 09 SSNN'', '''', ''xlRight''', '', ''),
+('CR001NDIMP', 'CR001', 10, '''Total'', ''460 0165 090 020 NEG 09 SSNN'', '''', ''xlRight''', '', '')
+GO
+INSERT INTO cr_parametrorep (NAME, COMPANY, CLASS, TABLESREPORT, CRITERIAREPORT, ORDERBYREPORT, TITTLE, SUBDETALLE, ORDEN) VALUES ('CR001NDIMPDET', 'CR001', 'IMP', 'from cr_table17 A7, cr_table17det B17, cr_table5 A5', 'where A7.DOCUMENT = B17.DOCUMENT AND A7.COMPANY = ''CR001'' AND A5.DOCUMENT = B17.PTO', ' ORDER BY B17.PTO', 'NDIMPDET', '1', 0)
+INSERT INTO cr_parametrorepdet (NAME, COMPANY, ORDER_REPORT, FIELD_REPORT, FORMAT_REPORT, ALIGNMENT_REPORT) VALUES
+('CR001NDIMPDET', 'CR001', 1, 'B17.COMPRA, ''050 190 060 020 NOR 09 SS'', '''', ''xlLeft''', '', ''),
+('CR001NDIMPDET', 'CR001', 2, 'A5.DESCR, ''110 190 200 020 NOR 09 SS'', '''', ''xlLeft''', '', ''),
+('CR001NDIMPDET', 'CR001', 3, 'B17.CANT, ''310 190 070 020 NOR 09 SS'', ''#,##0.00'', ''xlRight''', '', ''),
+('CR001NDIMPDET', 'CR001', 4, 'B17.PRECIO, ''380 190 080 020 NOR 09 SS'', ''#,##0.00'', ''xlRight''', '', ''),
+('CR001NDIMPDET', 'CR001', 5, 'B17.CANT * B17.PRECIO, ''460 190 090 020 NOR 09 SS'', ''#,##0.00'', ''xlRight''', '', '')
+GO
+INSERT INTO cr_parametrorep (NAME, COMPANY, CLASS, TABLESREPORT, CRITERIAREPORT, ORDERBYREPORT, TITTLE, SUBDETALLE, ORDEN) VALUES ('CR001NDIMPFIN', 'CR001', 'IMP', 'from cr_table17 A7', 'where A7.COMPANY = ''CR001''', '', 'NDIMPFIN', '1', 0)
+INSERT INTO cr_parametrorepdet (NAME, COMPANY, ORDER_REPORT, FIELD_REPORT, FORMAT_REPORT, ALIGNMENT_REPORT) VALUES
+('CR001NDIMPFIN', 'CR001', 1, '''Total'', ''330 0030 120 020 NEG 10 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001NDIMPFIN', 'CR001', 2, 'A7.TOTAL_ND, ''430 0030 120 020 NEG 10 SSNN'', ''#,##0.00'', ''xlRight''', '', '')
+GO
+INSERT INTO cr_parametrorep (NAME, COMPANY, CLASS, TABLESREPORT, CRITERIAREPORT, ORDERBYREPORT, TITTLE, SUBDETALLE, ORDEN) VALUES ('CR001TRASLADOIMP', 'CR001', 'IMP', 'from cr_table20 A7', 'where A7.COMPANY = ''CR001''', '', 'TRASLADOIMP', '1', 0)
+INSERT INTO cr_parametrorepdet (NAME, COMPANY, ORDER_REPORT, FIELD_REPORT, FORMAT_REPORT, ALIGNMENT_REPORT) VALUES
+('CR001TRASLADOIMP', 'CR001', 1, '''TRASLADO ENTRE BODEGAS'', ''050 0020 500 020 NEG 14 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001TRASLADOIMP', 'CR001', 2, '''Traslado No. '' + CAST(A7.DOC_COMP AS VARCHAR(20)), ''050 0060 250 020 NEG 11 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001TRASLADOIMP', 'CR001', 3, '''Fecha: '' + CONVERT(VARCHAR(10), A7.FECHAING, 120), ''330 0060 220 020 NOR 10 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001TRASLADOIMP', 'CR001', 4, '''De la bodega '' + ISNULL(A7.BODSAL, '''') + '' a la bodega '' + ISNULL(A7.BODENT, ''''), ''050 0085 500 020 NOR 10 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001TRASLADOIMP', 'CR001', 5, '''Observaciones: '' + ISNULL(A7.OBSERV, ''''), ''050 0135 500 020 NOR 10 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001TRASLADOIMP', 'CR001', 6, '''Código'', ''050 0165 060 020 NEG 09 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001TRASLADOIMP', 'CR001', 7, '''Descripción'', ''110 0165 200 020 NEG 09 SSNN'', '''', ''xlLeft''', '', ''),
+('CR001TRASLADOIMP', 'CR001', 8, '''Cantidad'', ''310 0165 070 020 NEG 09 SSNN'', '''', ''xlRight''', '', '')
+GO
+INSERT INTO cr_parametrorep (NAME, COMPANY, CLASS, TABLESREPORT, CRITERIAREPORT, ORDERBYREPORT, TITTLE, SUBDETALLE, ORDEN) VALUES ('CR001TRASLADOIMPDET', 'CR001', 'IMP', 'from cr_table20 A7, cr_table5 A5', 'where A5.DOCUMENT = A7.COMPANY + A7.PTO AND A7.COMPANY = ''CR001''', ' ORDER BY A7.PTO', 'TRASLADOIMPDET', '1', 0)
+INSERT INTO cr_parametrorepdet (NAME, COMPANY, ORDER_REPORT, FIELD_REPORT, FORMAT_REPORT, ALIGNMENT_REPORT) VALUES
+('CR001TRASLADOIMPDET', 'CR001', 1, 'A7.PTO, ''050 190 060 020 NOR 09 SS'', '''', ''xlLeft''', '', ''),
+('CR001TRASLADOIMPDET', 'CR001', 2, 'A5.DESCR, ''110 190 200 020 NOR 09 SS'', '''', ''xlLeft''', '', ''),
+('CR001TRASLADOIMPDET', 'CR001', 3, 'A7.CANT, ''310 190 070 020 NOR 09 SS'', ''#,##0.00'', ''xlRight''', '', '')
+GO
