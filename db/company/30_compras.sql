@@ -277,6 +277,11 @@ BEGIN
 END
 GO
 
+-- The labels of company CR024 (BARCODE) print the name before the first "_" of the product's
+-- description under its QR code; a product named that way.
+INSERT INTO cr_table5 (DOCUMENT, DESCR, COMPANY, OBSERV, VALOR1, VALOR2, GRUPO1, GRUPO2, GRUPO3, VALOR3, UND_MED, ACTIVO, REFERENCIA, IVA, [USER], TIP_IMPUESTO, BRANDNAME, MODELNAME, VALOR4, DESCUENTO) VALUES ('CR024104', 'CAMISA_AZUL TALLA M', 'CR024', '', 35000, 32000, 'ROPA', '', '', 15000, 'UND', '1', '7700000000104', 19, 'etiquetas@calvato.co', '01', '', '', 0, 0)
+GO
+
 -- Screen layouts of the purchase modes (company CR001; 99_copias.sql copies them): a caption
 -- (rLb_n) over each field, the lines entered below them, the list and its columns (CLVn_), the
 -- totals on the right.
