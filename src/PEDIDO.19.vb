@@ -243,7 +243,7 @@ falloerror:
                 ' In edit mode, rows matching the delete key are removed and then every list row
                 ' is inserted again. An error between the two steps leaves the deletions in place.
                 Sql.CommandText = "Delete from [cr_table5det] where DOCUMENT = @camp1 AND COMPANY = @camp2"
-                Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = codempresa & rLb_12.Text
+                Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = codempresa & Lb_12.Text
                 Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = codempresa
                 Sql.Connection = datConnection
                 ' ExecuteReader is used for a statement that returns no rows, so the reader still

@@ -502,6 +502,7 @@ Partial Public Class PEDIDO
         End If
 
         TB_4.Text = Format(Date.Now, "yyyy-MM-dd")
+        fecha_pago = Date.Now
         TB_14.Focus()
     End Sub
 

@@ -37,7 +37,7 @@ Partial Public Class PEDIDO
             ElseIf nameform = "PAGO2" And fromcontrl = "TB_16" Then
                 Lb_12.Text = rrLbx_3.SelectedItems.Item(0).Text
                 TB_16.Text = rrLbx_3.SelectedItems.Item(0).SubItems(1).Text
-            ElseIf nameform = "COMPRA" And fromcontrl = "TB_14" Then
+            ElseIf (nameform = "COMPRA" Or nameform = "O_COMPRA") And fromcontrl = "TB_14" Then
                 Lb_12.Text = rrLbx_3.SelectedItems.Item(0).Text
                 TB_14.Text = rrLbx_3.SelectedItems.Item(0).SubItems(1).Text
             ElseIf nameform = "FACTURA" And fromcontrl = "TB_52" Then

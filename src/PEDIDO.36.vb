@@ -49,9 +49,9 @@ Partial Public Class PEDIDO
         If recSet.HasRows Then
             While recSet.Read = True
                 it4 = New ListViewItem(rLbx_2.Items.Count + 1)
-                it4.SubItems.Add(Trim(recSet().Item(0)))
-                it4.SubItems.Add(recSet().Item(1))
-                it4.SubItems.Add(FormatNumber(recSet().Item(2), 2))
+                it4.SubItems.Add(Trim(recSet.Item(0)))
+                it4.SubItems.Add(recSet.Item(1))
+                it4.SubItems.Add(FormatNumber(recSet.Item(2), 2))
                 rLbx_2.Items.Add(it4)
             End While
         End If
@@ -94,7 +94,7 @@ Partial Public Class PEDIDO
             Sql.Parameters.Clear()
             If recSet.HasRows Then
                 recSet.Read()
-                Me.TB_14.Text = recSet().Item(0)
+                Me.TB_14.Text = recSet.Item(0)
             End If
             recSet.Close()
         ElseIf nameform = "GASTO" Then
@@ -118,7 +118,7 @@ Partial Public Class PEDIDO
             Sql.Parameters.Clear()
             If recSet.HasRows Then
                 recSet.Read()
-                Me.TB_14.Text = recSet().Item(0)
+                Me.TB_14.Text = recSet.Item(0)
             End If
             recSet.Close()
         ElseIf nameform = "NC" Or nameform = "NDE" Then
@@ -294,17 +294,17 @@ Partial Public Class PEDIDO
 
         If recSet.HasRows Then
             recSet.Read()
-            consec_id = recSet().Item(0)
+            consec_id = recSet.Item(0)
 
-            If Not IsDBNull(recSet().Item(5)) Then
-                If recSet().Item(5) = "S" Then
-                    Dim descr As Object = recSet().Item(4)
+            If Not IsDBNull(recSet.Item(5)) Then
+                If recSet.Item(5) = "S" Then
+                    Dim descr As Object = recSet.Item(4)
                     MsgBox(aviso16 & descr, MsgBoxStyle.Exclamation, "CalvaTo")
                 End If
             End If
 
-            Me.Lb_3.Text = Format(recSet().Item(2), "yyyy/MM/dd")
-            Me.TB_10.Text = recSet().Item(7)
+            Me.Lb_3.Text = Format(recSet.Item(2), "yyyy/MM/dd")
+            Me.TB_10.Text = recSet.Item(7)
 
             recSet.Close()
 
@@ -328,28 +328,28 @@ Partial Public Class PEDIDO
                 While recSet.Read
 
                     it4 = New ListViewItem(rLbx_2.Items.Count + 1)
-                    it4.SubItems.Add(recSet().Item(2))
+                    it4.SubItems.Add(recSet.Item(2))
 
                     ' Mid is 1-based: PTO is shown from its sixth character, at most ten
                     ' characters.
-                    it4.SubItems.Add(Trim(Mid(recSet().Item(3), 6, 10)))
-                    it4.SubItems.Add(recSet().Item(7))
-                    it4.SubItems.Add(FormatNumber(recSet().Item(5), 2))
-                    it4.SubItems.Add(FormatNumber(recSet().Item(4), 2))
+                    it4.SubItems.Add(Trim(Mid(recSet.Item(3), 6, 10)))
+                    it4.SubItems.Add(recSet.Item(7))
+                    it4.SubItems.Add(FormatNumber(recSet.Item(5), 2))
+                    it4.SubItems.Add(FormatNumber(recSet.Item(4), 2))
                     rLbx_2.Items.Add(it4)
 
                     ' Header values arrive on every joined row and are rewritten each time, so the
                     ' last row's values are the ones left.
-                    If Not IsDBNull(recSet().Item(9)) Then
-                        porc_iva = recSet().Item(9)
+                    If Not IsDBNull(recSet.Item(9)) Then
+                        porc_iva = recSet.Item(9)
                     Else
                         porc_iva = 0
                     End If
                     TB_7.Text = FormatNumber(porc_iva, 2)
-                    TB_1.Text = recSet().Item(2)
+                    TB_1.Text = recSet.Item(2)
 
-                    If Not IsDBNull(recSet().Item(10)) Then
-                        Me.rte_fte = recSet().Item(10)
+                    If Not IsDBNull(recSet.Item(10)) Then
+                        Me.rte_fte = recSet.Item(10)
                         Me.TB_36.Text = FormatNumber(Me.rte_fte, 2)
                     Else
                         ' When VR_1 is null, TB_36 is not cleared and keeps whatever it showed
@@ -357,8 +357,8 @@ Partial Public Class PEDIDO
                         Me.rte_fte = 0
                     End If
 
-                    If Not IsDBNull(recSet().Item(11)) Then
-                        Me.rte_iva = recSet().Item(11)
+                    If Not IsDBNull(recSet.Item(11)) Then
+                        Me.rte_iva = recSet.Item(11)
                         Me.TB_37.Text = rte_iva
                     Else
                         Me.rte_iva = 0

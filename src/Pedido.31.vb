@@ -123,7 +123,7 @@ mierror:
         ElseIf nameform = "PAGO2" Then
             fromcontrl = "TB_14"
             tabla = "cr_table12"
-        ElseIf nameform = "COMPRA" Or nameform = "NUEVO_GASTO" Then
+        ElseIf nameform = "COMPRA" Or nameform = "NUEVO_GASTO" Or nameform = "O_COMPRA" Then
             fromcontrl = "TB_14"
             tabla = "cr_table12"
         ElseIf nameform = "FACTURA" Or nameform = "COBRO" Or nameform = "PEDIDO" Or nameform = "PRESTAMO" Or nameform = "PAGOPRESTAMO" Then
