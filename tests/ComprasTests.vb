@@ -159,6 +159,7 @@ Public Class ComprasTests
     Public Sub AnAdjustmentTakesStockOutOfAWarehouse()
         EnPrograma(Sub()
                        Entrar(Catalogo)
+                       Dim stock = Existencia("CR001102")
                        Dim p = Abrir(Keys.D4)
                        Escribir(Ctl(Of TextBox)(p, "TB_10"), "Conteo fisico")
                        Linea(p, "EXCLUIDO", "-2")
@@ -166,6 +167,7 @@ Public Class ComprasTests
                        Tecla(p, Keys.A Or Keys.Alt)
                        Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error"))
                        Assert.Equal(-2.0, Valor("SELECT CANT FROM cr_table18 WHERE COMPANY = 'CR001' AND PTO = '102' AND BODEGA = '1' AND OBSERV = 'Conteo fisico'"))
+                       Assert.Equal(stock - 2, Existencia("CR001102"))
                    End Sub)
     End Sub
 
@@ -265,7 +267,7 @@ Public Class ComprasTests
                        Escribir(Ctl(Of TextBox)(p, "TB_1"), "501")
                        Ctl(Of ComboBox)(p, "CB_31").Text = "0"
                        Ctl(Of ComboBox)(p, "CB_30").Text = "CAJA"
-                       Linea(p, "GRAVADO", "1", "5000")
+                       Linea(p, "SERVICIO", "1", "5000")
                        Tecla(p, Keys.A Or Keys.Alt)
                        Assert.Equal({"El campo Código del proveedor es obligatorio."}, Mensajes)
                        Assert.Equal(compras, CInt(Valor("SELECT COUNT(*) FROM cr_table16")))

@@ -1,7 +1,8 @@
 -- Views the program reads.
 
 -- Stock movements per product (PEDIDO.52: last purchase price and supplier, and the stock as
--- SUM(CANT)). PTO is COMPANY + product code; purchases add, invoiced quantities subtract.
+-- SUM(CANT)). PTO is COMPANY + product code; purchases add, invoiced quantities subtract, stock
+-- adjustments add their signed quantity, returns to the supplier (debit notes) subtract.
 CREATE VIEW cr_view1 AS
 SELECT A16.COMPANY, A16.COMPANY + B16.PTO AS PTO, A16.DOC_COMP, 'COMPRA' AS MVTO,
        B16.CANT, B16.PRECIO, A16.[NOW]
@@ -14,6 +15,15 @@ SELECT A7.COMPANY, B7.PTO, A7.DOC_COMP, 'VENTA' AS MVTO,
 FROM cr_table7 A7, cr_table7det B7
 WHERE A7.DOCUMENT = B7.DOCUMENT
   AND (A7.ANNUL IS NULL OR A7.ANNUL <> 'S')
+UNION ALL
+SELECT A18.COMPANY, A18.COMPANY + A18.PTO, A18.DOC_COMP, 'AJUSTE', A18.CANT, A18.PRECIO, A18.[NOW]
+FROM cr_table18 A18
+WHERE (A18.ANNUL IS NULL OR A18.ANNUL <> 'S')
+UNION ALL
+SELECT A17.COMPANY, B17.PTO, A17.DOC_COMP, 'DEVOLUCION', 0 - B17.CANT, B17.PRECIO, A17.[NOW]
+FROM cr_table17 A17, cr_table17det B17
+WHERE A17.DOCUMENT = B17.DOCUMENT
+  AND (A17.ANNUL IS NULL OR A17.ANNUL <> 'S')
 GO
 
 -- Invoiced amount per invoice and client (PEDIDO.20: a client's balance is what was invoiced on
