@@ -141,6 +141,78 @@ Public Class ComprasTests
     End Sub
 
     <Fact>
+    Public Sub APurchaseOrderKeepsItsSupplierAndIsLoadedByNumber()
+        EnPrograma(Sub()
+                       Entrar(Catalogo)
+                       Dim p = Abrir(Keys.D1)
+                       Elegir(p, "TB_14", "PROVEEDOR")
+                       Ctl(Of ComboBox)(p, "CB_31").Text = "30"
+                       Elegir(p, "TB_16", "SERVICIO")
+                       Escribir(Ctl(Of TextBox)(p, "TB_8"), "6")
+                       Responder("Yes", "No", "OK")
+                       Tecla(p, Keys.A Or Keys.Alt)
+                       Dim numero = Valor("SELECT MAX(DOC_COMP) FROM cr_table29 WHERE COMPANY = 'CR001' AND PROVEEDOR = '900555111' AND FORMA_PAGO = '30'")
+                       Dim caja = Ctl(Of TextBox)(p, "TextBox52")
+                       caja.Text = numero.ToString()
+                       Tecla(caja, Keys.Enter)
+                       Assert.Equal("900555111", Ctl(Of Label)(p, "Lb_12").Text)
+                       Assert.Equal("6.00", Ctl(Of ListView)(p, "rLbx_2").Items(0).SubItems(3).Text)
+                       Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error"))
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AReturnToTheSupplierTakesTheStockOutAndIsLoadedByNumber()
+        EnPrograma(Sub()
+                       Entrar(Catalogo)
+                       Dim compra = CType(Comprar("EXCLUIDO", "4", "2500"), CalvaTo.PEDIDO).TextBox52.Text
+                       Dim stock = Existencia("CR001102")
+                       Abierto("PEDIDO").Close()
+                       Dim p = Abrir(Keys.D3)
+                       Dim tb1 = Ctl(Of TextBox)(p, "TB_1")
+                       tb1.Text = compra
+                       Tecla(tb1, Keys.Enter)
+                       Assert.Equal("PROVEEDOR DE PRUEBA", Ctl(Of TextBox)(p, "TB_14").Text)
+                       Linea(p, "EXCLUIDO", "1", "2500")
+                       Responder("Yes", "No", "OK")
+                       Tecla(p, Keys.A Or Keys.Alt)
+                       Assert.Equal(stock - 1, Existencia("CR001102"))
+                       Dim caja = Ctl(Of TextBox)(p, "TextBox52")
+                       caja.Text = Valor("SELECT MAX(A17.DOC_COMP) FROM cr_table17 A17, cr_table17det B17 WHERE A17.DOCUMENT = B17.DOCUMENT AND B17.COMPRA = @p0", compra).ToString()
+                       Tecla(caja, Keys.Enter)
+                       Assert.Equal(compra, Ctl(Of ListView)(p, "rLbx_2").Items(0).SubItems(1).Text)
+                       Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error"))
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AProductCompositionIsSavedChangedAndDeleted()
+        EnPrograma(Sub()
+                       Entrar(Catalogo)
+                       Tecla(Abierto("inicio"), Keys.D1 Or Keys.Alt)
+                       Tecla(Abierto("SubMenu_1"), Keys.D3 Or Keys.Alt)
+                       Dim p = Abierto("PEDIDO")
+                       Elegir(p, "TB_14", "SERVICIO")
+                       Linea(p, "GRAVADO", "2")
+                       Linea(p, "EXCLUIDO", "1")
+                       Responder("Yes", "OK")
+                       Tecla(p, Keys.A Or Keys.Alt)
+                       Elegir(p, "TB_14", "SERVICIO")
+                       Dim lineas = Ctl(Of ListView)(p, "rLbx_2")
+                       Assert.Equal(2, lineas.Items.Count)
+                       lineas.Items.RemoveAt(1)
+                       Responder("OK", "Yes", "OK")
+                       Tecla(p, Keys.A Or Keys.Alt)
+                       Assert.Equal(1, CInt(Valor("SELECT COUNT(*) FROM cr_table5det WHERE DOCUMENT = 'CR001103'")))
+                       Elegir(p, "TB_14", "SERVICIO")
+                       Responder("Yes", "OK")
+                       Tecla(p, Keys.X Or Keys.Alt)
+                       Assert.Equal(0, CInt(Valor("SELECT COUNT(*) FROM cr_table5det WHERE DOCUMENT = 'CR001103'")))
+                       Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error"))
+                   End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ATransferMovesTheLinesBetweenWarehouses()
         EnPrograma(Sub()
                        Entrar(Catalogo)
