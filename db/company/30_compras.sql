@@ -261,21 +261,6 @@ BEGIN
 END
 GO
 
--- spProcedimiento21_N: marks a data group (1 codes, 2 customers, 3 products, ...) for the other
--- users of the company to download again (SINC_W); group '0' clears the user's own marks.
--- Selects nothing. Shared with issue 10.
-CREATE PROCEDURE spProcedimiento21_N @emp VARCHAR(10), @grupo VARCHAR(1), @usu VARCHAR(100), @origen VARCHAR(1)
-AS
-BEGIN
-    SET NOCOUNT ON
-    IF @grupo = '0'
-        UPDATE cr_table2 SET SINC_W = '0000000' WHERE COMPANY = @emp AND MAIL = @usu
-    ELSE
-        UPDATE cr_table2 SET SINC_W = LEFT(ISNULL(SINC_W, '0000000') + '0000000', CAST(@grupo AS INT) - 1) + '1'
-            + SUBSTRING(ISNULL(SINC_W, '0000000') + '0000000', CAST(@grupo AS INT) + 1, 7 - CAST(@grupo AS INT))
-        WHERE COMPANY = @emp AND TIPO IN ('A', 'V') AND MAIL <> @usu
-END
-GO
 
 -- The labels of company CR024 (BARCODE) print the name before the first "_" of the product's
 -- description under its QR code; a product named that way.
