@@ -77,7 +77,10 @@ GO
 
 -- spProcedimiento13: the search pop-ups of PEDIDO, five rows from row @fila. @from 'TB_16' lists
 -- products (accounts for expenses and payroll), 'TB_14' lists the document's party: suppliers,
--- products (ASIGNNOV), accounts (GASTO) or clients. Shared with issue 8.
+-- products (ASIGNNOV), accounts (GASTO) or clients. Shared with issue 8; it replaces an earlier
+-- file's copy, this one covering the clients' search too.
+DROP PROCEDURE IF EXISTS spProcedimiento13
+GO
 CREATE PROCEDURE spProcedimiento13
     @opcion VARCHAR(20), @emp VARCHAR(10), @texto VARCHAR(100), @lb12 VARCHAR(30), @tipoemp VARCHAR(10),
     @fila VARCHAR(10), @from VARCHAR(10)
@@ -118,7 +121,7 @@ BEGIN
         SELECT APTO, NAME, TIPO, PASSW, DCTO_CCIAL, DAYS_PAYMENT, 0, 0, 0, TIP_TRIB
         FROM (SELECT APTO, NAME, TIPO, PASSW, ISNULL(DCTO_CCIAL, 0) AS DCTO_CCIAL, ISNULL(DAYS_PAYMENT, 0) AS DAYS_PAYMENT,
             ISNULL(TIP_TRIB, '1') AS TIP_TRIB, ROW_NUMBER() OVER (ORDER BY NAME) AS FILA FROM cr_table2
-            WHERE COMPANY = @emp AND TIPO <> 'A' AND TIPO <> 'V' AND (NAME LIKE @texto OR PASSW LIKE @texto)) AS T
+            WHERE COMPANY = @emp AND TIPO <> 'A' AND TIPO <> 'V' AND APTO <> '0000' AND (NAME LIKE @texto OR PASSW LIKE @texto)) AS T
         WHERE FILA > CAST(@fila AS INT) AND FILA <= CAST(@fila AS INT) + 5
 END
 GO
