@@ -164,6 +164,7 @@ Partial Public Class PEDIDO
                         If PrintDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
                             PrintDocument1.PrinterSettings = PrintDialog1.PrinterSettings
                             PrintPreviewDialog1.Document = PrintDocument1
+                            conectar_vista_previa()
                             PrintPreviewDialog1.ShowDialog()
                         End If
                     End If
@@ -173,6 +174,7 @@ Partial Public Class PEDIDO
                     If PrintDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
                         PrintDocument1.PrinterSettings = PrintDialog1.PrinterSettings
                         PrintPreviewDialog1.Document = PrintDocument1
+                        conectar_vista_previa()
                         PrintPreviewDialog1.ShowDialog()
                     End If
                 End If
@@ -268,6 +270,7 @@ Partial Public Class PEDIDO
                         If PrintDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
                             PrintDocument1.PrinterSettings = PrintDialog1.PrinterSettings
                             PrintPreviewDialog1.Document = PrintDocument1
+                            conectar_vista_previa()
                             PrintPreviewDialog1.ShowDialog()
                         End If
                     End If
@@ -277,12 +280,7 @@ Partial Public Class PEDIDO
                     If PrintDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
                         PrintDocument1.PrinterSettings = PrintDialog1.PrinterSettings
                         PrintPreviewDialog1.Document = PrintDocument1
-                        ' Mono's preview keeps its print button on a ToolBar whose click only writes to
-                        ' the console, so it is wired here to print the document (.NET's has none).
-                        For Each barra In PrintPreviewDialog1.Controls.OfType(Of ToolBar)()
-                            RemoveHandler barra.ButtonClick, AddressOf PrintPreviewDialog1_Imprimir
-                            AddHandler barra.ButtonClick, AddressOf PrintPreviewDialog1_Imprimir
-                        Next
+                        conectar_vista_previa()
                         PrintPreviewDialog1.ShowDialog()
                     End If
                 End If
@@ -296,6 +294,17 @@ Partial Public Class PEDIDO
                 MsgBox("Printing Operation Failed" & vbCrLf & ex.Message)
             End Try
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Mono's preview keeps its print button on a ToolBar whose click only writes to the console, so
+    ''' it is wired to print the document (.NET's preview has no ToolBar).
+    ''' </summary>
+    Private Sub conectar_vista_previa()
+        For Each barra In PrintPreviewDialog1.Controls.OfType(Of ToolBar)()
+            RemoveHandler barra.ButtonClick, AddressOf PrintPreviewDialog1_Imprimir
+            AddHandler barra.ButtonClick, AddressOf PrintPreviewDialog1_Imprimir
+        Next
     End Sub
 
     Private Sub PrintPreviewDialog1_Imprimir(sender As Object, e As ToolBarButtonClickEventArgs)

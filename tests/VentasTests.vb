@@ -349,4 +349,26 @@ Public Class VentasTests
                        Assert.True(SinErrores(), String.Join(" | ", Mensajes))
                    End Sub)
     End Sub
+
+    <Fact>
+    Public Sub PricesAreChangedWhileBuying()
+        EnPrograma(Sub()
+                       Entrar(Catalogo, "pedidos@calvato.co")
+                       Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf4"))
+                       Clic(Ctl(Of Button)(Abierto("SubMenu_3"), "CBTf11"))
+                       Dim f = Abierto("PEDIDO")
+                       Responder("Yes")
+                       Buscar(f, "TB_14", "PROVEEDOR")
+                       Linea(f, "GRAVADO", "5", "7000")
+                       Dim precios = Abierto("CHANGE_PRICES")
+                       Escribir(Ctl(Of TextBox)(precios, "TB_4"), "15000")
+                       Escribir(Ctl(Of TextBox)(precios, "TB_9"), "13000")
+                       Responder("Yes")
+                       Tecla(precios, Keys.A Or Keys.Alt)
+                       Dim producto = Leer("Select VALOR1, VALOR2 from cr_table5 WHERE DOCUMENT = 'CR020101'").Rows(0)
+                       Assert.Equal(15000.0, CDbl(producto(0)))
+                       Assert.Equal(13000.0, CDbl(producto(1)))
+                       Assert.True(SinErrores())
+                   End Sub)
+    End Sub
 End Class
