@@ -56,6 +56,7 @@ Partial Public Class REPORTES
       ' Any failure below, including RunWorkerAsync on a busy BackgroundWorker2, jumps to oye.
       ' That handler clears the parameters, closes an open connection and restores the title.
       On Error GoTo oye
+      PROGRESS.Close()
       If Not (e.Error Is Nothing) Then
          threat_in_iuse = ""
          reportename = ""

@@ -484,6 +484,8 @@ Salir:
                 fechafin = Date.Today
             End If
             Me.Text = "Procesando reporte...."
+            PROGRESS.tipoprogress = "S"
+            PROGRESS.Show(Me)
 
             'aqui se hace scroll del los registros.entra a la rutina de multiproceso
             Me.BackgroundWorker1.WorkerSupportsCancellation = True

@@ -118,6 +118,8 @@ L0:
                 End If
 
                 Me.Text = "Procesando reporte...."
+                PROGRESS.tipoprogress = "S"
+                PROGRESS.Show(Me)
 
                 'Despliega para que el ciclo for continue iterrumpiendo.
                 BackgroundWorker1.WorkerSupportsCancellation = True
@@ -374,6 +376,8 @@ L0:
         End If
 
         Me.Text = "Procesando reporte...."
+        PROGRESS.tipoprogress = "S"
+        PROGRESS.Show(Me)
 
         'Despliega para que el ciclo for continue iterrumpiendo.
         BackgroundWorker1.WorkerSupportsCancellation = True

@@ -241,7 +241,11 @@ Partial Public Class REPORTES
             Cursor.Current = Cursors.Default
             ' This runs even when saving failed. ArchivoExcel may then be empty, and Explorer
             ' opens with only the folder selected.
-            Process.Start("explorer.exe", "/select," & folderPath & ArchivoExcel)
+            ' Where no file explorer can be started (Mono), the saved file stays where it is.
+            Try
+                Process.Start("explorer.exe", "/select," & folderPath & ArchivoExcel)
+            Catch ex As System.ComponentModel.Win32Exception
+            End Try
 
         End Try
     End Sub
@@ -322,6 +326,12 @@ Partial Public Class REPORTES
             If (PrintDialog1.ShowDialog = DialogResult.OK) Then
                 PrintDocument1.PrinterSettings = PrintDialog1.PrinterSettings
                 PrintPreviewDialog1.Document = PrintDocument1
+                ' Mono's preview keeps its print button on a ToolBar whose click only writes to the
+                ' console, so it is wired here to print the document (.NET's preview has none).
+                For Each barra In PrintPreviewDialog1.Controls.OfType(Of ToolBar)()
+                    RemoveHandler barra.ButtonClick, AddressOf PrintPreviewDialog1_Imprimir
+                    AddHandler barra.ButtonClick, AddressOf PrintPreviewDialog1_Imprimir
+                Next
                 PrintPreviewDialog1.ShowDialog()
             End If
 
@@ -332,11 +342,83 @@ Partial Public Class REPORTES
     End Sub
 
     Private Sub filtrarcol()
-        Throw New NotImplementedException("issue 11 (reports): filtrarcol")
+        ' Filters the report's rows by the column of the current cell; FILTRO takes the text.
+        If ds.Tables.Count = 0 Or DataGridView1.CurrentCell Is Nothing Then Exit Sub
+        FILTRO.Close()
+        FILTRO.columna = DataGridView1.Columns(DataGridView1.CurrentCell.ColumnIndex).DataPropertyName
+        FILTRO.rLb_1.Text = DataGridView1.Columns(DataGridView1.CurrentCell.ColumnIndex).HeaderText
+        FILTRO.Show(Me)
     End Sub
 
     Private Sub pasartxt()
-        Throw New NotImplementedException("issue 11 (reports): pasartxt")
+        ' The grid as shown, headers first, goes to a tab-separated text file in the company's
+        ' folder, named like the Excel export.
+        If CB_2.Text = "" Then
+            MsgBox(av_246)
+            Exit Sub
+        End If
+        Dim folderPath As String = "C:\CalvaTo\" & codempresa & "\Texto\"
+        If Not IO.Directory.Exists(folderPath) Then IO.Directory.CreateDirectory(folderPath)
+        Dim archivo As String = folderPath & av_337 & CB_2.Text & av_338 & Replace(TB_3.Text, "/", "_") & av_339 & Replace(TB_4.Text, "/", "_") & ".txt"
+        Using sw As New IO.StreamWriter(archivo, False, System.Text.Encoding.UTF8)
+            sw.WriteLine(String.Join(vbTab, DataGridView1.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.HeaderText)))
+            For Each row As DataGridViewRow In DataGridView1.Rows
+                sw.WriteLine(String.Join(vbTab, row.Cells.Cast(Of DataGridViewCell).Select(Function(c) Convert.ToString(c.FormattedValue))))
+            Next
+        End Using
+        MsgBox(archivo)
+    End Sub
+
+    Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
+        ' The grid as shown: a title line, the column headers on every page, then as many rows as
+        ' fit. The Static row and page numbers carry over between the pages of one job and are
+        ' reset on its last page, so the preview and the print that follows both start at row 0.
+        Static fila As Integer = 0
+        Static pagina As Integer = 0
+        Dim fuente As New Font("Arial", 8)
+        Dim negrita As New Font("Arial", 8, FontStyle.Bold)
+        Dim alto As Single = fuente.GetHeight(e.Graphics) + 4
+        Dim y As Single = e.MarginBounds.Top
+        Dim columnas = DataGridView1.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).ToList()
+        ' Column widths are scaled from the grid so that all columns fill the printable width.
+        Dim escala As Single = e.MarginBounds.Width / Math.Max(1, columnas.Sum(Function(c) c.Width))
+        Dim derecha As New StringFormat With {.Alignment = StringAlignment.Far, .Trimming = StringTrimming.EllipsisCharacter}
+        Dim izquierda As New StringFormat With {.Trimming = StringTrimming.EllipsisCharacter}
+        pagina = pagina + 1
+        e.Graphics.DrawString(empresa & "   " & CB_2.Text & "   " & TB_3.Text & " - " & TB_4.Text & "   PAG " & pagina, negrita, Brushes.Black, e.MarginBounds.Left, y)
+        y = y + alto * 2
+        Dim x As Single = e.MarginBounds.Left
+        For Each col In columnas
+            Dim celda As New RectangleF(x, y, col.Width * escala, alto)
+            e.Graphics.FillRectangle(Brushes.LightGray, celda)
+            e.Graphics.DrawString(col.HeaderText, negrita, Brushes.Black, celda, izquierda)
+            x = x + celda.Width
+        Next
+        y = y + alto
+        Do While fila < DataGridView1.Rows.Count AndAlso y + alto <= e.MarginBounds.Bottom
+            x = e.MarginBounds.Left
+            For Each col In columnas
+                Dim celda As New RectangleF(x, y, col.Width * escala, alto)
+                Dim alineacion = col.DefaultCellStyle.Alignment
+                e.Graphics.DrawString(Convert.ToString(DataGridView1.Rows(fila).Cells(col.Index).FormattedValue), fuente, Brushes.Black, celda,
+                    If(alineacion = DataGridViewContentAlignment.BottomRight Or alineacion = DataGridViewContentAlignment.TopRight Or alineacion = DataGridViewContentAlignment.MiddleRight, derecha, izquierda))
+                x = x + celda.Width
+            Next
+            y = y + alto
+            fila = fila + 1
+        Loop
+        If fila < DataGridView1.Rows.Count Then
+            e.HasMorePages = True
+        Else
+            e.HasMorePages = False
+            fila = 0
+            pagina = 0
+        End If
+    End Sub
+
+    Private Sub PrintPreviewDialog1_Imprimir(sender As Object, e As ToolBarButtonClickEventArgs)
+        ' The print button of the preview (the first one of its tool bar) prints the document.
+        If e.Button Is CType(sender, ToolBar).Buttons(0) Then PrintDocument1.Print()
     End Sub
 
 End Class

@@ -284,4 +284,9 @@ Partial Public Class REPORTES
             Chart1.Dock = DockStyle.Fill
         End If
     End Sub
+
+    Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
+        ' Lb_2 under the buttons shows the time of day.
+        Lb_2.Text = Format(Now, "hh:mm:ss tt")
+    End Sub
 End Class
