@@ -75,7 +75,7 @@ Partial Public Class REPORTES
          ds.Tables.Clear()
 
          Lb_8.Text = "Registros"
-         DataGridView1.DataSource = ""
+         DataGridView1.DataSource = Nothing
 
          reportename = ""
          threat_in_iuse = ""

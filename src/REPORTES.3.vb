@@ -22,14 +22,14 @@ Partial Public Class REPORTES
         If Not (e1.Error Is Nothing) Then
             ds.Tables.Clear()
             Lb_8.Text = "Registros"
-            DataGridView1.DataSource = ""
+            DataGridView1.DataSource = Nothing
             reportename = ""
             Me.Text = titulo
             MessageBox.Show(e1.Error.Message)
         ElseIf e1.Cancelled Then
             ds.Tables.Clear()
             Lb_8.Text = "Registros"
-            DataGridView1.DataSource = ""
+            DataGridView1.DataSource = Nothing
             reportename = ""
             Me.Text = titulo
             MessageBox.Show("Task cancelled!")

@@ -14,7 +14,7 @@ Partial Public Class REPORTES
         On Error GoTo Salir
 
         Lb_8.Text = "Registros"
-        DataGridView1.DataSource = ""
+        DataGridView1.DataSource = Nothing
 
         reportename = ""
         rrLbx_32.Items.Clear()
@@ -49,7 +49,6 @@ Partial Public Class REPORTES
         Sql4.Parameters.Clear()
 
         If recSet4.HasRows Then
-            DataGridView1.DataSource = ""
             DataGridView1.DataSource = Nothing
             Dim i_reng As Integer = 0
 

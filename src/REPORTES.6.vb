@@ -20,7 +20,7 @@ Partial Public Class REPORTES
         ' and field visibility are kept.
         If ing_solo_local = "S" Then
             Lb_8.Text = "Registros"
-            DataGridView1.DataSource = ""
+            DataGridView1.DataSource = Nothing
             reportename = ""
             rrLbx_32.Items.Clear()
             rrLbx_32.Visible = False
@@ -56,7 +56,7 @@ Partial Public Class REPORTES
         TB_7.Text = ""
 
         Lb_8.Text = "Registros"
-        DataGridView1.DataSource = ""
+        DataGridView1.DataSource = Nothing
         reportename = ""
 
         rLb_5.Visible = False
@@ -396,9 +396,10 @@ L0:
         name_ofthe_report = CB_2.Text
 
         ' The grid and chart are cleared only when a different report is chosen. Picking the same
-        ' one again keeps the shown result.
+        ' one again keeps the shown result. Nothing unbinds the grid (Mono's grid refuses a data
+        ' source that is not a list, such as "").
         If reportename <> CB_2.Text Then
-            DataGridView1.DataSource = ""
+            DataGridView1.DataSource = Nothing
             Chart1.Visible = False
         End If
 

@@ -375,19 +375,23 @@ Partial Public Class REPORTES
         ' reset on its last page, so the preview and the print that follows both start at row 0.
         Static fila As Integer = 0
         Static pagina As Integer = 0
+        ' Drawing is in points, a unit every printer's graphics keep (Mono's takes its default unit
+        ' as points); the margins, in hundredths of an inch, are converted.
+        e.Graphics.PageUnit = GraphicsUnit.Point
+        Dim margen As New RectangleF(e.MarginBounds.X * 0.72F, e.MarginBounds.Y * 0.72F, e.MarginBounds.Width * 0.72F, e.MarginBounds.Height * 0.72F)
         Dim fuente As New Font("Arial", 8)
         Dim negrita As New Font("Arial", 8, FontStyle.Bold)
-        Dim alto As Single = fuente.GetHeight(e.Graphics) + 4
-        Dim y As Single = e.MarginBounds.Top
+        Dim alto As Single = fuente.GetHeight(e.Graphics) + 3
+        Dim y As Single = margen.Top
         Dim columnas = DataGridView1.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).ToList()
         ' Column widths are scaled from the grid so that all columns fill the printable width.
-        Dim escala As Single = e.MarginBounds.Width / Math.Max(1, columnas.Sum(Function(c) c.Width))
-        Dim derecha As New StringFormat With {.Alignment = StringAlignment.Far, .Trimming = StringTrimming.EllipsisCharacter}
-        Dim izquierda As New StringFormat With {.Trimming = StringTrimming.EllipsisCharacter}
+        Dim escala As Single = margen.Width / Math.Max(1, columnas.Sum(Function(c) c.Width))
+        Dim derecha As New StringFormat With {.Alignment = StringAlignment.Far, .Trimming = StringTrimming.EllipsisCharacter, .FormatFlags = StringFormatFlags.NoWrap}
+        Dim izquierda As New StringFormat With {.Trimming = StringTrimming.EllipsisCharacter, .FormatFlags = StringFormatFlags.NoWrap}
         pagina = pagina + 1
-        e.Graphics.DrawString(empresa & "   " & CB_2.Text & "   " & TB_3.Text & " - " & TB_4.Text & "   PAG " & pagina, negrita, Brushes.Black, e.MarginBounds.Left, y)
+        e.Graphics.DrawString(empresa & "   " & CB_2.Text & "   " & TB_3.Text & " - " & TB_4.Text & "   PAG " & pagina, negrita, Brushes.Black, margen.Left, y)
         y = y + alto * 2
-        Dim x As Single = e.MarginBounds.Left
+        Dim x As Single = margen.Left
         For Each col In columnas
             Dim celda As New RectangleF(x, y, col.Width * escala, alto)
             e.Graphics.FillRectangle(Brushes.LightGray, celda)
@@ -395,8 +399,8 @@ Partial Public Class REPORTES
             x = x + celda.Width
         Next
         y = y + alto
-        Do While fila < DataGridView1.Rows.Count AndAlso y + alto <= e.MarginBounds.Bottom
-            x = e.MarginBounds.Left
+        Do While fila < DataGridView1.Rows.Count AndAlso y + alto <= margen.Bottom
+            x = margen.Left
             For Each col In columnas
                 Dim celda As New RectangleF(x, y, col.Width * escala, alto)
                 Dim alineacion = col.DefaultCellStyle.Alignment

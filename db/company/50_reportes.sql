@@ -445,3 +445,17 @@ INSERT INTO cr_parametrorepdet (NAME, COMPANY, ORDER_REPORT, FIELD_REPORT, ALIAS
 ('CR001LISTADO DE PRODUCTOS', 'CR001', 5, 'ISNULL(A5.VALOR1, 0) AS PRECIO', 'PRECIO', '100', '##,##0.00', 'xlRight'),
 ('CR001LISTADO DE PRODUCTOS', 'CR001', 6, 'ISNULL(A5.IVA, 0) AS IVA', 'IVA %', '60', '##,##0.00', 'xlRight')
 GO
+
+-- shared with the selling/buying issue (PEDIDO): the cash boxes and banks a user may use (PEDIDO
+-- cargar_bancos, column 0 the code without company): those of cr_table2_bancos when the user has
+-- rows there, otherwise all the active ones of the company. The purchase a drill-down opens needs it.
+CREATE PROCEDURE spProcedimiento139 @company VARCHAR(10), @usuario VARCHAR(100) AS
+BEGIN
+    SELECT RTRIM(SUBSTRING(A15.DOCUMENT, 6, 25)) AS BANCO
+    FROM cr_table15 A15
+    WHERE A15.COMPANY = @company AND ISNULL(A15.ACTIVO, '1') = '1'
+      AND (NOT EXISTS (SELECT 1 FROM cr_table2_bancos U WHERE U.COMPANY = @company AND U.USUARIO = @usuario)
+           OR EXISTS (SELECT 1 FROM cr_table2_bancos U WHERE U.COMPANY = @company AND U.USUARIO = @usuario AND U.BANCO = SUBSTRING(A15.DOCUMENT, 6, 25)))
+    ORDER BY A15.DOCUMENT
+END
+GO
