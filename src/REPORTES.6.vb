@@ -394,6 +394,9 @@ L0:
         If threat_in_iuse <> "" Then Exit Sub
 
         name_ofthe_report = CB_2.Text
+        ' Only a definition row gives a drill-down, so one report's does not carry over to a report
+        ' without one (LISTADOS, the fixed reports), whose rows hold other columns.
+        subdetalle = ""
 
         ' The grid and chart are cleared only when a different report is chosen. Picking the same
         ' one again keeps the shown result. Nothing unbinds the grid (Mono's grid refuses a data

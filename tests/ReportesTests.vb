@@ -28,7 +28,7 @@ INSERT INTO cr_table22 (DOC_COMP, COMPANY, FECHA_PED, VENDEDOR, CLIENTE, FORMA_P
 INSERT INTO cr_table22det (DOCUMENT, COMPANY, PTO, VALOR1, VALOR7, FECHA_ENTREGA, ENTREGADO) VALUES (1, 'CR001', 'CR001101', 10000, 2, '20240315', '')"
 
     <Fact>
-    Public Sub ASalesReportListsTheInvoicesOfThePeriodAndTheMonthlyOneDrawsItsChart()
+    Public Sub ASalesReportListsTheInvoicesOfThePeriodTheMonthlyOneDrawsItsChartAndEscCancels()
         EnPrograma(Sub()
                        Dim rep = Reportes()
                        Seleccionar(rep, av_64, "VENTAS POR FACTURA", "2024-03-01", "2024-03-31")
@@ -49,6 +49,12 @@ INSERT INTO cr_table22det (DOCUMENT, COMPANY, PTO, VALOR1, VALOR7, FECHA_ENTREGA
                        Assert.Equal("2024", chart.Series.Single().Name)
                        Assert.Equal(30.0, chart.Series(0).Points(2).YValues(0))
                        Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error"))
+                       ' Esc cancels a running report and leaves the grid empty.
+                       Ctl(Of Button)(rep, "Button4").PerformClick()
+                       Tecla(rep, Keys.Escape)
+                       Terminar(rep)
+                       Assert.Contains("Task cancelled!", Mensajes)
+                       Assert.Null(Ctl(Of DataGridView)(rep, "DataGridView1").DataSource)
                    End Sub)
     End Sub
 
