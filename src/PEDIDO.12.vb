@@ -210,8 +210,9 @@ Partial Public Class PEDIDO
             consec = recSet3.Item(0) + 1
             Sql3.Parameters.Clear()
             recSet3.Close()
-            ' The licence is checked after the number is read but before anything is written, so
-            ' an expired licence saves nothing.
+            ' The licence is checked against the document's date after the number is read but
+            ' before anything is written, so an expired licence saves nothing.
+            fecha_pago = Lb_3.Text
             bloquear_local(fecha_pago)
             Dim val10 As Date
             If diasvigencia < 1 Then

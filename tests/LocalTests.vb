@@ -66,4 +66,42 @@ Public Class LocalTests
                        Assert.Contains(CalvaTo.av_264, Mensajes)
                    End Sub)
     End Sub
+
+    <Fact>
+    Public Sub ALocalOnlyInvoiceIsRefusedByAnExpiredLicenceAndTheRowMarked()
+        EnPrograma(Sub()
+                       ConServidorLocal()
+                       Dim licencia As New CalvaTo.Simple3Des("ENCRYPTION_KEY_PLACEHOLDER")
+                       Consultar("master", "DELETE FROM Company WHERE Company = 'CR001'")
+                       Consultar("master", "INSERT INTO Company (Company, Mail, ActualUltFecha) VALUES ('CR001', '" & licencia.EncryptData("admin@calvato.co") & "', '" & licencia.EncryptData("20200101") & "')")
+                       ' Online first: the data copied to the local server and the screen layouts cached.
+                       Entrar(Catalogo)
+                       Clic(Ctl(Of Button)(Abierto("inicio"), "Button3"))
+                       Clic(Ctl(Of Button)(Abierto("SINC"), "CBTf5"))
+                       CerrarTodo()
+                       Dim ab = Entrar(Catalogo, soloLocal:=True)
+                       Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf3"))
+                       Clic(Ctl(Of Button)(Abierto("SubMenu_2"), "CBTf4"))
+                       Dim f = Abierto("PEDIDO")
+                       Buscar(f, "TB_14", "PRUEBA")
+                       Buscar(f, "TB_16", "GRAVADO")
+                       Escribir(Ctl(Of TextBox)(f, "TB_8"), "2")
+                       Responder("Yes")
+                       Tecla(f, Keys.A Or Keys.Alt)
+                       Assert.Equal("BLOQUEADO", licencia.DecryptData(CStr(Consultar("master", "Select ActualUltFecha from Company WHERE Company = 'CR001'"))))
+                       Assert.Equal(0L, CLng(Consultar("master", "Select COUNT(*) from cr_table7 WHERE Company = 'CR001'")))
+                       Assert.True(ab.IsDisposed)
+                   End Sub)
+    End Sub
+
+    Private Shared Sub Buscar(f As Form, caja As String, texto As String)
+        Dim tb = Ctl(Of TextBox)(f, caja)
+        tb.Text = texto
+        Tecla(tb, Keys.Enter)
+        Dim lista = Ctl(Of ListView)(f, "rrLbx_3")
+        If lista.Items.Count > 0 Then
+            lista.Items(0).Selected = True
+            Tecla(lista, Keys.Enter)
+        End If
+    End Sub
 End Class

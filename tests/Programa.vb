@@ -97,8 +97,8 @@ Public Module Programa
     ''' Server stand-in (a new catalog starts from the db/ scripts), AB opens, the e-mail and
     ''' password are typed and INGRESAR pressed. Returns AB.
     ''' </summary>
-    Public Function Entrar(catalogo As String, Optional correo As String = "admin@calvato.co", Optional clave As String = "Calvato2024", Optional codigoServidor As String = "001") As CalvaTo.AB
-        File.WriteAllText("C:\CalvaTo\CalvaTo.txt", Servidor & ";" & catalogo & ";sa;clave;" & codigoServidor & vbCrLf)
+    Public Function Entrar(catalogo As String, Optional correo As String = "admin@calvato.co", Optional clave As String = "Calvato2024", Optional codigoServidor As String = "001", Optional soloLocal As Boolean = False) As CalvaTo.AB
+        File.WriteAllText("C:\CalvaTo\CalvaTo.txt", Servidor & ";" & catalogo & ";sa;clave;" & codigoServidor & If(soloLocal, ";S", "") & vbCrLf)
         Dim ab = CalvaTo.My.MyProject.Forms.AB
         ab.Show()
         Ctl(Of TextBox)(ab, "TB_1").Text = correo
@@ -186,7 +186,7 @@ Public Module Programa
     End Function
 
     ''' <summary>Closes what a test left open, the start form last, without questions.</summary>
-    Private Sub CerrarTodo()
+    Public Sub CerrarTodo()
         For Each f As Form In Application.OpenForms.Cast(Of Form)().Reverse().ToList()
             f.Dispose()
         Next
