@@ -5,7 +5,6 @@ Imports System.Drawing.Printing
 Imports System.Security.Cryptography.X509Certificates
 Imports System.Net.Security
 Imports System.Web
-Imports System.Windows
 Imports System.Media
 Imports textboxAutoExplicativoVB
 Imports System.Drawing.Text
