@@ -27,11 +27,15 @@ Public Class CajaTests
         cb.SelectedIndex = cb.FindStringExact(texto)
     End Sub
 
-    ''' <summary>Selects the first pending document of rLbx_1 and presses Enter on it.</summary>
-    Private Shared Sub Pendiente(p As Form)
-        Dim lista = Ctl(Of ListView)(p, "rLbx_1")
-        lista.Items(0).Selected = True
-        Tecla(lista, Keys.Enter)
+    ''' <summary>The row of rLbx_1 for a pending document (number and kind), or Nothing.</summary>
+    Private Shared Function Fila(p As Form, numero As String, Optional tipo As String = Nothing) As ListViewItem
+        Return Ctl(Of ListView)(p, "rLbx_1").Items.Cast(Of ListViewItem)().FirstOrDefault(Function(i) i.SubItems(1).Text = numero AndAlso (tipo Is Nothing OrElse i.SubItems(i.SubItems.Count - 1).Text = tipo))
+    End Function
+
+    ''' <summary>Selects a pending document in rLbx_1 and presses Enter on it.</summary>
+    Private Shared Sub Pendiente(p As Form, numero As String, Optional tipo As String = Nothing)
+        Fila(p, numero, tipo).Selected = True
+        Tecla(Ctl(Of ListView)(p, "rLbx_1"), Keys.Enter)
     End Sub
 
     Private Shared Sub Campos(p As Form, ParamArray pares() As String)
@@ -65,20 +69,25 @@ Public Class CajaTests
            "INSERT INTO cr_table7det (DOCUMENT, COMPANY, APTO, PTO, VALOR1, VALOR7) SELECT MAX(DOCUMENT), 'CR001', '2', 'CR001101', " & total & ", 1 FROM cr_table7")
     End Sub
 
+    ''' <summary>A credit purchase from the test supplier, as buying leaves it.</summary>
+    Private Shared Sub Compra(numero As Integer, total As Double)
+        Db("INSERT INTO cr_table16 (DOC_COMP, COMPANY, FACTURA, PROVEEDOR, BANK, FORMA_PAGO, VAL_TOTAL, FECHA_M, TIPO, TIP_CONS) VALUES (" & numero & ", 'CR001', 'FP-" & numero & "', '900555111', 'CAJA', '30', " & total & ", GETDATE(), 'C', '')")
+    End Sub
+
     <Fact>
     Public Sub AReceiptPaysAnInvoice()
         EnPrograma(Sub()
                        Factura(1, 100000)
                        Dim p = Abrir("CBTf6")
                        Buscar(p, "TB_14", "CLIENTE")
-                       Pendiente(p)
+                       Pendiente(p, "1")
                        Assert.Equal("100,000.00", Ctl(Of TextBox)(p, "TB_5").Text)
                        Campos(p, "TB_5", "100000", "TB_6", "0", "TB_7", "0", "TB_8", "0", "TB_9", "0", "TB_22", "0")
                        Elegir(p, "CB_30", "CAJA")
                        Grabar(p, "Yes", "No")
                        Assert.Equal(100000.0, Db("SELECT B.VR_1 FROM cr_table8 A, cr_table8det B WHERE A.DOCUMENT = B.DOCUMENT AND A.NIT_CLIENT = '2' AND B.FACTURA = 1 AND B.TIP_CONS = 'POS' AND A.BANK = 'CR001CAJA'"))
                        Buscar(p, "TB_14", "CLIENTE")
-                       Assert.Empty(Ctl(Of ListView)(p, "rLbx_1").Items)
+                       Assert.Null(Fila(p, "1"))
                        SinError()
                    End Sub)
     End Sub
@@ -110,6 +119,92 @@ Public Class CajaTests
                        Responder("Yes", "ERROR DE DIGITACION")
                        Tecla(p, Keys.Alt Or Keys.X)
                        Assert.Equal("S", Db("SELECT ANNUL FROM cr_table14 WHERE DOC_COMP = " & numero))
+                       SinError()
+                   End Sub)
+    End Sub
+    <Fact>
+    Public Sub AReceiptLargerThanTheDebtLeavesTheInvoiceWithACreditBalance()
+        EnPrograma(Sub()
+                       Factura(2, 100000)
+                       Dim p = Abrir("CBTf6")
+                       Buscar(p, "TB_14", "CLIENTE")
+                       Pendiente(p, "2")
+                       Campos(p, "TB_5", "150000", "TB_6", "0", "TB_7", "0", "TB_8", "0", "TB_9", "0", "TB_22", "0")
+                       Elegir(p, "CB_30", "CAJA")
+                       Grabar(p, "Yes", "No")
+                       Buscar(p, "TB_14", "CLIENTE")
+                       Assert.Equal("-50,000.00", Fila(p, "2").SubItems(5).Text)
+                       SinError()
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub APaymentPaysAPurchase()
+        EnPrograma(Sub()
+                       Compra(1, 80000)
+                       Dim p = Abrir("CBTf19")
+                       Buscar(p, "TB_14", "PROVEEDOR")
+                       Pendiente(p, "1", "C")
+                       Campos(p, "TB_5", "30000", "TB_6", "0", "TB_7", "0", "TB_8", "0", "TB_9", "0")
+                       Elegir(p, "CB_30", "BANCO1")
+                       Grabar(p, "Yes", "No")
+                       Assert.Equal(30000.0, Db("SELECT B.VR_1 FROM cr_table19 A, cr_table19det B WHERE A.DOCUMENT = B.DOCUMENT AND A.TIP_COMP = '900555111' AND B.COMPRA = 1 AND B.TIPO = 'C' AND A.BANK = 'CR001BANCO1'"))
+                       Buscar(p, "TB_14", "PROVEEDOR")
+                       Assert.Equal("50,000.00", Fila(p, "1", "C").SubItems(5).Text)
+                       SinError()
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ALoanAndItsRepayment()
+        EnPrograma(Sub()
+                       Dim p = Abrir("CBTf9")
+                       Buscar(p, "TB_14", "VENDEDOR")
+                       Elegir(p, "CB_30", "CAJA")
+                       Campos(p, "TB_8", "1200000", "TB_41", "12", "TB_7", "1", "TB_9", "100000", "TB_10", "PRESTAMO VENDEDOR")
+                       Grabar(p, "Yes")
+                       Assert.Equal(1200000.0, Db("SELECT VALOR FROM cr_table32 WHERE EMPLEADO = 'CR001_3' AND CUOTAS = 12 AND BANK = 'CR001CAJA'"))
+                       p = Abrir("CBTf10")
+                       Buscar(p, "TB_14", "VENDEDOR")
+                       Pendiente(p, "1")
+                       Assert.Equal("1,200,000.00", Ctl(Of TextBox)(p, "TB_5").Text)
+                       Campos(p, "TB_5", "100000", "TB_6", "12000", "TB_7", "0")
+                       Elegir(p, "CB_30", "CAJA")
+                       Grabar(p, "Yes")
+                       Assert.Equal(12000.0, Db("SELECT B.INTERES FROM cr_table33 A, cr_table33det B WHERE A.DOCUMENT = B.DOCUMENT AND A.EMPLEADO = 'CR001_3' AND B.ABONO = 100000"))
+                       Buscar(p, "TB_14", "VENDEDOR")
+                       Assert.Equal("1,100,000.00", Fila(p, "1").SubItems(8).Text)
+                       SinError()
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ATransferFromCashToBank()
+        EnPrograma(Sub()
+                       Dim p = Abrir("CBTf11")
+                       Elegir(p, "CB_30", "CAJA")
+                       Elegir(p, "CB_39", "BANCO1")
+                       Campos(p, "TB_5", "300000", "TB_10", "CONSIGNACION")
+                       Grabar(p)
+                       Assert.Equal(-300000.0, Db("SELECT VALOR FROM cr_table14 WHERE OBSERV = 'CONSIGNACION' AND BANK = 'CR001CAJA'"))
+                       Assert.Equal(300000.0, Db("SELECT VALOR FROM cr_table14 WHERE OBSERV = 'CONSIGNACION' AND BANK = 'CR001BANCO1'"))
+                       SinError()
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AnExpenseIsSaved()
+        EnPrograma(Sub()
+                       Dim p = Abrir("CBTf5")
+                       Elegir(p, "CB_39", "")
+                       Buscar(p, "TB_14", "PROVEEDOR")
+                       Elegir(p, "CB_30", "CAJA")
+                       Campos(p, "TB_40", "FV-77", "TB_10", "ARRIENDO LOCAL")
+                       Ctl(Of ComboBox)(p, "CB_31").Text = "30"
+                       Buscar(p, "TB_16", "GASTOS")
+                       Campos(p, "TB_9", "800000")
+                       Grabar(p, "Yes", "No")
+                       Assert.Equal(800000.0, Db("SELECT A.VAL_TOTAL FROM cr_table16 A, cr_table16det3 B WHERE A.DOCUMENT = B.DOCUMENT AND A.TIPO = 'G' AND A.PROVEEDOR = '900555111' AND A.FACTURA = 'FV-77' AND B.CUENTA = 'CR0011' AND B.VR_1 = 800000 AND B.OBSERV = 'ARRIENDO LOCAL'"))
                        SinError()
                    End Sub)
     End Sub
