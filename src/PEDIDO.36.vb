@@ -118,7 +118,7 @@ Partial Public Class PEDIDO
             Sql.Parameters.Clear()
             If recSet.HasRows Then
                 recSet.Read()
-                Me.TB_14.Text = recSet().Item(0)
+                Me.TB_14.Text = recSet.Item(0)
             End If
             recSet.Close()
         ElseIf nameform = "NC" Or nameform = "NDE" Then
@@ -160,27 +160,27 @@ Partial Public Class PEDIDO
             recSet.Read()
             ' Only the first matching header row is read, and its DOCUMENT becomes the key for the
             ' detail query.
-            consec_id = recSet().Item(0)
+            consec_id = recSet.Item(0)
 
             ' An annulled note is only announced; the form still loads it.
-            If recSet().Item(2) = "S" Then
-                Dim descr As Object = recSet().Item(1)
-                MsgBox(aviso16 & descr & " Date:  " & recSet().Item(4), MsgBoxStyle.Exclamation, "CysaRio")
+            If recSet.Item(2) = "S" Then
+                Dim descr As Object = recSet.Item(1)
+                MsgBox(aviso16 & descr & " Date:  " & recSet.Item(4), MsgBoxStyle.Exclamation, "CysaRio")
             End If
 
-            Me.Lb_3.Text = Format(recSet().Item(4), "yyyy/MM/dd")
+            Me.Lb_3.Text = Format(recSet.Item(4), "yyyy/MM/dd")
 
-            Me.rte_fte = recSet().Item(5)
+            Me.rte_fte = recSet.Item(5)
             Me.TB_36.Text = FormatNumber(Me.rte_fte, 2)
 
             ' Lb_12 must hold the supplier code before llamardatos runs, because its name lookups
             ' build the key from codempresa & Lb_12.Text.
-            Me.Lb_12.Text = recSet().Item(6)
-            Me.TB_1.Text = recSet().Item(7)
-            If IsDBNull(recSet().Item(8)) = False Then
+            Me.Lb_12.Text = recSet.Item(6)
+            Me.TB_1.Text = recSet.Item(7)
+            If IsDBNull(recSet.Item(8)) = False Then
                 ' TIPO_AJUSTE_NOMINA is stored 1-based, so a value of 1 selects index 0. A null
                 ' selects index 1, the second entry.
-                Me.CB_51.SelectedIndex = recSet().Item(8) - 1
+                Me.CB_51.SelectedIndex = recSet.Item(8) - 1
             Else
                 Me.CB_51.SelectedIndex = 1
             End If
@@ -207,29 +207,29 @@ Partial Public Class PEDIDO
                 While recSet.Read
 
                     it4 = New ListViewItem(rrLbx_5.Items.Count + 1)
-                    it4.SubItems.Add(recSet().Item(3))
-                    it4.SubItems.Add(recSet().Item(11))
-                    it4.SubItems.Add(recSet().Item(5))
+                    it4.SubItems.Add(recSet.Item(3))
+                    it4.SubItems.Add(recSet.Item(11))
+                    it4.SubItems.Add(recSet.Item(5))
 
                     ' These columns are read out of SELECT order: PORCENT, then CANTIDAD, then
                     ' VR_UND.
-                    val1 = recSet().Item(8)
+                    val1 = recSet.Item(8)
                     it4.SubItems.Add(FormatNumber(val1, 2))
 
-                    val2 = recSet().Item(6)
+                    val2 = recSet.Item(6)
                     it4.SubItems.Add(FormatNumber(val2, 2))
 
-                    val3 = recSet().Item(7)
+                    val3 = recSet.Item(7)
                     it4.SubItems.Add(FormatNumber(val3, 2))
 
                     ' The line total is unit value times quantity, e.g. 1,500.00 × 3 = 4,500.00.
                     ' The percentage in val1 is shown but not applied.
                     it4.SubItems.Add(FormatNumber(val3 * val2, 2))
 
-                    fecha_ini_nom = recSet().Item(9)
+                    fecha_ini_nom = recSet.Item(9)
                     it4.SubItems.Add(Format(fecha_ini_nom, "yyyy-MM-dd HH:mm"))
 
-                    fecha_fin_nom = recSet().Item(10)
+                    fecha_fin_nom = recSet.Item(10)
                     it4.SubItems.Add(Format(fecha_fin_nom, "yyyy-MM-dd HH:mm"))
                     rrLbx_5.Items.Add(it4)
                 End While
