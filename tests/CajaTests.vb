@@ -13,13 +13,13 @@ Public Class CajaTests
         Return Abierto("PEDIDO")
     End Function
 
-    ''' <summary>Types a name into a search field, presses Enter and picks the first row found.</summary>
-    Private Shared Sub Buscar(p As Form, campo As String, texto As String)
+    ''' <summary>Types a name into a search field, presses Enter and picks the first row found (double-click, or Enter).</summary>
+    Private Shared Sub Buscar(p As Form, campo As String, texto As String, Optional conEnter As Boolean = False)
         Escribir(Ctl(Of TextBox)(p, campo), texto)
         Tecla(Ctl(Of TextBox)(p, campo), Keys.Enter)
         Dim lista = Ctl(Of ListView)(p, "rrLbx_3")
         lista.Items(0).Selected = True
-        DobleClic(lista)
+        If conEnter Then Tecla(lista, Keys.Enter) Else DobleClic(lista)
     End Sub
 
     Private Shared Sub Elegir(p As Form, combo As String, texto As String)
@@ -105,7 +105,7 @@ Public Class CajaTests
     End Sub
 
     <Fact>
-    Public Sub ACashMovementIsSavedLoadedAndVoided()
+    Public Sub ACashMovementIsSavedLoadedVoidedAndRecovered()
         EnPrograma(Sub()
                        Dim p = Abrir("CBTf14")
                        Elegir(p, "CB_30", "CAJA")
@@ -119,6 +119,10 @@ Public Class CajaTests
                        Responder("Yes", "ERROR DE DIGITACION")
                        Tecla(p, Keys.Alt Or Keys.X)
                        Assert.Equal("S", Db("SELECT ANNUL FROM cr_table14 WHERE DOC_COMP = " & numero))
+                       caja.Text = numero.ToString()
+                       Responder("Yes")
+                       Clic(Ctl(Of Button)(p, "Button1"))
+                       Assert.Equal("", Db("SELECT ANNUL FROM cr_table14 WHERE DOC_COMP = " & numero))
                        SinError()
                    End Sub)
     End Sub
@@ -205,6 +209,49 @@ Public Class CajaTests
                        Campos(p, "TB_9", "800000")
                        Grabar(p, "Yes", "No")
                        Assert.Equal(800000.0, Db("SELECT A.VAL_TOTAL FROM cr_table16 A, cr_table16det3 B WHERE A.DOCUMENT = B.DOCUMENT AND A.TIPO = 'G' AND A.PROVEEDOR = '900555111' AND A.FACTURA = 'FV-77' AND B.CUENTA = 'CR0011' AND B.VR_1 = 800000 AND B.OBSERV = 'ARRIENDO LOCAL'"))
+                       SinError()
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub APayrollIsSavedWithThePeriodDatesOfF8AndF9()
+        EnPrograma(Sub()
+                       Dim p = Abrir("CBTf5")
+                       Responder("Yes")
+                       Buscar(p, "TB_14", "EMPLEADO", True)
+                       Buscar(p, "TB_16", "SALARIO")
+                       Campos(p, "TB_10", "QUINCENA", "TB_5", "100", "TB_8", "15", "TB_9", "43333", "TB_6", "2024-05-01 08:00", "TB_56", "2024-05-15 17:00")
+                       Responder("2024-05-02 08:00")
+                       Tecla(p, Keys.F8)
+                       Responder("2024-05-16 17:00")
+                       Tecla(p, Keys.F9)
+                       Elegir(p, "CB_30", "CAJA")
+                       Ctl(Of ComboBox)(p, "CB_31").Text = "0"
+                       Campos(p, "TB_40", "NE-1")
+                       Grabar(p, "Yes")
+                       Dim sql = "FROM cr_table16 A, cr_table16det3 B WHERE A.DOCUMENT = B.DOCUMENT AND A.TIPO = 'E' AND A.TIP_CONS = 'NE' AND A.PROVEEDOR = '80012345' AND B.CUENTA = 'NOMIN1' AND B.CANTIDAD = 15"
+                       Assert.Equal(New DateTime(2024, 5, 2, 8, 0, 0), Db("SELECT B.FECHA_HORA_INI " & sql))
+                       Assert.Equal(New DateTime(2024, 5, 16, 17, 0, 0), Db("SELECT B.FECHA_HORA_FIN " & sql))
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AdvancesFromACustomerAndToASupplier()
+        EnPrograma(Sub()
+                       Dim p = Abrir("CBTf7")
+                       Buscar(p, "TB_14", "CLIENTE")
+                       Elegir(p, "CB_30", "CAJA")
+                       Campos(p, "TB_5", "70000", "TB_10", "ANTICIPO OBRA")
+                       Responder("Yes", "No")
+                       Clic(Ctl(Of Button)(p, "Button4"))
+                       Assert.Equal(70000.0, Db("SELECT B.VR_1 FROM cr_table8 A, cr_table8det B WHERE A.DOCUMENT = B.DOCUMENT AND A.NIT_CLIENT = '2' AND B.FACTURA = 0 AND A.OBSERV = 'ANTICIPO OBRA'"))
+                       p = Abrir("CBTf8")
+                       Buscar(p, "TB_14", "PROVEEDOR")
+                       Elegir(p, "CB_30", "BANCO1")
+                       Campos(p, "TB_5", "90000", "TB_10", "ANTICIPO MERCANCIA")
+                       Responder("Yes", "No")
+                       Clic(Ctl(Of Button)(p, "Button4"))
+                       Assert.Equal(90000.0, Db("SELECT B.VR_1 FROM cr_table19 A, cr_table19det B WHERE A.DOCUMENT = B.DOCUMENT AND A.TIP_COMP = '900555111' AND B.COMPRA = 0 AND A.OBSERV = 'ANTICIPO MERCANCIA'"))
                        SinError()
                    End Sub)
     End Sub
