@@ -1,0 +1,287 @@
+Imports System.Data.SqlClient
+Imports System.Windows.Forms
+
+' Cash, banks and payroll: PEDIDO in the modes of SubMenu_4.
+Public Class CajaTests
+    Private Const Catalogo As String = "caja"
+
+    ''' <summary>Logs in and opens PEDIDO through SubMenu_4's button.</summary>
+    Private Shared Function Abrir(boton As String) As Form
+        If Abierto("inicio") Is Nothing Then Entrar(Catalogo)
+        Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf21"))
+        Clic(Ctl(Of Button)(Abierto("SubMenu_4"), boton))
+        Return Abierto("PEDIDO")
+    End Function
+
+    ''' <summary>Types a name into a search field, presses Enter and picks the first row found (double-click, or Enter).</summary>
+    Private Shared Sub Buscar(p As Form, campo As String, texto As String, Optional conEnter As Boolean = False)
+        Escribir(Ctl(Of TextBox)(p, campo), texto)
+        Tecla(Ctl(Of TextBox)(p, campo), Keys.Enter)
+        Dim lista = Ctl(Of ListView)(p, "rrLbx_3")
+        lista.Items(0).Selected = True
+        If conEnter Then Tecla(lista, Keys.Enter) Else DobleClic(lista)
+    End Sub
+
+    Private Shared Sub Elegir(p As Form, combo As String, texto As String)
+        Dim cb = Ctl(Of ComboBox)(p, combo)
+        cb.SelectedIndex = cb.FindStringExact(texto)
+    End Sub
+
+    ''' <summary>The row of rLbx_1 for a pending document (number and kind), or Nothing.</summary>
+    Private Shared Function Fila(p As Form, numero As String, Optional tipo As String = Nothing) As ListViewItem
+        Return Ctl(Of ListView)(p, "rLbx_1").Items.Cast(Of ListViewItem)().FirstOrDefault(Function(i) i.SubItems(1).Text = numero AndAlso (tipo Is Nothing OrElse i.SubItems(i.SubItems.Count - 1).Text = tipo))
+    End Function
+
+    ''' <summary>Selects a pending document in rLbx_1 and presses Enter on it.</summary>
+    Private Shared Sub Pendiente(p As Form, numero As String, Optional tipo As String = Nothing)
+        Fila(p, numero, tipo).Selected = True
+        Tecla(Ctl(Of ListView)(p, "rLbx_1"), Keys.Enter)
+    End Sub
+
+    Private Shared Sub Campos(p As Form, ParamArray pares() As String)
+        For i = 0 To pares.Length - 1 Step 2
+            Escribir(Ctl(Of TextBox)(p, pares(i)), pares(i + 1))
+        Next
+    End Sub
+
+    Private Shared Sub Grabar(p As Form, ParamArray respuestas() As String)
+        Responder(respuestas)
+        Tecla(p, Keys.Alt Or Keys.A)
+        Esperar()
+    End Sub
+
+    ''' <summary>Runs the action answering the print dialog (OK) and the preview (its print button, then Close) as the user does; returns the printed text that holds the words expected.</summary>
+    Private Shared Function Impreso(accion As Action, esperado As String) As String
+        Dim antes = Impresos()
+        Dim reloj As New Timer With {.Interval = 200}
+        AddHandler reloj.Tick, Sub()
+                                   For Each f In Application.OpenForms.OfType(Of Form)().ToList()
+                                       If TypeOf f Is PrintPreviewDialog AndAlso f.Visible Then
+                                           reloj.Stop()
+                                           Dim barra = f.Controls.OfType(Of ToolBar)().First()
+                                           barra.GetType().GetMethod("OnButtonClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(barra, {New ToolBarButtonClickEventArgs(barra.Buttons(0))})
+                                           f.Close()
+                                       ElseIf f.GetType().Name = "DialogForm" AndAlso f.Text = "Print" Then
+                                           f.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                                       End If
+                                   Next
+                               End Sub
+        reloj.Start()
+        accion()
+        reloj.Stop()
+        Dim texto As String
+        Do
+            texto = TextoImpreso(antes)
+            antes = Impresos()
+        Loop Until texto.Contains(esperado)
+        Return texto
+    End Function
+
+    Private Shared Sub SinError()
+        Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error", StringComparison.OrdinalIgnoreCase))
+    End Sub
+
+    Private Shared Function Db(sql As String) As Object
+        Using c As New SqlConnection("Data Source=" & Servidor & ";Initial Catalog=" & Catalogo & ";User ID=sa;Password=clave")
+            c.Open()
+            Using cmd As New SqlCommand(sql, c)
+                Return cmd.ExecuteScalar()
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>A credit invoice of the test customer (APTO 2), as selling leaves it.</summary>
+    Private Shared Sub Factura(numero As Integer, total As Double)
+        Db("INSERT INTO cr_table7 (DOC_COMP, COMPANY, TIP_CONS, CLIENTE, VENDEDOR, FECHA_FRA, FORMA_PAGO, TOTAL_FACT, DCTO, VALT1, VALT2) VALUES (" & numero & ", 'CR001', 'POS', '2', '1', GETDATE(), '30', " & total & ", 0, 0, 0) " &
+           "INSERT INTO cr_table7det (DOCUMENT, COMPANY, APTO, PTO, VALOR1, VALOR7) SELECT MAX(DOCUMENT), 'CR001', '2', 'CR001101', " & total & ", 1 FROM cr_table7")
+    End Sub
+
+    ''' <summary>A credit purchase from the test supplier, as buying leaves it.</summary>
+    Private Shared Sub Compra(numero As Integer, total As Double)
+        Db("INSERT INTO cr_table16 (DOC_COMP, COMPANY, FACTURA, PROVEEDOR, BANK, FORMA_PAGO, VAL_TOTAL, FECHA_M, TIPO, TIP_CONS) VALUES (" & numero & ", 'CR001', 'FP-" & numero & "', '900555111', 'CAJA', '30', " & total & ", GETDATE(), 'C', '')")
+    End Sub
+
+    <Fact>
+    Public Sub AReceiptPaysAnInvoiceAndIsPrinted()
+        EnPrograma(Sub()
+                       Factura(1, 100000)
+                       Dim p = Abrir("CBTf6")
+                       Buscar(p, "TB_14", "CLIENTE")
+                       Pendiente(p, "1")
+                       Assert.Equal("100,000.00", Ctl(Of TextBox)(p, "TB_5").Text)
+                       Campos(p, "TB_5", "100000", "TB_6", "0", "TB_7", "0", "TB_8", "0", "TB_9", "0", "TB_22", "0")
+                       Elegir(p, "CB_30", "CAJA")
+                       Dim recibo = Impreso(Sub() Grabar(p, "Yes", "Yes"), "RECIBO DE CAJA")
+                       Assert.Contains("CLIENTE DE PRUEBA", recibo)
+                       Assert.Contains("CIEN MIL", recibo)
+                       Assert.Equal(100000.0, Db("SELECT B.VR_1 FROM cr_table8 A, cr_table8det B WHERE A.DOCUMENT = B.DOCUMENT AND A.NIT_CLIENT = '2' AND B.FACTURA = 1 AND B.TIP_CONS = 'POS' AND A.BANK = 'CR001CAJA'"))
+                       Buscar(p, "TB_14", "CLIENTE")
+                       Assert.Null(Fila(p, "1"))
+                       SinError()
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ARequiredFieldLeftEmptyIsRefusedAndNothingIsSaved()
+        EnPrograma(Sub()
+                       Dim p = Abrir("CBTf14")
+                       Campos(p, "TB_5", "-40000", "TB_10", "SIN CAJA")
+                       Grabar(p, "Yes")
+                       Assert.Contains("El campo Caja o banco es obligatorio.", Mensajes)
+                       Assert.Equal(0, Db("SELECT COUNT(*) FROM cr_table14 WHERE OBSERV = 'SIN CAJA'"))
+                       SinError()
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ACashMovementIsSavedLoadedVoidedAndRecovered()
+        EnPrograma(Sub()
+                       Dim p = Abrir("CBTf14")
+                       Elegir(p, "CB_30", "CAJA")
+                       Campos(p, "TB_5", "-25000", "TB_10", "PAPELERIA")
+                       Grabar(p, "Yes")
+                       Dim numero = Db("SELECT DOC_COMP FROM cr_table14 WHERE OBSERV = 'PAPELERIA' AND BANK = 'CR001CAJA' AND VALOR = -25000")
+                       Dim caja = Ctl(Of TextBox)(p, "TextBox52")
+                       caja.Text = numero.ToString()
+                       Tecla(caja, Keys.Enter)
+                       Assert.Equal("-25,000.00", Ctl(Of TextBox)(p, "TB_5").Text)
+                       Responder("Yes", "ERROR DE DIGITACION")
+                       Tecla(p, Keys.Alt Or Keys.X)
+                       Assert.Equal("S", Db("SELECT ANNUL FROM cr_table14 WHERE DOC_COMP = " & numero))
+                       caja.Text = numero.ToString()
+                       Responder("Yes")
+                       Clic(Ctl(Of Button)(p, "Button1"))
+                       Assert.Equal("", Db("SELECT ANNUL FROM cr_table14 WHERE DOC_COMP = " & numero))
+                       SinError()
+                   End Sub)
+    End Sub
+    <Fact>
+    Public Sub AReceiptLargerThanTheDebtLeavesTheInvoiceWithACreditBalance()
+        EnPrograma(Sub()
+                       Factura(2, 100000)
+                       Dim p = Abrir("CBTf6")
+                       Buscar(p, "TB_14", "CLIENTE")
+                       Pendiente(p, "2")
+                       Campos(p, "TB_5", "150000", "TB_6", "0", "TB_7", "0", "TB_8", "0", "TB_9", "0", "TB_22", "0")
+                       Elegir(p, "CB_30", "CAJA")
+                       Grabar(p, "Yes", "No")
+                       Buscar(p, "TB_14", "CLIENTE")
+                       Assert.Equal("-50,000.00", Fila(p, "2").SubItems(5).Text)
+                       SinError()
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub APaymentPaysAPurchase()
+        EnPrograma(Sub()
+                       Compra(1, 80000)
+                       Dim p = Abrir("CBTf19")
+                       Buscar(p, "TB_14", "PROVEEDOR")
+                       Pendiente(p, "1", "C")
+                       Campos(p, "TB_5", "30000", "TB_6", "0", "TB_7", "0", "TB_8", "0", "TB_9", "0")
+                       Elegir(p, "CB_30", "BANCO1")
+                       Grabar(p, "Yes", "No")
+                       Assert.Equal(30000.0, Db("SELECT B.VR_1 FROM cr_table19 A, cr_table19det B WHERE A.DOCUMENT = B.DOCUMENT AND A.TIP_COMP = '900555111' AND B.COMPRA = 1 AND B.TIPO = 'C' AND A.BANK = 'CR001BANCO1'"))
+                       Buscar(p, "TB_14", "PROVEEDOR")
+                       Assert.Equal("50,000.00", Fila(p, "1", "C").SubItems(5).Text)
+                       SinError()
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ALoanAndItsRepayment()
+        EnPrograma(Sub()
+                       Dim p = Abrir("CBTf9")
+                       Buscar(p, "TB_14", "CLIENTE")
+                       Elegir(p, "CB_30", "CAJA")
+                       Campos(p, "TB_8", "1200000", "TB_41", "12", "TB_7", "1", "TB_9", "100000", "TB_10", "PRESTAMO CLIENTE")
+                       Grabar(p, "Yes")
+                       Assert.Equal(1200000.0, Db("SELECT VALOR FROM cr_table32 WHERE EMPLEADO = 'CR001_2' AND CUOTAS = 12 AND BANK = 'CR001CAJA'"))
+                       p = Abrir("CBTf10")
+                       Buscar(p, "TB_14", "CLIENTE")
+                       Pendiente(p, "1")
+                       Assert.Equal("1,200,000.00", Ctl(Of TextBox)(p, "TB_5").Text)
+                       Campos(p, "TB_5", "100000", "TB_6", "12000", "TB_7", "0")
+                       Elegir(p, "CB_30", "CAJA")
+                       Grabar(p, "Yes")
+                       Assert.Equal(12000.0, Db("SELECT B.INTERES FROM cr_table33 A, cr_table33det B WHERE A.DOCUMENT = B.DOCUMENT AND A.EMPLEADO = 'CR001_2' AND B.ABONO = 100000"))
+                       Buscar(p, "TB_14", "CLIENTE")
+                       Assert.Equal("1,100,000.00", Fila(p, "1").SubItems(8).Text)
+                       SinError()
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ATransferFromCashToBank()
+        EnPrograma(Sub()
+                       Dim p = Abrir("CBTf11")
+                       Elegir(p, "CB_30", "CAJA")
+                       Elegir(p, "CB_39", "BANCO1")
+                       Campos(p, "TB_5", "300000", "TB_10", "CONSIGNACION")
+                       Grabar(p)
+                       Assert.Equal(-300000.0, Db("SELECT VALOR FROM cr_table14 WHERE OBSERV = 'CONSIGNACION' AND BANK = 'CR001CAJA'"))
+                       Assert.Equal(300000.0, Db("SELECT VALOR FROM cr_table14 WHERE OBSERV = 'CONSIGNACION' AND BANK = 'CR001BANCO1'"))
+                       SinError()
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AnExpenseIsSaved()
+        EnPrograma(Sub()
+                       Dim p = Abrir("CBTf5")
+                       Elegir(p, "CB_39", "")
+                       Buscar(p, "TB_14", "PROVEEDOR")
+                       Elegir(p, "CB_30", "CAJA")
+                       Campos(p, "TB_40", "FV-77", "TB_10", "ARRIENDO LOCAL")
+                       Ctl(Of ComboBox)(p, "CB_31").Text = "30"
+                       Buscar(p, "TB_16", "GASTOS")
+                       Campos(p, "TB_9", "800000")
+                       Grabar(p, "Yes", "No")
+                       Assert.Equal(800000.0, Db("SELECT A.VAL_TOTAL FROM cr_table16 A, cr_table16det3 B WHERE A.DOCUMENT = B.DOCUMENT AND A.TIPO = 'G' AND A.PROVEEDOR = '900555111' AND A.FACTURA = 'FV-77' AND B.CUENTA = 'CR0011' AND B.VR_1 = 800000 AND B.OBSERV = 'ARRIENDO LOCAL'"))
+                       SinError()
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub APayrollIsSavedWithThePeriodDatesOfF8AndF9()
+        EnPrograma(Sub()
+                       Dim p = Abrir("CBTf5")
+                       Responder("Yes")
+                       Buscar(p, "TB_14", "EMPLEADO", True)
+                       Buscar(p, "TB_16", "SALARIO")
+                       Campos(p, "TB_10", "QUINCENA", "TB_5", "100", "TB_8", "15", "TB_9", "43333", "TB_6", "2024-05-01 08:00", "TB_56", "2024-05-15 17:00")
+                       Responder("2024-05-02 08:00")
+                       Tecla(p, Keys.F8)
+                       Responder("2024-05-16 17:00")
+                       Tecla(p, Keys.F9)
+                       Elegir(p, "CB_30", "CAJA")
+                       Ctl(Of ComboBox)(p, "CB_31").Text = "0"
+                       Campos(p, "TB_40", "NE-1")
+                       Grabar(p, "Yes")
+                       Dim sql = "FROM cr_table16 A, cr_table16det3 B WHERE A.DOCUMENT = B.DOCUMENT AND A.TIPO = 'E' AND A.TIP_CONS = 'NE' AND A.PROVEEDOR = '80012345' AND B.CUENTA = 'NOMIN1' AND B.CANTIDAD = 15"
+                       Assert.Equal(New DateTime(2024, 5, 2, 8, 0, 0), Db("SELECT B.FECHA_HORA_INI " & sql))
+                       Assert.Equal(New DateTime(2024, 5, 16, 17, 0, 0), Db("SELECT B.FECHA_HORA_FIN " & sql))
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AdvancesFromACustomerAndToASupplier()
+        EnPrograma(Sub()
+                       Dim p = Abrir("CBTf7")
+                       Buscar(p, "TB_14", "CLIENTE")
+                       Elegir(p, "CB_30", "CAJA")
+                       Campos(p, "TB_5", "70000", "TB_10", "ANTICIPO OBRA")
+                       Responder("Yes", "No")
+                       Clic(Ctl(Of Button)(p, "Button4"))
+                       Assert.Equal(70000.0, Db("SELECT B.VR_1 FROM cr_table8 A, cr_table8det B WHERE A.DOCUMENT = B.DOCUMENT AND A.NIT_CLIENT = '2' AND B.FACTURA = 0 AND A.OBSERV = 'ANTICIPO OBRA'"))
+                       p = Abrir("CBTf8")
+                       Buscar(p, "TB_14", "PROVEEDOR")
+                       Elegir(p, "CB_30", "BANCO1")
+                       Campos(p, "TB_5", "90000", "TB_10", "ANTICIPO MERCANCIA")
+                       Responder("Yes", "No")
+                       Clic(Ctl(Of Button)(p, "Button4"))
+                       Assert.Equal(90000.0, Db("SELECT B.VR_1 FROM cr_table19 A, cr_table19det B WHERE A.DOCUMENT = B.DOCUMENT AND A.TIP_COMP = '900555111' AND B.COMPRA = 0 AND A.OBSERV = 'ANTICIPO MERCANCIA'"))
+                       SinError()
+                   End Sub)
+    End Sub
+End Class
