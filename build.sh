@@ -6,11 +6,32 @@ dotnet build tests/Tests.vbproj -nologo -v q
 # The SQL Server stand-in (stubs/SqlServer) on 127.0.0.1,14330, with fresh catalogs from db/.
 dotnet build stubs/SqlServer/SqlServer.vbproj -nologo -v q
 rm -rf .run/sqldata && mkdir -p .run
-dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll --port 14330 --data .run/sqldata --scripts db > .run/sqlserver.log 2>&1 &
+# Port 14330, or a free one when another run holds it (the tests read CALVATO_SQL_PORT).
+export CALVATO_SQL_PORT=14330
+if (echo > /dev/tcp/127.0.0.1/14330) 2>/dev/null; then
+    CALVATO_SQL_PORT=$(python3 -c 'import socket; s = socket.socket(); s.bind(("127.0.0.1", 0)); print(s.getsockname()[1])')
+fi
+dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll --port $CALVATO_SQL_PORT --data .run/sqldata --scripts db > .run/sqlserver.log 2>&1 &
 sqlpid=$!
 trap 'kill $sqlpid 2>/dev/null || true' EXIT
-until (echo > /dev/tcp/127.0.0.1/14330) 2>/dev/null; do
+until (echo > /dev/tcp/127.0.0.1/$CALVATO_SQL_PORT) 2>/dev/null; do
     kill -0 $sqlpid 2>/dev/null || { cat .run/sqlserver.log; exit 1; }
+    sleep 0.5
+done
+# The stand-in of the e-invoice services and the tax authority (stubs/ServiciosFE) on 127.0.0.1:8093,
+# or a free port when another run holds it (the generaxml_data stand-in reads CALVATO_SERVICIO_FE).
+dotnet build stubs/ServiciosFE/ServiciosFE.vbproj -nologo -v q
+rm -rf .run/serviciosfe
+fepuerto=8093
+if (echo > /dev/tcp/127.0.0.1/$fepuerto) 2>/dev/null; then
+    fepuerto=$(python3 -c 'import socket; s = socket.socket(); s.bind(("127.0.0.1", 0)); print(s.getsockname()[1])')
+fi
+export CALVATO_SERVICIO_FE=http://127.0.0.1:$fepuerto/
+dotnet stubs/ServiciosFE/bin/Debug/net10.0/ServiciosFE.dll --port $fepuerto --data .run/serviciosfe > .run/serviciosfe.log 2>&1 &
+fepid=$!
+trap 'kill $sqlpid $fepid 2>/dev/null || true' EXIT
+until (echo > /dev/tcp/127.0.0.1/$fepuerto) 2>/dev/null; do
+    kill -0 $fepid 2>/dev/null || { cat .run/serviciosfe.log; exit 1; }
     sleep 0.5
 done
 bash stubs/Impresora/iniciar.sh

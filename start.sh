@@ -14,6 +14,11 @@ trap 'kill "${pids[@]}" 2>/dev/null || true' EXIT
 dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll --port 14330 --data .run/sqldata --scripts db > .run/sqlserver.log 2>&1 &
 pids+=($!)
 until (echo > /dev/tcp/127.0.0.1/14330) 2>/dev/null; do sleep 0.5; done
+# The stand-in of the e-invoice services and the tax authority (setting ServicioFE), data in .run/serviciosfe.
+dotnet build stubs/ServiciosFE/ServiciosFE.vbproj -nologo -v q
+dotnet stubs/ServiciosFE/bin/Debug/net10.0/ServiciosFE.dll --port 8093 --data .run/serviciosfe > .run/serviciosfe.log 2>&1 &
+pids+=($!)
+until (echo > /dev/tcp/127.0.0.1/8093) 2>/dev/null; do sleep 0.5; done
 bash stubs/Impresora/iniciar.sh
 cd .run/programa
 [ -f 'C:\CalvaTo\CalvaTo.txt' ] || printf '127.0.0.1,14330;CalvaTo;sa;clave;001\n' > 'C:\CalvaTo\CalvaTo.txt'

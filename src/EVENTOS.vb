@@ -95,7 +95,7 @@ Public Class EVENTOS
         Column13.Name = "colWhateverName14"
         Dim Column14 As DataGridViewTextBoxColumn = New DataGridViewTextBoxColumn()
         Column14.DataPropertyName = "PropertyName15"
-        Column14.Width = 0
+        Column14.Visible = False
         Column14.DefaultCellStyle.Alignment = DataGridViewContentAlignment.BottomLeft
         Column14.HeaderText = "Document0_rad"
         Column14.Name = "colWhateverName15"
@@ -117,7 +117,7 @@ Public Class EVENTOS
     End Sub
     Private Sub generar_evento_consulta()
         On Error GoTo error_Renamed
-        DataGridView1.DataSource = ""
+        DataGridView1.Rows.Clear()
         conexionppal2()
         Sql4.Parameters.Clear()
 
@@ -129,7 +129,7 @@ Public Class EVENTOS
         If recSet2.HasRows Then
             Dim filas As Integer
             Dim cadvalor As String = ""
-            DataGridView1.DataSource = ""
+            DataGridView1.Rows.Clear()
             DataGridView1.DataSource = Nothing
             filas = 0
             Do While recSet2.Read()
@@ -172,7 +172,7 @@ error_Renamed:
             fileReader = System.IO.File.OpenText(OpenFileDialog1.FileName)
             Ruta = System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName)
             Archivo = System.IO.Path.GetFileName(OpenFileDialog1.FileName)
-            Archivo_Ruta = CStr(Ruta) & "\" & Archivo
+            Archivo_Ruta = System.IO.Path.Combine(Ruta, Archivo)
             Dim filename = rutahelp & codempresa & "\Logo.zip"
             Dim data As String = SINC.ConvertFileToBase64(Archivo_Ruta)
 

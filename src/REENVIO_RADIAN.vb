@@ -83,8 +83,8 @@ Public Class REENVIO_RADIAN
     Private Sub generar_evento_consulta()
         On Error GoTo err_
 
-        ' The grid is filled row by row, which only works while it has no data source.
-        DataGridView1.DataSource = ""
+        ' The grid is cleared, then filled row by row.
+        DataGridView1.Rows.Clear()
         conexionppal2()
         Dim row_num As Integer
         Dim tipo_doc As String
@@ -98,7 +98,7 @@ Public Class REENVIO_RADIAN
 
         recSet2 = Sql2.ExecuteReader
         If recSet2.HasRows Then
-            DataGridView1.DataSource = ""
+            DataGridView1.Rows.Clear()
             DataGridView1.DataSource = Nothing
             Do While recSet2.Read
                 row_num = DataGridView1.Rows.Count

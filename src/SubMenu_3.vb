@@ -121,6 +121,7 @@ Public Class SubMenu_3
         ElseIf e.KeyData = Keys.Alt + Keys.D7 And CBTf22.Enabled = True Then
             mostrarCod()
         ElseIf e.KeyData = Keys.Alt + Keys.D8 And CBTf23.Enabled = True Then
+            mostrarEventos()
         ElseIf e.KeyData = Keys.Alt + Keys.Q Then
             Close()
         End If
