@@ -18,6 +18,20 @@ until (echo > /dev/tcp/127.0.0.1/$CALVATO_SQL_PORT) 2>/dev/null; do
     kill -0 $sqlpid 2>/dev/null || { cat .run/sqlserver.log; exit 1; }
     sleep 0.5
 done
+# The vendor's REST API stand-in (stubs/ApiRest), the AI assistant's back end, on 127.0.0.1:8091
+# or a free port when another run holds it (the tests read CALVATO_API_PORT).
+dotnet build stubs/ApiRest/ApiRest.vbproj -nologo -v q
+export CALVATO_API_PORT=8091
+if (echo > /dev/tcp/127.0.0.1/8091) 2>/dev/null; then
+    CALVATO_API_PORT=$(python3 -c 'import socket; s = socket.socket(); s.bind(("127.0.0.1", 0)); print(s.getsockname()[1])')
+fi
+dotnet stubs/ApiRest/bin/Debug/net10.0/ApiRest.dll --port $CALVATO_API_PORT > .run/apirest.log 2>&1 &
+apipid=$!
+trap 'kill $sqlpid $apipid 2>/dev/null || true' EXIT
+until (echo > /dev/tcp/127.0.0.1/$CALVATO_API_PORT) 2>/dev/null; do
+    kill -0 $apipid 2>/dev/null || { cat .run/apirest.log; exit 1; }
+    sleep 0.5
+done
 # The stand-in of the e-invoice services and the tax authority (stubs/ServiciosFE) on 127.0.0.1:8093,
 # or a free port when another run holds it (the generaxml_data stand-in reads CALVATO_SERVICIO_FE).
 dotnet build stubs/ServiciosFE/ServiciosFE.vbproj -nologo -v q
@@ -29,7 +43,7 @@ fi
 export CALVATO_SERVICIO_FE=http://127.0.0.1:$fepuerto/
 dotnet stubs/ServiciosFE/bin/Debug/net10.0/ServiciosFE.dll --port $fepuerto --data .run/serviciosfe > .run/serviciosfe.log 2>&1 &
 fepid=$!
-trap 'kill $sqlpid $fepid 2>/dev/null || true' EXIT
+trap 'kill $sqlpid $apipid $fepid 2>/dev/null || true' EXIT
 until (echo > /dev/tcp/127.0.0.1/$fepuerto) 2>/dev/null; do
     kill -0 $fepid 2>/dev/null || { cat .run/serviciosfe.log; exit 1; }
     sleep 0.5

@@ -1,10 +1,8 @@
--- Electronic documents with the tax authority (DIAN): the columns that keep each document's CUFE
+-- Electronic documents with the tax authority (DIAN); the issuer is the company's NIT
+-- (cr_table1.NIT). Here: the columns that keep each document's CUFE
 -- (CUDE, CUNE) and its state ('1' to send, '4' accepted), the supplier invoices received for the
 -- RADIAN events and those events, and the procedures of DIALOGO1, EVENTOS and REENVIO_RADIAN.
 
--- The company's NIT (the issuer of its electronic documents).
-ALTER TABLE cr_table1 ADD NIT VARCHAR(20)
-GO
 ALTER TABLE cr_table7 ADD CUFE VARCHAR(200), ESTADO_CUFE VARCHAR(10)
 GO
 ALTER TABLE cr_table9 ADD CUFE VARCHAR(200)
