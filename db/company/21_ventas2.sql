@@ -9,13 +9,11 @@
 INSERT INTO cr_table5 (DOCUMENT, DESCR, COMPANY, OBSERV, VALOR1, VALOR2, GRUPO1, GRUPO2, GRUPO3, VALOR3, UND_MED, ACTIVO, REFERENCIA, IVA, [USER], TIP_IMPUESTO, BRANDNAME, MODELNAME, VALOR4, DESCUENTO) VALUES ('CR0080', 'PARQUEADERO CARRO', 'CR008', '', 3000, 3000, 'PARQUEADERO', '', '', 0, 'HORA', '1', '', 19, 'placas@calvato.co', '01', '', '', 0, 0)
 INSERT INTO cr_table5 (DOCUMENT, DESCR, COMPANY, OBSERV, VALOR1, VALOR2, GRUPO1, GRUPO2, GRUPO3, VALOR3, UND_MED, ACTIVO, REFERENCIA, IVA, [USER], TIP_IMPUESTO, BRANDNAME, MODELNAME, VALOR4, DESCUENTO) VALUES ('CR0081', 'PARQUEADERO MOTO', 'CR008', '', 1500, 1500, 'PARQUEADERO', '', '', 0, 'HORA', '1', '', 19, 'placas@calvato.co', '01', '', '', 0, 0)
 GO
-
 -- The agenda's employees are the sellers of the company (TIPO V); their two-character APTO is
 -- the employee code of the appointments (cr_table25.EMPLEADO). They have no password of their own.
 INSERT INTO cr_table2 (DOCUMENT, MAIL, PERMISOS, PASSW, NAME, APTO, COMPANY, PHONE1, PHONE2, TIPO, CUOTA, ADRESS, LASTTIME, PARK, ENV_MAIL, IMPRM, RUTA, MAT_MERCANT, FECHA_NAC, ADRESS2, CODE_CITY, DCTO_CCIAL, DAYS_PAYMENT, ACTIVO, TIP_TRIB, MUNICIPIO, STRING1, STRING2, STRING3, STRING4, PAIS, BARRIO, SINC_I, SINC_W) VALUES ('CR002_01', 'ana@calvato.co', '', NULL, 'ANA ESTILISTA', '01', 'CR002', '3001111111', '', 'V', 0, '', GETDATE(), 0, 'N', 'N', 'N', 'N', NULL, 'N', '11001', 0, 0, '1', '', '', '', '', '', '', '', '', '0000000', '0000000')
 INSERT INTO cr_table2 (DOCUMENT, MAIL, PERMISOS, PASSW, NAME, APTO, COMPANY, PHONE1, PHONE2, TIPO, CUOTA, ADRESS, LASTTIME, PARK, ENV_MAIL, IMPRM, RUTA, MAT_MERCANT, FECHA_NAC, ADRESS2, CODE_CITY, DCTO_CCIAL, DAYS_PAYMENT, ACTIVO, TIP_TRIB, MUNICIPIO, STRING1, STRING2, STRING3, STRING4, PAIS, BARRIO, SINC_I, SINC_W) VALUES ('CR002_02', 'luis@calvato.co', '', NULL, 'LUIS BARBERO', '02', 'CR002', '3002222222', '', 'V', 0, '', GETDATE(), 0, 'N', 'N', 'N', 'N', NULL, 'N', '11001', 0, 0, '1', '', '', '', '', '', '', '', '', '0000000', '0000000')
 GO
-
 -- PLACA TB_1: is the plate inside? Column 0 is the number (DOC_COMP) of the plate's open entry
 -- order, 0 when it is not inside. For a plate inside: 2 the price before tax (started hours x
 -- the hourly price of the product), 5 the total with tax, 6 the product, 7 the client, 8 the
@@ -43,7 +41,6 @@ BEGIN
            @minutos AS MINUTOS, ROUND(@precio * (1 + @iva / 100), 0) AS TOTAL, @pto AS PTO, @cliente AS CLIENTE, @observ AS OBSERV
 END
 GO
-
 -- PLACA entry: an order (cr_table22) for the plate. Arguments as spProcedimiento67: company,
 -- total, remarks, 'S', seller, payment days, CAMPO1, client, series, the plate (kept in
 -- O_COMPRA), address, the line, date, discount, VAT. The line is "1S" + fields separated by ","
@@ -88,7 +85,6 @@ BEGIN
     SELECT @num AS NUMERO
 END
 GO
-
 -- PLACA exit: the invoice (cr_table7) of the stay, and the entry order's line is marked
 -- delivered (the vehicle left). Arguments: company, total, remarks, 'S', seller, payment days,
 -- cash box (CAMPO1), CAMPO2, tip, series, client, date, VAT, discount, the line. The line is
@@ -131,7 +127,6 @@ BEGIN
     SELECT @num AS NUMERO
 END
 GO
-
 -- PLACA exit ticket: the plate's last invoice. Read: 0 number, 1 series texts (header), 2 the
 -- series' closing text, 4 company, 6 title before the number, 8 exit, 11 entry, 12 time inside
 -- (HH:MM:SS), 16 cashier.
@@ -160,7 +155,6 @@ BEGIN
     WHERE A7.DOCUMENT = @doc
 END
 GO
-
 -- PLACA entry ticket: the plate's open entry order. Read: 1 ticket number, 3 conditions,
 -- 4 company, 5 the default series' text, 8 entry, 11 place (the product: car or motorcycle),
 -- 12 cashier.
@@ -182,7 +176,6 @@ BEGIN
     ORDER BY A22.DOCUMENT DESC
 END
 GO
-
 -- AGENDA headers: one row naming grid columns 1 to 10 with the company's employees (up to
 -- ten, by code), "[code] name"; AGENDA takes the employee code from characters 2 and 3. An
 -- empty text hides the column.
@@ -204,7 +197,6 @@ BEGIN
         ISNULL((SELECT '[' + E.APTO + '] ' + E.NAME FROM (SELECT APTO, NAME, ROW_NUMBER() OVER (ORDER BY APTO) AS N FROM cr_table2 WHERE COMPANY = @emp AND TIPO = 'V' AND ISNULL(ACTIVO, '1') = '1') E WHERE E.N = 10), '') AS E10
 END
 GO
-
 -- AGENDA grid of one day (date as yyyy/MM/dd): one row per time slot (cr_table24 by ORDEN;
 -- row n is the slot whose appointments have HORA = company + n), column 0 the hour, columns
 -- 1 to 10 the appointment of each employee of spProcedimiento171 in that slot (client and
@@ -249,57 +241,6 @@ BEGIN
     ORDER BY A24.ORDEN
 END
 GO
-
--- shared with ventas1 (part 1 owns it; minimal version so that PEDIDO opens in FACTURA mode
--- from the agenda): the numbering series of the company for CB_39, default (SEL 1) last.
--- Read: 0 series, 6 VAT, 15 kind ('E' payroll and 'D' support documents are left out).
-CREATE PROCEDURE spProcedimiento220
-    @emp VARCHAR(10), @usr VARCHAR(100)
-AS
-BEGIN
-    SET NOCOUNT ON
-    SELECT TIP_CONS, [DESDE#], [HASTA#], RESOLUCION, [#COPIAS], SEL, IVA, VIGENCIA, TEXTO1, TEXTO2, TEXTO3, TITULO, NEIFRA, CONTABILIDAD, T_AMB, ISNULL(HAB_CysaRio, 'N')
-    FROM cr_table30 WHERE COMPANY = @emp ORDER BY SEL ASC
-END
-GO
-
--- shared with ventas1 (part 1 owns it; minimal version for the customer search of CRUCE_CL):
--- TB_14 search of the sales modes, five customers a page from row @fila, by name or
--- identification. Columns: APTO, name, type, identification, discount, payment days,
--- withholding rates (source, VAT, ICA), tax regime.
-CREATE PROCEDURE spProcedimiento13
-    @opcion VARCHAR(30), @emp VARCHAR(10), @texto VARCHAR(200), @codigo VARCHAR(30), @tipoemp VARCHAR(20), @fila VARCHAR(10), @control VARCHAR(10)
-AS
-BEGIN
-    SET NOCOUNT ON
-    SELECT APTO, NAME, TIPO, PASSW, DCTO, DAYS, RTE_FTE, RTE_IVA, RTE_ICA, TIP_TRIB FROM (
-        SELECT APTO, NAME, TIPO, PASSW, ISNULL(DCTO_CCIAL, 0) AS DCTO, ISNULL(DAYS_PAYMENT, 0) AS DAYS, ISNULL(RUTA, '0') AS RTE_FTE,
-               ISNULL(SINC_I, '0') AS RTE_IVA, ISNULL(SINC_W, '0') AS RTE_ICA, ISNULL(TIP_TRIB, '0') AS TIP_TRIB, ROW_NUMBER() OVER (ORDER BY NAME) AS N
-        FROM cr_table2 WHERE COMPANY = @emp AND TIPO <> 'V' AND TIPO <> 'A' AND APTO <> '0000' AND (NAME LIKE @texto OR PASSW LIKE @texto)) C
-    WHERE @control = 'TB_14' AND C.N > CAST(@fila AS INT) AND C.N <= CAST(@fila AS INT) + 5
-    ORDER BY C.N
-END
-GO
-
--- shared with ventas1 (part 1 owns it; minimal version for CRUCE_CL): the customer's invoices
--- (by APTO) with their balance. Columns: 0 invoice number, 1 series, 2 total, 3 paid
--- (collections and advances crossed), 4 credit notes, 5 date.
-CREATE PROCEDURE spConsultaCarteraXCliente
-    @emp VARCHAR(10), @cliente VARCHAR(30)
-AS
-BEGIN
-    SET NOCOUNT ON
-    SELECT A7.DOC_COMP, ISNULL(A7.TIP_CONS, ''), A7.TOTAL_FACT,
-           ISNULL((SELECT SUM(B8.VR_1) FROM cr_table8 A8, cr_table8det B8 WHERE A8.DOCUMENT = B8.DOCUMENT AND A8.COMPANY = A7.COMPANY AND ISNULL(A8.ANNUL, '') <> 'S' AND B8.FACTURA = A7.DOC_COMP AND ISNULL(B8.TIP_CONS, '') = ISNULL(A7.TIP_CONS, '')), 0)
-           + ISNULL((SELECT SUM(C8.VR_1) FROM cr_table8det_cr C8 WHERE C8.COMPANY = A7.COMPANY AND ISNULL(C8.ANNUL, '') <> 'S' AND C8.FACTURA = A7.DOC_COMP AND ISNULL(C8.TIP_CONS, '') = ISNULL(A7.TIP_CONS, '')), 0),
-           ISNULL((SELECT SUM(A9.TOTAL_NC) FROM cr_table9 A9 WHERE A9.COMPANY = A7.COMPANY AND ISNULL(A9.ANNUL, '') <> 'S' AND A9.DOCUMENT IN (SELECT B9.DOCUMENT FROM cr_table9det B9 WHERE B9.FACTURA = A7.DOC_COMP AND ISNULL(B9.TIP_CONS, '') = ISNULL(A7.TIP_CONS, ''))), 0),
-           CONVERT(VARCHAR(10), A7.FECHA_FRA, 120)
-    FROM cr_table7 A7
-    WHERE A7.COMPANY = @emp AND A7.CLIENTE = @cliente AND ISNULL(A7.ANNUL, '') <> 'S' AND A7.FORMA_PAGO > 0
-    ORDER BY A7.FECHA_FRA, A7.DOC_COMP
-END
-GO
-
 -- FACTURA, on choosing the customer (APTO): are there advances to apply? One row; 4 and 5
 -- negative when there are: 4 minus the pending amount of the advances, 5 minus their count.
 -- 0 company, 1 customer, 2 advances received, 3 already crossed.
@@ -319,7 +260,6 @@ BEGIN
     SELECT @emp, @cliente, @anticipos, @cruzado, @cruzado - @anticipos, 0 - @pendientes
 END
 GO
-
 -- FACTURA: the customer's advances with something pending. Columns: 0 advance (DOCUMENT),
 -- 1 its number, 2 date, 3 amount, 4 pending.
 CREATE PROCEDURE spProcedimiento146
@@ -335,7 +275,6 @@ BEGIN
     ORDER BY A8.DOC_COMP
 END
 GO
-
 -- NC / NDE TB_1: the lines of the invoice (number, series) still to be returned: the invoiced
 -- quantity less what earlier credit notes returned. Columns: 0 invoice, 1 product code, 2
 -- description, 3 quantity, 4 price, 5 series, 6 VAT rate of the line.
@@ -357,7 +296,6 @@ BEGIN
     ORDER BY ISNULL(B7.ORDENPTOS, 0)
 END
 GO
-
 -- PAGOPRESTAMO: the loans of the person (cr_table2 DOCUMENT, or its APTO in EMPLEADO) still
 -- owed. Columns: 0 loan number, 1 amount lent, 2 repaid, 3 date, 4 instalments, 5 instalment
 -- value, 6 interest.
@@ -375,7 +313,6 @@ BEGIN
     ORDER BY A32.DOC_COMP
 END
 GO
-
 -- CRUCE_CL: the customer's advances (call_ant_pen appends "AND A2.APTO = @camp1" to the
 -- criteria). Columns: 0 number, 1 amount, 2 crossed, 3 pending (rows with 0 are left out),
 -- 4 date, 5 the advance's DOCUMENT (the key of its crossings in cr_table8det_cr).
@@ -390,7 +327,6 @@ INSERT INTO cr_parametrorepdet (NAME, COMPANY, ORDER_REPORT, FIELD_REPORT, ALIAS
 INSERT INTO cr_parametrorepdet (NAME, COMPANY, ORDER_REPORT, FIELD_REPORT, ALIAS_REPORT, WIDTH_REPORT, FORMAT_REPORT, ALIGNMENT_REPORT) VALUES ('CR001rLbx_1CRUCE_CL', 'CR001', 5, 'CONVERT(VARCHAR(10), A8.[NOW], 120)', 'Fecha', '176', '', '1')
 INSERT INTO cr_parametrorepdet (NAME, COMPANY, ORDER_REPORT, FIELD_REPORT, ALIAS_REPORT, WIDTH_REPORT, FORMAT_REPORT, ALIGNMENT_REPORT) VALUES ('CR001rLbx_1CRUCE_CL', 'CR001', 6, 'A8.DOCUMENT', 'Consecutivo', '0', '', '1')
 GO
-
 -- Screen layouts of PEDIDO in CRUCE_CL (customer, its advances and then its invoices in rLbx_1,
 -- the amount in TB_5, the crossings in rLbx_2) and in GESTION (invoice number and note).
 INSERT INTO cr_parametro (CONTROL, COMPANY, NOMBRE, [HEIGHT], [LEFT], [TOP], [WIDTH], CARACT, TAMLETRA, TIPFONT, ALIGNMENT, TEXTCOLOR, BackColor, TIPDATO, INDEX_C, TEXTOHELP, FORMULARIO) VALUES ('CR001CRUCE_CLrLb_3', 'CR001', 'FECHA', 23, 460, 12, 250, 0, 10, 'Arial', '1', 'Black', 'Transp', '', 50, 'N', 'PEDIDO')
