@@ -83,6 +83,145 @@ Public Class DianTests
         Clic(Ctl(Of Button)(eventos, "Button1"))
     End Sub
 
+    ''' <summary>Logs in and opens PEDIDO from the sales menu's button.</summary>
+    Private Shared Function AbrirVentas(boton As String) As Form
+        Entrar(Catalogo)
+        Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf3"))
+        Clic(Ctl(Of Button)(Abierto("SubMenu_2"), boton))
+        Return Abierto("PEDIDO")
+    End Function
+
+    ''' <summary>Types a search into a box, presses Enter and picks the first row of the pop-up.</summary>
+    Private Shared Sub Buscar(f As Form, caja As String, texto As String)
+        Dim tb = Ctl(Of TextBox)(f, caja)
+        tb.Text = texto
+        Tecla(tb, Keys.Enter)
+        Dim lista = Ctl(Of ListView)(f, "rrLbx_3")
+        lista.Items(0).Selected = True
+        Tecla(lista, Keys.Enter)
+    End Sub
+
+    ''' <summary>An electronic invoice (series FE) of the test client for one product; its number.</summary>
+    Private Shared Function FacturaElectronica(f As Form) As Integer
+        Ctl(Of ComboBox)(f, "CB_39").SelectedItem = "FE"
+        Buscar(f, "TB_14", "PRUEBA")
+        Ctl(Of ComboBox)(f, "CB_31").Text = "0"
+        Ctl(Of ComboBox)(f, "CB_30").Text = "CAJA"
+        Buscar(f, "TB_16", "GRAVADO")
+        Escribir(Ctl(Of TextBox)(f, "TB_8"), "2")
+        Responder("Yes")
+        Tecla(f, Keys.A Or Keys.Alt)
+        Return CInt(Valor("SELECT MAX(DOC_COMP) FROM cr_table7 WHERE COMPANY = 'CR001' AND TIP_CONS = 'FE'"))
+    End Function
+
+    ''' <summary>Loads the document by its number and opens DIALOGO1 (the print button, Button10).</summary>
+    Private Shared Function Dialogo(f As Form, numero As Integer) As Form
+        Dim tb = Ctl(Of TextBox)(f, "TextBox52")
+        tb.Text = numero.ToString()
+        Tecla(tb, Keys.Enter)
+        Clic(Ctl(Of Button)(f, "Button10"))
+        Return Abierto("DIALOGO1")
+    End Function
+
+    ''' <summary>Runs an action during which the user accepts the print dialog and prints from the preview.</summary>
+    Private Shared Sub Imprimiendo(accion As Action)
+        Dim reloj As New Timer With {.Interval = 100}
+        AddHandler reloj.Tick, Sub()
+                                   For Each x As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                       If TypeOf x Is PrintPreviewDialog Then
+                                           ' Mono's preview has no working print button: its document prints as that button does.
+                                           Dim documento = CType(x, PrintPreviewDialog).Document
+                                           documento.PrintController = New Drawing.Printing.StandardPrintController()
+                                           documento.Print()
+                                           x.Close()
+                                       ElseIf x.GetType().Name = "DialogForm" AndAlso x.Controls.OfType(Of Button)().Any(Function(b) b.Text = "OK") Then
+                                           x.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                                       End If
+                                   Next
+                               End Sub
+        reloj.Start()
+        Try
+            accion()
+        Finally
+            reloj.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AnInvoiceIsSentAcceptedItsCufeStoredAndItsQrWritten()
+        EnPrograma(Sub() Imprimiendo(Sub()
+                       File.Delete("C:\CalvaTo\CR001\LOGO2.png")
+                       Dim f = AbrirVentas("CBTf4")
+                       Dim n = FacturaElectronica(f)
+                       Assert.Contains(Mensajes, Function(m) m.StartsWith("00 Procesado correctamente: documento FE" & n))
+                       Clic(Ctl(Of Button)(Dialogo(f, n), "CBTf1"))
+                       Assert.Contains(Mensajes, Function(m) m.StartsWith("00 El documento FE" & n & " ya fue recibido"))
+                       Assert.Contains("la Factura está en estado EXITOSA", Mensajes)
+                       Assert.Equal("4", Valor("SELECT ESTADO_CUFE FROM cr_table7 WHERE COMPANY = 'CR001' AND TIP_CONS = 'FE' AND DOC_COMP = @n", "@n", n))
+                       Assert.Equal(96, CStr(Valor("SELECT CUFE FROM cr_table7 WHERE COMPANY = 'CR001' AND TIP_CONS = 'FE' AND DOC_COMP = @n", "@n", n)).Length)
+                       Assert.True(File.Exists("C:\CalvaTo\CR001\LOGO2.png"))
+                       Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error"))
+                   End Sub))
+    End Sub
+
+    ''' <summary>CBTf2 of DIALOGO1, which ends in PEDIDO.Print_Pdf (issue 13's placeholder throws until it exists).</summary>
+    Private Shared Sub PdfOCorreo(dialogo As Form)
+        Try
+            Clic(Ctl(Of Button)(dialogo, "CBTf2"))
+        Catch ex As Exception When TypeOf ex.GetBaseException() Is NotImplementedException
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ACreditNoteIsSentAndItsCudeStored()
+        EnPrograma(Sub() Imprimiendo(Sub()
+                       Dim n = FacturaElectronica(AbrirVentas("CBTf4"))
+                       Abierto("PEDIDO").Close()
+                       Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf3"))
+                       Clic(Ctl(Of Button)(Abierto("SubMenu_2"), "CBTf5"))
+                       Dim f = Abierto("PEDIDO")
+                       Ctl(Of ComboBox)(f, "CB_39").SelectedItem = "FE"
+                       Dim factura = Ctl(Of TextBox)(f, "TB_1")
+                       factura.Text = n.ToString()
+                       Responder("Yes")
+                       Tecla(factura, Keys.Enter)
+                       Ctl(Of ComboBox)(f, "CB_51").SelectedIndex = 1
+                       Responder("Yes")
+                       Tecla(f, Keys.A Or Keys.Alt)
+                       Dim nc = CInt(Valor("SELECT MAX(DOC_COMP) FROM cr_table9 WHERE COMPANY = 'CR001'"))
+                       Assert.Contains(Mensajes, Function(m) m.StartsWith("00 Procesado correctamente: documento NC" & nc))
+                       PdfOCorreo(Abierto("DIALOGO1"))
+                       Assert.Contains("la Nota Crédito está en estado EXITOSA", Mensajes)
+                       Assert.Equal("4", Valor("SELECT ESTADO_CUFE FROM cr_table9 WHERE COMPANY = 'CR001' AND DOC_COMP = @n", "@n", nc))
+                       Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error"))
+                   End Sub))
+    End Sub
+
+    <Fact>
+    Public Sub ARejectedInvoiceOrAnUnreachableServiceLeavesItToSend()
+        EnPrograma(Sub() Imprimiendo(Sub()
+                       Dim f = AbrirVentas("CBTf4")
+                       Valor("UPDATE cr_table2 SET PASSW = '' WHERE DOCUMENT = 'CR001_2'")
+                       Dim n As Integer
+                       Try
+                           n = FacturaElectronica(f)
+                       Finally
+                           Valor("UPDATE cr_table2 SET PASSW = '900123456' WHERE DOCUMENT = 'CR001_2'")
+                       End Try
+                       Assert.Contains("99 Documento FE" & n & " rechazado por la DIAN: falta el documento del adquiriente", Mensajes)
+                       Dim servicio = Environment.GetEnvironmentVariable("CALVATO_SERVICIO_FE")
+                       Environment.SetEnvironmentVariable("CALVATO_SERVICIO_FE", "http://127.0.0.1:9/")
+                       Try
+                           Clic(Ctl(Of Button)(Dialogo(f, n), "CBTf1"))
+                       Finally
+                           Environment.SetEnvironmentVariable("CALVATO_SERVICIO_FE", servicio)
+                       End Try
+                       Assert.Contains("Problemas del servidor de la DIAN, por favor intente de nuevo en 20 minutos", Mensajes)
+                       Assert.Equal(DBNull.Value, Valor("SELECT CUFE FROM cr_table7 WHERE COMPANY = 'CR001' AND TIP_CONS = 'FE' AND DOC_COMP = @n", "@n", n))
+                       Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error"))
+                   End Sub))
+    End Sub
+
     <Fact>
     Public Sub ASupplierZipIsLoadedAmongTheReceivedInvoices()
         EnPrograma(Sub()

@@ -96,7 +96,7 @@ BEGIN
         ISNULL(A9.RESPONSECODE, ''), ISNULL(A9.OBSERV, ''), ISNULL(A9.FORMA_PAGO, ''), '', '', '', '',
         ISNULL(A9.TOTAL_NC, 0) - ISNULL(A9.TOTAL_NC, 0) * ISNULL(A9.IVA, 0) / (100 + ISNULL(A9.IVA, 0)),
         ISNULL(A9.TOTAL_NC, 0) * ISNULL(A9.IVA, 0) / (100 + ISNULL(A9.IVA, 0)), 0, ISNULL(A9.TOTAL_NC, 0),
-        '', '', '', '', '', '', '', '', '', '', '', '', 'C:/CalvaTo/' + A9.COMPANY + '/Fac_elect/', '', '', '',
+        '', '', '', '', '', '', '', '', '', '', '', '', 'C:/CalvaTo/' + A9.COMPANY + '/Fac_elect/', '', '', '', '',
         ISNULL(A9.CUFE, ''), ISNULL(A9.ESTADO_CUFE, '1'), '', '', '', '', '', '', '',
         ISNULL((SELECT T_AMB FROM cr_table30 WHERE COMPANY = @emp AND TIP_CONS = @camp2), '2')
     FROM cr_table9 A9
@@ -115,7 +115,7 @@ BEGIN
         ISNULL(A34.RESPONSECODE, ''), ISNULL(A34.OBSERV, ''), ISNULL(A34.FORMA_PAGO, ''), '', '', '', '',
         ISNULL(A34.TOTAL_ND, 0) - ISNULL(A34.TOTAL_ND, 0) * ISNULL(A34.IVA, 0) / (100 + ISNULL(A34.IVA, 0)),
         ISNULL(A34.TOTAL_ND, 0) * ISNULL(A34.IVA, 0) / (100 + ISNULL(A34.IVA, 0)), 0, ISNULL(A34.TOTAL_ND, 0),
-        '', '', '', '', '', '', '', '', '', '', '', '', 'C:/CalvaTo/' + A34.COMPANY + '/Fac_elect/', '', '', '',
+        '', '', '', '', '', '', '', '', '', '', '', '', 'C:/CalvaTo/' + A34.COMPANY + '/Fac_elect/', '', '', '', '',
         ISNULL(A34.CUFE, ''), ISNULL(A34.ESTADO_CUFE, '1'), '', '', '', '', '', '', '',
         ISNULL((SELECT T_AMB FROM cr_table30 WHERE COMPANY = @emp AND TIP_CONS = @camp2), '2')
     FROM cr_table34 A34

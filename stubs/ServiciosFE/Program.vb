@@ -174,8 +174,12 @@ Module Program
         Catch ex As Exception
             Return "99 Documento " & id & " rechazado por la DIAN: el XML no es válido (" & ex.Message & ")"
         End Try
-        Dim cufe = If(clase = "NE" OrElse clase = "NA", Valor(raiz, "InformacionGeneral@CUNE"), Valor(raiz, "UUID"))
+        Dim nomina = clase = "NE" OrElse clase = "NA"
+        Dim cufe = If(nomina, Valor(raiz, "InformacionGeneral@CUNE"), Valor(raiz, "UUID"))
         Dim archivo = Path.Combine(Carpeta(empresa, clase), Seguro(id))
+        ' The replies name the document by its own number, the files by the key it is asked by.
+        Dim numero = If(nomina, Valor(raiz, "NumeroSecuenciaXML@Numero"), Valor(raiz, "ID"))
+        If numero <> "" Then id = numero
         If File.Exists(archivo & ".estado") Then
             Dim anterior = XElement.Load(archivo & ".estado")
             If anterior.@estado = "4" AndAlso anterior.@cufe = cufe Then Return "00 El documento " & id & " ya fue recibido y validado por la DIAN. CUFE: " & cufe
@@ -187,7 +191,7 @@ Module Program
         Dim texto = If(falta = "", "00 Procesado correctamente: documento " & id & " validado por la DIAN. CUFE: " & cufe,
                                    "99 Documento " & id & " rechazado por la DIAN: " & falta)
         File.WriteAllText(archivo & ".xml", xml)
-        Dim qr = Valor(raiz, If(clase = "NE" OrElse clase = "NA", "CodigoQR", "QRCode"))
+        Dim qr = Valor(raiz, If(nomina, "CodigoQR", "QRCode"))
         Dim estado As New XElement("estado", New XAttribute("codigo", If(falta = "", "00", "99")), New XAttribute("cufe", cufe),
                                    New XAttribute("estado", If(falta = "", "4", "1")), New XElement("qr", qr), New XElement("respuesta", texto))
         estado.Save(archivo & ".estado")

@@ -25,6 +25,14 @@ Friend Module Base
         Throw New ArgumentException("código de servicio desconocido: " & codigo)
     End Function
 
+    ''' <summary>
+    ''' The prefix a document is known by at the service: its series, but NC or ND for the notes, whose
+    ''' callers pass whatever series the form shows.
+    ''' </summary>
+    Friend Function Prefijo(clase As String, serie As String) As String
+        Return If(clase = "NC" OrElse clase = "ND", clase, serie)
+    End Function
+
     Friend Function Direccion() As String
         Dim d = Environment.GetEnvironmentVariable("CALVATO_SERVICIO_FE")
         If String.IsNullOrEmpty(d) Then d = ConfigurationManager.AppSettings("ServicioFE")

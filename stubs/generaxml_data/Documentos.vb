@@ -2,7 +2,7 @@
 ' XML as the tax authority's technical annexes lay it out (UBL 2.1 for invoices, notes, support
 ' documents and RADIAN events; the payroll schema for payroll and its adjustments), with its CUFE,
 ' CUDE, CUDS or CUNE: the SHA-384 of the fields the annex lists, concatenated. The series'
-' resolution stands for the technical key (none is stored) and the service key for the software PIN.
+' resolution stands for the technical key (none is stored); the software PIN is this library's own.
 ' It also keeps the supplier invoices read from an AttachedDocument and the state of RADIAN events.
 Imports System.Data.SqlClient
 Imports System.Globalization
@@ -37,11 +37,13 @@ Friend Module Documentos
     Private ReadOnly cbc As XNamespace = "urn:oasis:names:specification:ubl:schema:xsd:CommonBasicComponents-2"
     Private ReadOnly ext As XNamespace = "urn:oasis:names:specification:ubl:schema:xsd:CommonExtensionComponents-2"
     Private ReadOnly sts As XNamespace = "dian:gov:co:facturaelectronica:Structures-2-1"
+    Private Const Pin As String = "CalvaTo-1"
     Private ReadOnly Deducciones As String() = {"Salud", "FondoPension", "FondoSP", "Sindicatos", "Sanciones", "Libranzas", "PagosTerceros",
         "Anticipos", "OtrasDeducciones", "PensionVoluntaria", "RetencionFuente", "AFC", "Cooperativa", "EmbargoFiscal", "PlanComplementarios",
         "Educacion", "Reintegro", "Deuda"}
 
-    Friend Function Construir(clase As String, empresa As String, prefijo As String, numero As String, clave As String) As Documento
+    Friend Function Construir(clase As String, empresa As String, prefijo As String, numero As String) As Documento
+        Dim clave = Pin
         Using cn = Conexion()
             Select Case clase
                 Case "FE" : Return Factura(cn, empresa, prefijo, numero, clave)

@@ -34,7 +34,7 @@ Namespace facturaDIAN
             Dim clase = Base.Clase(codigoServicio)
             Dim doc As Documento
             Try
-                doc = Documentos.Construir(clase, empresa, tipoDoc, numero, clave)
+                doc = Documentos.Construir(clase, empresa, tipoDoc, numero)
             Catch ex As Exception
                 Return "99 No se pudo generar el XML de " & tipoDoc & numero & ": " & ex.Message
             End Try
@@ -42,7 +42,7 @@ Namespace facturaDIAN
             Dim carpeta = "C:/CalvaTo/" & empresa & If(clase = "NE" OrElse clase = "NA", "/Nom_elect/", "/Fac_elect/")
             Directory.CreateDirectory(carpeta)
             doc.Xml.Save(carpeta & doc.Archivo)
-            Dim respuesta = Base.Llamar("documento", {"empresa", empresa, "clase", clase, "prefijo", tipoDoc, "numero", numero}, doc.Xml.ToString())
+            Dim respuesta = Base.Llamar("documento", {"empresa", empresa, "clase", clase, "prefijo", Base.Prefijo(clase, tipoDoc), "numero", numero}, doc.Xml.ToString())
             If respuesta Is Nothing Then respuesta = Base.SinServicio
             If clase = "EV" Then Documentos.GuardarEvento(empresa, tipoDoc, numero, doc.Cufe, respuesta)
             Return respuesta
@@ -60,7 +60,8 @@ Namespace facturaDIAN
 
         ''' <summary>One item: Camp0 the reply code, Camp1 the CUFE, Camp2 the QR text, Camp3 the state ("4" accepted).</summary>
         Private Function Consultar(tipoConsulta As String, empresa As String, prefijo As String, numero As String) As Object()
-            Dim r = Base.Llamar("estado", {"empresa", empresa, "clase", Base.Clase(tipoConsulta), "prefijo", prefijo, "numero", numero})
+            Dim clase = Base.Clase(tipoConsulta)
+            Dim r = Base.Llamar("estado", {"empresa", empresa, "clase", clase, "prefijo", Base.Prefijo(clase, prefijo), "numero", numero})
             If r Is Nothing Then Return {New CamposRespuesta(Base.SinServicio, "", "", "")}
             Dim e = XElement.Parse(r)
             Return {New CamposRespuesta(e.@codigo, e.@cufe, e.<qr>.Value, e.@estado)}
