@@ -50,33 +50,6 @@ Public Class CajaTests
         Esperar()
     End Sub
 
-    ''' <summary>Runs the action answering the print dialog (OK) and the preview (its print button, then Close) as the user does; returns the printed text that holds the words expected.</summary>
-    Private Shared Function Impreso(accion As Action, esperado As String) As String
-        Dim antes = Impresos()
-        Dim reloj As New Timer With {.Interval = 200}
-        AddHandler reloj.Tick, Sub()
-                                   For Each f In Application.OpenForms.OfType(Of Form)().ToList()
-                                       If TypeOf f Is PrintPreviewDialog AndAlso f.Visible Then
-                                           reloj.Stop()
-                                           Dim barra = f.Controls.OfType(Of ToolBar)().First()
-                                           barra.GetType().GetMethod("OnButtonClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(barra, {New ToolBarButtonClickEventArgs(barra.Buttons(0))})
-                                           f.Close()
-                                       ElseIf f.GetType().Name = "DialogForm" AndAlso f.Text = "Print" Then
-                                           f.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
-                                       End If
-                                   Next
-                               End Sub
-        reloj.Start()
-        accion()
-        reloj.Stop()
-        Dim texto As String
-        Do
-            texto = TextoImpreso(antes)
-            antes = Impresos()
-        Loop Until texto.Contains(esperado)
-        Return texto
-    End Function
-
     Private Shared Sub SinError()
         Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error", StringComparison.OrdinalIgnoreCase))
     End Sub
@@ -111,7 +84,7 @@ Public Class CajaTests
                        Assert.Equal("100,000.00", Ctl(Of TextBox)(p, "TB_5").Text)
                        Campos(p, "TB_5", "100000", "TB_6", "0", "TB_7", "0", "TB_8", "0", "TB_9", "0", "TB_22", "0")
                        Elegir(p, "CB_30", "CAJA")
-                       Dim recibo = Impreso(Sub() Grabar(p, "Yes", "Yes"), "RECIBO DE CAJA")
+                       Dim recibo = Imprimir(Sub() Grabar(p, "Yes", "Yes"), "RECIBO DE CAJA")
                        Assert.Contains("CLIENTE DE PRUEBA", recibo)
                        Assert.Contains("CIEN MIL", recibo)
                        Assert.Equal(100000.0, Db("SELECT B.VR_1 FROM cr_table8 A, cr_table8det B WHERE A.DOCUMENT = B.DOCUMENT AND A.NIT_CLIENT = '2' AND B.FACTURA = 1 AND B.TIP_CONS = 'POS' AND A.BANK = 'CR001CAJA'"))

@@ -42,35 +42,6 @@ Public Class ComprasTests
         Next
     End Sub
 
-    ' Runs the action answering the print dialog with OK and pressing the preview's print button
-    ' (the first of its tool bar), then Close, as the user does; returns the text printed.
-    Private Shared Function Imprimir(accion As Action, esperado As String) As String
-        Dim antes = Impresos()
-        Dim reloj As New Timer With {.Interval = 200}
-        AddHandler reloj.Tick, Sub()
-                                   For Each f In Application.OpenForms.OfType(Of Form)().ToList()
-                                       If TypeOf f Is PrintPreviewDialog AndAlso f.Visible Then
-                                           reloj.Stop()
-                                           Dim barra = f.Controls.OfType(Of ToolBar)().First()
-                                           barra.GetType().GetMethod("OnButtonClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(barra, {New ToolBarButtonClickEventArgs(barra.Buttons(0))})
-                                           f.Close()
-                                       ElseIf f.GetType().Name = "DialogForm" AndAlso f.Text = "Print" Then
-                                           f.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
-                                       End If
-                                   Next
-                               End Sub
-        reloj.Start()
-        accion()
-        reloj.Stop()
-        ' Other programs may print to the same queue meanwhile: the PDF holding the text is ours.
-        Dim texto As String
-        Do
-            texto = TextoImpreso(antes)
-            antes = Impresos()
-        Loop Until texto.Contains(esperado)
-        Return texto
-    End Function
-
     ' A purchase from the test supplier of the lines given (product, quantity, cost, ...), saved
     ' with Alt+A without printing; its number stays in TextBox52. Returns PEDIDO.
     Private Shared Function Comprar(ParamArray lineas() As String) As Form

@@ -164,18 +164,48 @@ Public Module Programa
         Return If(Directory.Exists(carpetaPdf), Directory.GetFiles(carpetaPdf, "*.pdf"), New String() {})
     End Function
 
-    ''' <summary>Waits for a PDF that is not among those given and returns its text (pdftotext).</summary>
-    Public Function TextoImpreso(antes As String(), Optional segundos As Integer = 30) As String
+    ''' <summary>
+    ''' Waits for a PDF not among those given whose text holds the words expected and returns its
+    ''' text (pdftotext): other runs, or a job of an earlier test, may print to the queue meanwhile.
+    ''' </summary>
+    Public Function TextoImpreso(antes As String(), esperado As String, Optional segundos As Integer = 30) As String
         Dim fin = DateTime.Now.AddSeconds(segundos)
         Do
-            Dim nuevo = Impresos().Except(antes).FirstOrDefault()
-            If nuevo IsNot Nothing AndAlso New FileInfo(nuevo).Length > 0 Then
-                Thread.Sleep(500)
-                Return TextoPdf(nuevo)
-            End If
+            For Each archivo In Impresos().Except(antes)
+                If New FileInfo(archivo).Length > 0 Then
+                    Dim texto = TextoPdf(archivo)
+                    If texto.Contains(esperado) Then Return texto
+                End If
+            Next
             Esperar(200)
         Loop While DateTime.Now < fin
-        Throw New TimeoutException("no PDF was printed")
+        Throw New TimeoutException("nothing was printed with " & esperado)
+    End Function
+
+    ''' <summary>
+    ''' Runs an action that prints through the print dialog and the preview, answering them as the
+    ''' user does (OK, then the preview's print button and Close); returns the printed text that
+    ''' holds the words expected.
+    ''' </summary>
+    Public Function Imprimir(accion As Action, esperado As String) As String
+        Dim antes = Impresos()
+        Dim reloj As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler reloj.Tick, Sub()
+                                   For Each f In Application.OpenForms.OfType(Of Form)().ToList()
+                                       If TypeOf f Is PrintPreviewDialog AndAlso f.Visible Then
+                                           reloj.Stop()
+                                           Dim barra = f.Controls.OfType(Of ToolBar)().First()
+                                           barra.GetType().GetMethod("OnButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(barra, {New ToolBarButtonClickEventArgs(barra.Buttons(0))})
+                                           f.Close()
+                                       ElseIf f.GetType().Name = "DialogForm" AndAlso f.Text = "Print" Then
+                                           f.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                                       End If
+                                   Next
+                               End Sub
+        reloj.Start()
+        accion()
+        reloj.Stop()
+        Return TextoImpreso(antes, esperado)
     End Function
 
     Public Function TextoPdf(archivo As String) As String
@@ -190,6 +220,8 @@ Public Module Programa
         For Each f As Form In Application.OpenForms.Cast(Of Form)().Reverse().ToList()
             f.Dispose()
         Next
+        ' The next start is a new run of the program: a licence blocked in this one is not.
+        bloquedo_x_fecha = ""
         SyncLock respuestas
             respuestas.Clear()
         End SyncLock

@@ -93,7 +93,7 @@ INSERT INTO cr_table22det (DOCUMENT, COMPANY, PTO, VALOR1, VALOR7, FECHA_ENTREGA
                                End Sub)
                        Dim antes = Impresos()
                        Tecla(rep, Keys.I Or Keys.Alt)
-                       Dim texto = TextoImpreso(antes)
+                       Dim texto = TextoImpreso(antes, "CUENTAS X COBRAR")
                        Assert.Contains("CUENTAS X COBRAR", texto)
                        Assert.Contains("SALDO", texto)
                        Assert.Matches("CLIENTE DE PRUEBA +20,000.00 +5,000.00 +15,000.00", texto)

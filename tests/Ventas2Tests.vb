@@ -19,19 +19,6 @@ Public Class Ventas2Tests
         Return r
     End Function
 
-    ' The printed PDF that holds the text (other runs may print to the same queue meanwhile).
-    Private Shared Function Impreso(antes As String(), texto As String) As String
-        Dim fin = DateTime.Now.AddSeconds(30)
-        Do
-            For Each archivo In Impresos().Except(antes)
-                Dim t = TextoPdf(archivo)
-                If t.Contains(texto) Then Return t
-            Next
-            Esperar(300)
-        Loop While DateTime.Now < fin
-        Throw New TimeoutException("nothing printed with " & texto)
-    End Function
-
     Private Shared Sub SinErrores()
         Assert.DoesNotContain(Mensajes, Function(m) m.ToLower().Contains("error"))
     End Sub
@@ -76,7 +63,7 @@ Public Class Ventas2Tests
                        Dim antes = Impresos()
                        Responder("Yes")
                        Escribir(Ctl(Of TextBox)(placa, "TB_1"), "ABC123")
-                       Assert.Contains("ABC123", Impreso(antes, "TIQUETE DE INGRESO No. 1"))
+                       Assert.Contains("ABC123", TextoImpreso(antes, "TIQUETE DE INGRESO No. 1"))
                        Dim pedido = Filas("ventas2_placa", "select A.DOC_COMP, B.PTO, B.ENTREGADO from cr_table22 A, cr_table22det B where A.DOCUMENT = B.DOCUMENT and A.COMPANY = 'CR008' and A.O_COMPRA = 'ABC123'")
                        Assert.Single(pedido)
                        Assert.Equal("CR0080", pedido(0)(1))
@@ -84,7 +71,7 @@ Public Class Ventas2Tests
                        antes = Impresos()
                        Responder("Yes")
                        Escribir(Ctl(Of TextBox)(placa, "TB_1"), "ABC123")
-                       Dim ticket = Impreso(antes, "Hora Salida")
+                       Dim ticket = TextoImpreso(antes, "Hora Salida")
                        Assert.Contains("ABC123", ticket)
                        Assert.Contains("3,570.00", ticket)
                        Dim factura = Filas("ventas2_placa", "select A.DOC_COMP, A.TOTAL_FACT, B.VALOR1, B.VALOR5 from cr_table7 A, cr_table7det B where A.DOCUMENT = B.DOCUMENT and A.COMPANY = 'CR008' and B.DATO2 = 'ABC123'")

@@ -47,30 +47,6 @@ Public Class VentasTests
         If precio IsNot Nothing Then Escribir(Ctl(Of TextBox)(f, "TB_9"), precio)
     End Sub
 
-    ''' <summary>
-    ''' Runs an action that prints through the print dialog and the preview: the user accepts the
-    ''' printer and prints from the preview.
-    ''' </summary>
-    Private Shared Sub ConDialogoDeImpresion(accion As Action)
-        Dim reloj As New Timer With {.Interval = 100}
-        AddHandler reloj.Tick, Sub()
-                                   For Each x As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                       If TypeOf x Is PrintPreviewDialog Then
-                                           ' Mono's preview has no working print button: print its document as that button does.
-                                           Dim documento = CType(x, PrintPreviewDialog).Document
-                                           documento.PrintController = New Drawing.Printing.StandardPrintController()
-                                           documento.Print()
-                                           x.Close()
-                                       ElseIf x.GetType().Name = "DialogForm" Then
-                                           x.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
-                                       End If
-                                   Next
-                               End Sub
-        reloj.Start()
-        accion()
-        reloj.Stop()
-    End Sub
-
     Private Shared Function SinErrores() As Boolean
         Return Not Mensajes.Any(Function(m) m.StartsWith("error", StringComparison.OrdinalIgnoreCase))
     End Function
@@ -110,7 +86,7 @@ Public Class VentasTests
                        Dim antes = Impresos()
                        Responder("Yes")
                        Tecla(f, Keys.A Or Keys.Alt)
-                       Dim impreso = TextoImpreso(antes)
+                       Dim impreso = TextoImpreso(antes, "PRODUCTO GRAVADO")
                        Assert.True(SinErrores(), String.Join(" | ", Mensajes))
                        Dim cab = Leer("SELECT DOC_COMP, TIP_CONS, CLIENTE, TOTAL_FACT, VALT1 FROM cr_table7 WHERE COMPANY = 'CR001'")
                        Assert.Equal(1, cab.Rows.Count)
@@ -136,7 +112,7 @@ Public Class VentasTests
                        Dim antes = Impresos()
                        Responder("Yes")
                        Tecla(f, Keys.I Or Keys.Alt)
-                       Assert.Contains("FACTURA DE VENTA POS No. " & n, TextoImpreso(antes))
+                       TextoImpreso(antes, "FACTURA DE VENTA POS No. " & n)
                        lineas.Items(0).Selected = True
                        Escribir(Ctl(Of TextBox)(f, "TB_8"), "3")
                        lineas.Items(1).Selected = True
@@ -300,10 +276,7 @@ Public Class VentasTests
                        Dim n = CInt(Leer("SELECT MAX(DOC_COMP) FROM cr_table22 WHERE COMPANY = 'CR001'").Rows(0)(0))
                        Cargar(f, n)
                        Assert.Equal(1, Ctl(Of ListView)(f, "rLbx_2").Items.Count)
-                       Dim antes = Impresos()
-                       ConDialogoDeImpresion(Sub() Tecla(f, Keys.I Or Keys.Alt))
-                       Dim impreso = TextoImpreso(antes)
-                       Assert.Contains("PEDIDO No. " & n, impreso)
+                       Dim impreso = Imprimir(Sub() Tecla(f, Keys.I Or Keys.Alt), "PEDIDO No. " & n)
                        Assert.Contains("20,000.00", impreso)
                        Responder("Yes", "CLIENTE CANCELA")
                        Tecla(f, Keys.X Or Keys.Alt)
