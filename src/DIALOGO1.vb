@@ -660,7 +660,8 @@ Public Class DIALOGO1
             estado_fact_cysario = "4"
             MessageBox.Show("la " & msgdoc & " está en estado EXITOSA", "POS Mobile", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Call conexionppal()
-            ' Only types 1, 2 and 3 select a recording procedure here.
+            ' Types 1, 2 and 3 record through their procedures; payroll and support documents
+            ' (cr_table16) and payroll adjustments (cr_table17) are updated here.
             If tip_doc = "1" Then
                 Sql.CommandText = "exec spProcedimiento130 @emp, @camp2, @camp1, @cufe, @estado"
             Else
@@ -670,7 +671,10 @@ Public Class DIALOGO1
                     If tip_doc = "3" Then
                         Sql.CommandText = "exec spProcedimiento135 @emp, @camp2, @camp1, @cufe, @estado"
                     Else
-                        If tip_doc = "5" Then
+                        If tip_doc = "5" Or tip_doc = "7" Then
+                            Sql.CommandText = "Update cr_table16 Set CUFE = @cufe, ESTADO_CUFE = @estado WHERE COMPANY = @emp AND TIP_CONS = @camp2 AND DOC_COMP = @camp1"
+                        ElseIf tip_doc = "6" Then
+                            Sql.CommandText = "Update cr_table17 Set CUNE = @cufe, ESTADO_CUNE = @estado WHERE COMPANY = @emp AND TIP_CONS = @camp2 AND DOC_COMP = @camp1"
                         End If
                     End If
                 End If
@@ -740,8 +744,8 @@ xito: '--------------------------------------------------------> error
 
     End Sub
     ''' <summary>
-    ''' The reply is only shown. rpta_serv_DIAN is not set and no status query follows, so the
-    ''' caller's checks use whatever reply was stored before.
+    ''' Sends the support document and shows the reply; a reply starting "00" runs the status query,
+    ''' which records the accepted document.
     ''' </summary>
     Private Sub doc_sop_elect()
 
@@ -751,7 +755,9 @@ xito: '--------------------------------------------------------> error
         Dim CodEmpresa_str As String = PEDIDO.CB_39.Text
         Dim docum As Integer = doc_a_imp
         Dim url_FE As String = "http://203.0.113.20/webService_21/WebService3_NE_22.asmx"
-        MsgBox(xml.consultar_POS_MOBILE(codempresa, CodEmpresa_str, docum, "G", "nada", "nada", "crea_firma_y _manda", "SERVICE_KEY_PLACEHOLDER", Swb, "Doc_Sop_1", url_FE, "tomaURLdelSW", "http://203.0.113.20/webService_21/"))
+        rpta_serv_DIAN = xml.consultar_POS_MOBILE(codempresa, CodEmpresa_str, docum, "G", "nada", "nada", "crea_firma_y _manda", "SERVICE_KEY_PLACEHOLDER", Swb, "Doc_Sop_1", url_FE, "tomaURLdelSW", "http://203.0.113.20/webService_21/")
+        MsgBox(rpta_serv_DIAN)
+        If Mid(rpta_serv_DIAN, 1, 2) = "00" Then Call solo_consulta_DIAN()
         Exit Sub
 xito: '--------------------------------------------------------> error
         Sql.Parameters.Clear()

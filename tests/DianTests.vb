@@ -197,6 +197,66 @@ Public Class DianTests
                    End Sub))
     End Sub
 
+    ''' <summary>Logs in and opens PEDIDO as GASTOS (expenses, support documents, payroll) from the cash menu.</summary>
+    Private Shared Function AbrirGastos() As Form
+        Entrar(Catalogo)
+        Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf21"))
+        Clic(Ctl(Of Button)(Abierto("SubMenu_4"), "CBTf5"))
+        Return Abierto("PEDIDO")
+    End Function
+
+    <Fact>
+    Public Sub APayrollIsSentAndItsCuneStored()
+        EnPrograma(Sub() Imprimiendo(Sub()
+                       Dim f = AbrirGastos()
+                       Dim serie = Ctl(Of ComboBox)(f, "CB_39")
+                       serie.SelectedIndex = serie.FindStringExact("NE")
+                       Responder("Yes")
+                       Buscar(f, "TB_14", "EMPLEADO")
+                       Buscar(f, "TB_16", "SALARIO")
+                       For Each campo In {"TB_10", "QUINCENA", "TB_5", "100", "TB_8", "15", "TB_9", "43333", "TB_6", "2026-05-01 08:00", "TB_56", "2026-05-15 17:00"}.Select(Function(v, i) New With {v, i}).GroupBy(Function(x) x.i \ 2)
+                           Escribir(Ctl(Of TextBox)(f, campo(0).v), campo(1).v)
+                       Next
+                       Dim caja = Ctl(Of ComboBox)(f, "CB_30")
+                       caja.SelectedIndex = caja.FindStringExact("CAJA")
+                       Ctl(Of ComboBox)(f, "CB_31").Text = "0"
+                       Escribir(Ctl(Of TextBox)(f, "TB_40"), "NE-1")
+                       Responder("Yes")
+                       Tecla(f, Keys.A Or Keys.Alt)
+                       Dim n = CInt(Valor("SELECT MAX(DOC_COMP) FROM cr_table16 WHERE COMPANY = 'CR001' AND TIPO = 'E' AND TIP_CONS = 'NE'"))
+                       Assert.Contains(Mensajes, Function(m) m.StartsWith("00 Procesado correctamente: documento NE" & n))
+                       PdfOCorreo(Dialogo(f, n))
+                       Assert.Contains("la Nómina Electrónica está en estado EXITOSA", Mensajes)
+                       Assert.Equal("4", Valor("SELECT ESTADO_CUFE FROM cr_table16 WHERE COMPANY = 'CR001' AND TIP_CONS = 'NE' AND DOC_COMP = @n", "@n", n))
+                       Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error"))
+                   End Sub))
+    End Sub
+
+    <Fact>
+    Public Sub ASupportDocumentIsSentAndItsCudsStored()
+        EnPrograma(Sub() Imprimiendo(Sub()
+                       Dim f = AbrirGastos()
+                       Dim serie = Ctl(Of ComboBox)(f, "CB_39")
+                       serie.SelectedIndex = serie.FindStringExact("DS")
+                       Buscar(f, "TB_14", "PROVEEDOR")
+                       Dim caja = Ctl(Of ComboBox)(f, "CB_30")
+                       caja.SelectedIndex = caja.FindStringExact("CAJA")
+                       Escribir(Ctl(Of TextBox)(f, "TB_40"), "CC-55")
+                       Escribir(Ctl(Of TextBox)(f, "TB_10"), "REPARACION LOCAL")
+                       Ctl(Of ComboBox)(f, "CB_31").Text = "0"
+                       Buscar(f, "TB_16", "GASTOS")
+                       Escribir(Ctl(Of TextBox)(f, "TB_9"), "250000")
+                       Responder("Yes", "No")
+                       Tecla(f, Keys.A Or Keys.Alt)
+                       Dim n = CInt(Valor("SELECT MAX(DOC_COMP) FROM cr_table16 WHERE COMPANY = 'CR001' AND TIP_CONS = 'DS'"))
+                       Assert.Contains(Mensajes, Function(m) m.StartsWith("00 Procesado correctamente: documento DS" & n))
+                       PdfOCorreo(Dialogo(f, n))
+                       Assert.Contains("la Documento Soporte Electrónico está en estado EXITOSA", Mensajes)
+                       Assert.Equal("4", Valor("SELECT ESTADO_CUFE FROM cr_table16 WHERE COMPANY = 'CR001' AND TIP_CONS = 'DS' AND DOC_COMP = @n", "@n", n))
+                       Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error"))
+                   End Sub))
+    End Sub
+
     <Fact>
     Public Sub ARejectedInvoiceOrAnUnreachableServiceLeavesItToSend()
         EnPrograma(Sub() Imprimiendo(Sub()
