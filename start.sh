@@ -19,7 +19,7 @@ dotnet stubs/ApiRest/bin/Debug/net10.0/ApiRest.dll --port 8091 > .run/apirest.lo
 pids+=($!)
 bash stubs/Impresora/iniciar.sh
 cd .run/programa
-[ -f 'C:\CalvaTo\CalvaTo.txt' ] || printf '127.0.0.1,14330;CalvaTo;sa;clave;001\n' > 'C:\CalvaTo\CalvaTo.txt'
+[ -f 'C:\CalvaTo\CalvaTo.txt' ] || printf '127.0.0.1,14330;12CON34RES2018;sa;clave;001\n' > 'C:\CalvaTo\CalvaTo.txt'
 if [ -n "${DISPLAY:-}" ]; then
     mono "$raiz/src/bin/Debug/net48/CalvaTo.exe"
 else
