@@ -4,7 +4,7 @@
 ' document and its state, and answers the status queries; it also keeps the company logo, the PDFs
 ' to be mailed and the invoices made offline.
 ' Usage: dotnet ServiciosFE.dll --port 8093 --data <folder>
-' Requests (bodies and replies are UTF-8 text):
+' Requests (bodies and replies are UTF-8 text; each also names the client's database, base=):
 '   POST /documento?empresa=&clase=&prefijo=&numero=   the XML -> "00 ..." accepted, "99 ..." rejected
 '   GET  /estado?empresa=&clase=&prefijo=&numero=      <estado codigo= cufe= estado=><qr/></estado>
 '   GET  /logo?empresa=                                 the logo in Base64, or "NO EXISTE EL LOGO"
@@ -41,6 +41,8 @@ Module Program
 
     Private Sub Atender(ctx As HttpListenerContext)
         Dim q = ctx.Request.QueryString
+        ' A client's company is kept apart per installation (its database, "base").
+        Dim empresa = q("base") & "_" & q("empresa")
         Dim respuesta As String
         Try
             Dim cuerpo = ""
@@ -49,12 +51,12 @@ Module Program
             End Using
             SyncLock candado
                 Select Case ctx.Request.HttpMethod & " " & ctx.Request.Url.AbsolutePath
-                    Case "POST /documento" : respuesta = Recibir(q("empresa"), q("clase"), q("prefijo") & q("numero"), cuerpo)
-                    Case "GET /estado" : respuesta = Estado(q("empresa"), q("clase"), q("prefijo") & q("numero"))
-                    Case "GET /logo" : respuesta = LeerLogo(q("empresa"))
-                    Case "POST /logo" : respuesta = GuardarLogo(q("empresa"), cuerpo)
-                    Case "POST /pdf" : respuesta = GuardarPdf(q("empresa"), q("tipo"), q("prefijo") & q("numero"), q("correos"), cuerpo)
-                    Case "POST /offline" : respuesta = GuardarOffline(q("empresa"), q("cliente"), cuerpo)
+                    Case "POST /documento" : respuesta = Recibir(empresa, q("clase"), q("prefijo") & q("numero"), cuerpo)
+                    Case "GET /estado" : respuesta = Estado(empresa, q("clase"), q("prefijo") & q("numero"))
+                    Case "GET /logo" : respuesta = LeerLogo(empresa)
+                    Case "POST /logo" : respuesta = GuardarLogo(empresa, cuerpo)
+                    Case "POST /pdf" : respuesta = GuardarPdf(empresa, q("tipo"), q("prefijo") & q("numero"), q("correos"), cuerpo)
+                    Case "POST /offline" : respuesta = GuardarOffline(empresa, q("cliente"), cuerpo)
                     Case Else
                         ctx.Response.StatusCode = 404
                         respuesta = "no existe " & ctx.Request.Url.AbsolutePath

@@ -42,7 +42,8 @@ Friend Module Base
 
     ''' <summary>GET (no body) or POST (a body) to the service; Nothing when it can't be reached.</summary>
     Friend Function Llamar(ruta As String, parametros As String(), Optional cuerpo As String = Nothing) As String
-        Dim url As New StringBuilder(Direccion() & ruta & "?")
+        ' The service tells its clients' installations apart by their database (catalog).
+        Dim url As New StringBuilder(Direccion() & ruta & "?base=" & Uri.EscapeDataString(Campos()(1)) & "&")
         For i = 0 To parametros.Length - 1 Step 2
             url.Append(parametros(i) & "=" & Uri.EscapeDataString(If(parametros(i + 1), "")) & "&")
         Next
@@ -56,8 +57,13 @@ Friend Module Base
         End Using
     End Function
 
+    ''' <summary>Line 1 of C:\CalvaTo\CalvaTo.txt: server, catalog, user, password, server code.</summary>
+    Private Function Campos() As String()
+        Return File.ReadAllLines("C:\CalvaTo\CalvaTo.txt")(0).Split(";"c)
+    End Function
+
     Friend Function Conexion() As SqlConnection
-        Dim p = File.ReadAllLines("C:\CalvaTo\CalvaTo.txt")(0).Split(";"c)
+        Dim p = Campos()
         Dim cn As New SqlConnection("data source = " & p(0) & "; initial catalog = " & p(1) & "; user id = " & p(2) & "; password = " & p(3))
         cn.Open()
         Return cn
