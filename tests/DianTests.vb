@@ -214,8 +214,9 @@ Public Class DianTests
                        Responder("Yes")
                        Buscar(f, "TB_14", "EMPLEADO")
                        Buscar(f, "TB_16", "SALARIO")
-                       For Each campo In {"TB_10", "QUINCENA", "TB_5", "100", "TB_8", "15", "TB_9", "43333", "TB_6", "2026-05-01 08:00", "TB_56", "2026-05-15 17:00"}.Select(Function(v, i) New With {v, i}).GroupBy(Function(x) x.i \ 2)
-                           Escribir(Ctl(Of TextBox)(f, campo(0).v), campo(1).v)
+                       Dim campos = {"TB_10", "QUINCENA", "TB_5", "100", "TB_8", "15", "TB_9", "43333", "TB_6", "2026-05-01 08:00", "TB_56", "2026-05-15 17:00"}
+                       For i = 0 To campos.Length - 1 Step 2
+                           Escribir(Ctl(Of TextBox)(f, campos(i)), campos(i + 1))
                        Next
                        Dim caja = Ctl(Of ComboBox)(f, "CB_30")
                        caja.SelectedIndex = caja.FindStringExact("CAJA")
