@@ -32,6 +32,24 @@ until (echo > /dev/tcp/127.0.0.1/$CALVATO_API_PORT) 2>/dev/null; do
     kill -0 $apipid 2>/dev/null || { cat .run/apirest.log; exit 1; }
     sleep 0.5
 done
+# The mail server stand-in (stubs/Correo): SMTP with STARTTLS on 127.0.0.1:2525 or a free port
+# when another run holds it (the tests read CALVATO_SMTP_PORT), its certificate from a local CA
+# that this machine trusts; each message is written to .run/correo (CALVATO_CORREO).
+dotnet build stubs/Correo/Correo.vbproj -nologo -v q
+bash stubs/Correo/certificados.sh .run/correo-cert
+rm -rf .run/correo
+export CALVATO_CORREO=$(pwd)/.run/correo CALVATO_SMTP_PORT=2525
+if (echo > /dev/tcp/127.0.0.1/2525) 2>/dev/null; then
+    CALVATO_SMTP_PORT=$(python3 -c 'import socket; s = socket.socket(); s.bind(("127.0.0.1", 0)); print(s.getsockname()[1])')
+fi
+OPENSSL_CONF=stubs/Correo/openssl.cnf dotnet stubs/Correo/bin/Debug/net10.0/Correo.dll --port $CALVATO_SMTP_PORT \
+    --dir .run/correo --cert .run/correo-cert/server.crt --key .run/correo-cert/server.key > .run/correo.log 2>&1 &
+smtppid=$!
+trap 'kill $sqlpid $apipid $smtppid 2>/dev/null || true' EXIT
+until (echo > /dev/tcp/127.0.0.1/$CALVATO_SMTP_PORT) 2>/dev/null; do
+    kill -0 $smtppid 2>/dev/null || { cat .run/correo.log; exit 1; }
+    sleep 0.5
+done
 bash stubs/Impresora/iniciar.sh
 cd tests/bin/Debug/net48
 xvfb-run -a -s "-screen 0 1280x1024x24" \

@@ -17,6 +17,11 @@ until (echo > /dev/tcp/127.0.0.1/14330) 2>/dev/null; do sleep 0.5; done
 dotnet build stubs/ApiRest/ApiRest.vbproj -nologo -v q
 dotnet stubs/ApiRest/bin/Debug/net10.0/ApiRest.dll --port 8091 > .run/apirest.log 2>&1 &
 pids+=($!)
+dotnet build stubs/Correo/Correo.vbproj -nologo -v q
+bash stubs/Correo/certificados.sh .run/correo-cert
+OPENSSL_CONF=stubs/Correo/openssl.cnf dotnet stubs/Correo/bin/Debug/net10.0/Correo.dll --port 2525 \
+    --dir .run/correo --cert .run/correo-cert/server.crt --key .run/correo-cert/server.key > .run/correo.log 2>&1 &
+pids+=($!)
 bash stubs/Impresora/iniciar.sh
 cd .run/programa
 [ -f 'C:\CalvaTo\CalvaTo.txt' ] || printf '127.0.0.1,14330;CalvaTo;sa;clave;001\n' > 'C:\CalvaTo\CalvaTo.txt'
