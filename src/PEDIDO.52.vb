@@ -69,11 +69,12 @@ Partial Public Class PEDIDO
             detalle_4.BorderColor = BaseColor.BLACK
             detalle_4.BackgroundColor = BaseColor.LightGray
             tabla4.AddCell(detalle_4)
+            tabla4.WriteSelectedRows(0, 10, GetDotsFromPixels(20), 800 - GetDotsFromPixels(30), cb)
         End If
         recSet2.Close()
 
-        ' An empty consultaini means no layout query was built, so nothing is run or drawn.
-        If consultaini = "" Then Exit Sub
+        ' An empty consultaini means no layout query was built, so nothing more is run or drawn.
+        If consultaini = "" Then datConnection2.Close() : Exit Sub
 
         'conformo la consulta completa 
         consulta = "Select " & campos & consultaini

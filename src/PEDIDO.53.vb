@@ -326,8 +326,114 @@ err_Renamed:
 
     End Sub
 
+    ''' <summary>
+    ''' Writes the current document (number dctotoprint, series CB_39) to the PDF file NombreArchivo in
+    ''' the company's folder, items_factura lines a page: on each page the logo (D1, Logo.jpg) and the
+    ''' QR image (D2, LOGO2.png) where the form's PDF rows of cr_parametro place them, the fields of
+    ''' the layout company + form + "PDF" (savepdf_paginas; the document key is number + series) and
+    ''' the page's lines from the layout company + form + "PDFDET", placed as the printed invoice
+    ''' places IMPDET lines. It then readies what enviar_Mail reads: the sender settings that CLIENTE
+    ''' CONSECUTIVO keeps in cr_table1 and the customer's e-mail. A document that DIALOGO1 hands over
+    ''' with the DIAN's acceptance (nit_fe) goes to the vendor's service, which mails it (enviar_pdf).
+    ''' </summary>
     Public Sub Print_Pdf()
-        Throw New NotImplementedException("issue 13 (PDF and e-mail): Print_Pdf")
+        If TextBox52.Text = "" Then
+            dctotoprint = If(nameform = "FACTURA", consec_dialo1, consec)
+        Else
+            dctotoprint = CInt(TextBox52.Text)
+        End If
+        Dim doc_pdf As String = dctotoprint.ToString + CB_39.Text
+        conexionppal2()
+        Sql2.Parameters.Clear()
+        Sql2.Connection = datConnection2
+        Sql2.CommandText = "SELECT IsNull(A1.COMENT2, 'N'), IsNull(A1.EMAIL_S, 'N'), IsNull(A1.PASSWORD_S, 'N'), IsNull(A1.PUERTO_MAIL, 'N'), " &
+            "IsNull((SELECT A2.MAIL FROM cr_table2 A2 WHERE A2.DOCUMENT = A1.COMPANY + '_' + @cliente), '') FROM cr_table1 A1 WHERE A1.COMPANY = @company"
+        Sql2.Parameters.AddWithValue("@cliente", Lb_12.Text)
+        Sql2.Parameters.AddWithValue("@company", codempresa)
+        recSet2 = Sql2.ExecuteReader()
+        Sql2.Parameters.Clear()
+        recSet2.Read()
+        smtp_mail_1 = recSet2(0) : correo_pdf = recSet2(1) : passw_pdf = recSet2(2) : puerto_mail_1 = recSet2(3) : correos_cliente_pdf = recSet2(4)
+        recSet2.Close()
+
+        Dim imagenes As New List(Of Object())
+        Sql2.CommandText = "Select CONTROL, [HEIGHT], [LEFT], [TOP], [WIDTH] from [cr_parametro] where FORMULARIO = @formulario AND COMPANY = @company"
+        Sql2.Parameters.AddWithValue("@formulario", nameform & "PDF")
+        Sql2.Parameters.AddWithValue("@company", codempresa)
+        recSet2 = Sql2.ExecuteReader()
+        Sql2.Parameters.Clear()
+        Do While recSet2.Read()
+            Dim archivo_img As String = rutahelp & codempresa & "\" & If(Mid(recSet2(0), 6 + Len(nameform & "PDF"), 2) = "D1", "Logo.jpg", "LOGO2.png")
+            If IO.File.Exists(archivo_img) Then imagenes.Add({archivo_img, recSet2(1), recSet2(2), recSet2(3), recSet2(4)})
+        Loop
+        recSet2.Close()
+
+        Dim lineas As New List(Of Object())
+        Dim campos_det As String = "", consulta_det As String = ""
+        Sql2.CommandText = "Select A1.TABLESREPORT, A1.CRITERIAREPORT, A1.ORDERBYREPORT, A2.FIELD_REPORT from [cr_parametrorep] A1, [cr_parametrorepdet] A2 WHERE A1.NAME = @name AND A1.COMPANY = A2.COMPANY AND A1.COMPANY = @company AND A1.NAME = A2.NAME ORDER BY A2.ORDER_REPORT ASC"
+        Sql2.Parameters.AddWithValue("@name", codempresa & nameform & "PDFDET")
+        Sql2.Parameters.AddWithValue("@company", codempresa)
+        recSet2 = Sql2.ExecuteReader()
+        Sql2.Parameters.Clear()
+        Do While recSet2.Read()
+            If consulta_det = "" Then consulta_det = " " & recSet2(0) & " " & recSet2(1) & " AND A7.DOC_COMP = @doc_comp " & recSet2(2)
+            campos_det = campos_det & If(campos_det = "", "", ", ") & recSet2(3)
+        Loop
+        recSet2.Close()
+        If consulta_det <> "" Then
+            Sql2.CommandText = "Select " & campos_det & consulta_det
+            Sql2.Parameters.AddWithValue("@doc_comp", doc_pdf)
+            recSet2 = Sql2.ExecuteReader()
+            Sql2.Parameters.Clear()
+            Do While recSet2.Read()
+                Dim fila(recSet2.FieldCount - 1) As Object
+                recSet2.GetValues(fila)
+                lineas.Add(fila)
+            Loop
+            recSet2.Close()
+        End If
+        datConnection2.Close()
+
+        IO.Directory.CreateDirectory(rutahelp & codempresa)
+        NombreArchivo = rutahelp & codempresa & "\" & nameform & doc_pdf & ".pdf"
+        ' enviar_Mail attaches NombreArchivo and NombreArchivo2: the document has one PDF.
+        NombreArchivo2 = NombreArchivo
+        Dim paginas As Integer = Math.Max(1, Math.Ceiling(lineas.Count / items_factura))
+        Dim documento As New iTextSharp.text.Document(iTextSharp.text.PageSize.LETTER)
+        Dim escritor = iTextSharp.text.pdf.PdfWriter.GetInstance(documento, New IO.FileStream(NombreArchivo, IO.FileMode.Create))
+        documento.Open()
+        cb = escritor.DirectContent
+        For pagina As Integer = 1 To paginas
+            If pagina > 1 Then documento.NewPage()
+            For Each img In imagenes
+                Dim imagen = iTextSharp.text.Image.GetInstance(IO.File.ReadAllBytes(img(0)))
+                imagen.ScaleAbsolute(GetDotsFromPixels(img(4)), GetDotsFromPixels(img(1)))
+                imagen.SetAbsolutePosition(GetDotsFromPixels(img(2)), 800 - GetDotsFromPixels(img(3) + img(1)))
+                cb.AddImage(imagen)
+            Next
+            consultaini = ""
+            savepdf_paginas("", "", pagina, paginas)
+            For i As Integer = (pagina - 1) * items_factura To Math.Min(pagina * items_factura, lineas.Count) - 1
+                Dim fila = lineas(i)
+                For j As Integer = 0 To fila.Length - 2 Step 4
+                    ' Left 1-3, top 5-7, width 9-11, height 13-15, font 17-19, size 21-22, box 24-25.
+                    Dim lugar As String = fila(j + 1)
+                    Dim celda = pdf_text.CreateCenterAlignedCell(fila(j).ToString, Mid(lugar, 21, 2), Mid(lugar, 17, 3), fila(j + 3), If(fila(j + 2) = "##,##0.00", "2", "0"))
+                    celda.Padding = 3
+                    celda.BorderColor = If(Mid(lugar, 24, 2) = "CC", iTextSharp.text.BaseColor.BLACK, iTextSharp.text.BaseColor.WHITE)
+                    Dim tabla_det As New iTextSharp.text.pdf.PdfPTable(1)
+                    tabla_det.TotalWidth = GetDotsFromPixels(Mid(lugar, 9, 3))
+                    tabla_det.AddCell(celda)
+                    tabla_det.WriteSelectedRows(0, 10, GetDotsFromPixels(Mid(lugar, 1, 3)), 800 - GetDotsFromPixels(Mid(lugar, 5, 3) + (i Mod items_factura) * Mid(lugar, 13, 3)), cb)
+                Next
+            Next
+        Next
+        documento.Close()
+
+        If nit_fe <> "" Then
+            enviar_pdf(CB_39.Text, dctotoprint.ToString, correos_cliente_pdf)
+            nit_fe = ""
+        End If
     End Sub
 
 End Class

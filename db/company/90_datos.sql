@@ -149,3 +149,10 @@ INSERT INTO cr_table24 (DOCUMENT, COMPANY, HORA, ORDEN) VALUES ('CR0022', 'CR002
 INSERT INTO cr_table24 (DOCUMENT, COMPANY, HORA, ORDEN) VALUES ('CR0023', 'CR002', '10:00', 3)
 INSERT INTO cr_table24 (DOCUMENT, COMPANY, HORA, ORDEN) VALUES ('CR0024', 'CR002', '11:00', 4)
 GO
+
+-- CR057 mails its documents (Alt+M) through the mail server on this machine: host, port and the
+-- sender's address and password (Simple3Des) as CLIENTE CONSECUTIVO saves them.
+UPDATE cr_table1 SET COMENT2 = 'localhost', PUERTO_MAIL = '2525',
+    EMAIL_S = 'zVlht7XrTrjZQ3qnEGtsTK5wqq5TJPN5Y+yIzECSpH11FdLyzLFhNQ==', PASSWORD_S = 'YGLfsxWDaU6cs1Laet9NEBzOE3Jl4M8k'
+WHERE COMPANY = 'CR057'
+GO
