@@ -54,6 +54,8 @@ Public Class PdfTests
     <Fact>
     Public Sub AnInvoiceSavedWithTheMailBoxIsWrittenAsPdfAndAMissingSenderStopsTheMail()
         EnPrograma(Sub()
+                       ' One line a page (items_factura is the company's COMENT): two lines, two pages.
+                       Valor("UPDATE cr_table1 SET COMENT = '1' WHERE COMPANY = 'CR001'")
                        Dim antes = Correos()
                        Dim n = Facturar("admin@calvato.co", "CR001", True)
                        Dim pedido = CType(Abierto("PEDIDO"), CalvaTo.PEDIDO)
@@ -63,7 +65,7 @@ Public Class PdfTests
                        Assert.Contains("PRODUCTO EXCLUIDO", texto)
                        Assert.Contains(FormatNumber(28800, 2), texto)
                        Assert.Contains("VEINTIOCHO MIL OCHOCIENTOS", texto)
-                       Assert.Contains("Página 1 de 1", texto)
+                       Assert.Contains("Página 2 de 2", texto.Split(ChrW(12))(1))
                        ' CR001 keeps no sender (EMAIL_S 'N'): imp shows the failure and nothing is sent.
                        Assert.Contains(Mensajes, Function(m) m.StartsWith("error" & vbCrLf))
                        Assert.Equal(antes, Correos())
