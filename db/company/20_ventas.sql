@@ -429,14 +429,6 @@ BEGIN
     END
 END
 GO
--- The company's banks and cash boxes for CB_30 (code after the company).
--- shared with issue 9
-CREATE PROCEDURE spProcedimiento139 @company VARCHAR(10), @usuario VARCHAR(100)
-AS
-BEGIN
-    SELECT RTRIM(SUBSTRING(DOCUMENT, 6, 25)) FROM cr_table15 WHERE COMPANY = @company AND ISNULL(ACTIVO, '1') = '1' ORDER BY DOCUMENT
-END
-GO
 -- Screen layout of PEDIDO in the mode FACTURA (sales invoice): captions above their fields, the
 -- lines in rLbx_2 (the program adds the VAT column), the totals on the right.
 INSERT INTO cr_parametro (CONTROL, COMPANY, NOMBRE, [HEIGHT], [LEFT], [TOP], [WIDTH], CARACT, TAMLETRA, TIPFONT, ALIGNMENT, TEXTCOLOR, BackColor, TIPDATO, INDEX_C, TEXTOHELP, FORMULARIO) VALUES
