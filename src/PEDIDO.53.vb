@@ -343,6 +343,8 @@ err_Renamed:
             dctotoprint = CInt(TextBox52.Text)
         End If
         Dim doc_pdf As String = dctotoprint.ToString + CB_39.Text
+        ' savepdf_paginas opens datConnection2 itself, so this starts from a closed one.
+        If datConnection2.State = ConnectionState.Open Then datConnection2.Close()
         conexionppal2()
         Sql2.Parameters.Clear()
         Sql2.Connection = datConnection2
