@@ -24,7 +24,7 @@ OPENSSL_CONF=stubs/Correo/openssl.cnf dotnet stubs/Correo/bin/Debug/net10.0/Corr
 pids+=($!)
 bash stubs/Impresora/iniciar.sh
 cd .run/programa
-[ -f 'C:\CalvaTo\CalvaTo.txt' ] || printf '127.0.0.1,14330;CalvaTo;sa;clave;001\n' > 'C:\CalvaTo\CalvaTo.txt'
+[ -f 'C:\CalvaTo\CalvaTo.txt' ] || printf '127.0.0.1,14330;12CON34RES2018;sa;clave;001\n' > 'C:\CalvaTo\CalvaTo.txt'
 if [ -n "${DISPLAY:-}" ]; then
     mono "$raiz/src/bin/Debug/net48/CalvaTo.exe"
 else
