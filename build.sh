@@ -51,7 +51,8 @@ until (echo > /dev/tcp/127.0.0.1/$CALVATO_SMTP_PORT) 2>/dev/null; do
     sleep 0.5
 done
 # The stand-in of the e-invoice services and the tax authority (stubs/ServiciosFE) on 127.0.0.1:8093,
-# or a free port when another run holds it (the generaxml_data stand-in reads CALVATO_SERVICIO_FE).
+# or a free port when another run holds it (the generaxml_data stand-in reads CALVATO_SERVICIO_FE);
+# it mails the documents' PDFs through the mail server stand-in.
 dotnet build stubs/ServiciosFE/ServiciosFE.vbproj -nologo -v q
 rm -rf .run/serviciosfe
 fepuerto=8093
@@ -59,7 +60,7 @@ if (echo > /dev/tcp/127.0.0.1/$fepuerto) 2>/dev/null; then
     fepuerto=$(python3 -c 'import socket; s = socket.socket(); s.bind(("127.0.0.1", 0)); print(s.getsockname()[1])')
 fi
 export CALVATO_SERVICIO_FE=http://127.0.0.1:$fepuerto/
-dotnet stubs/ServiciosFE/bin/Debug/net10.0/ServiciosFE.dll --port $fepuerto --data .run/serviciosfe > .run/serviciosfe.log 2>&1 &
+dotnet stubs/ServiciosFE/bin/Debug/net10.0/ServiciosFE.dll --port $fepuerto --data .run/serviciosfe --smtp localhost:$CALVATO_SMTP_PORT > .run/serviciosfe.log 2>&1 &
 fepid=$!
 trap 'kill $sqlpid $apipid $smtppid $fepid 2>/dev/null || true' EXIT
 until (echo > /dev/tcp/127.0.0.1/$fepuerto) 2>/dev/null; do

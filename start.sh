@@ -24,7 +24,7 @@ OPENSSL_CONF=stubs/Correo/openssl.cnf dotnet stubs/Correo/bin/Debug/net10.0/Corr
 pids+=($!)
 # The stand-in of the e-invoice services and the tax authority (setting ServicioFE), data in .run/serviciosfe.
 dotnet build stubs/ServiciosFE/ServiciosFE.vbproj -nologo -v q
-dotnet stubs/ServiciosFE/bin/Debug/net10.0/ServiciosFE.dll --port 8093 --data .run/serviciosfe > .run/serviciosfe.log 2>&1 &
+dotnet stubs/ServiciosFE/bin/Debug/net10.0/ServiciosFE.dll --port 8093 --data .run/serviciosfe --smtp localhost:2525 > .run/serviciosfe.log 2>&1 &
 pids+=($!)
 until (echo > /dev/tcp/127.0.0.1/8093) 2>/dev/null; do sleep 0.5; done
 bash stubs/Impresora/iniciar.sh

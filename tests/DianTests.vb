@@ -164,12 +164,26 @@ Public Class DianTests
                    End Sub))
     End Sub
 
-    ''' <summary>CBTf2 of DIALOGO1, which ends in PEDIDO.Print_Pdf (issue 13's placeholder throws until it exists).</summary>
+    ''' <summary>PDF / CORREO (CBTf2) of DIALOGO1.</summary>
     Private Shared Sub PdfOCorreo(dialogo As Form)
-        Try
-            Clic(Ctl(Of Button)(dialogo, "CBTf2"))
-        Catch ex As Exception When TypeOf ex.GetBaseException() Is NotImplementedException
-        End Try
+        Clic(Ctl(Of Button)(dialogo, "CBTf2"))
+    End Sub
+
+    <Fact>
+    Public Sub TheAcceptedInvoiceIsMadeAPdfThatTheServiceMails()
+        EnPrograma(Sub() Imprimiendo(Sub()
+                       Dim f = AbrirVentas("CBTf4")
+                       Dim n = FacturaElectronica(f)
+                       Dim carpeta = Environment.GetEnvironmentVariable("CALVATO_CORREO")
+                       Dim antes = Directory.GetFiles(carpeta, "*.eml")
+                       PdfOCorreo(Dialogo(f, n))
+                       Assert.Contains("la Factura está en estado EXITOSA", Mensajes)
+                       Assert.Contains("El PDF del documento FE FE" & n & " fue enviado por correo a cliente@correo.co", Mensajes)
+                       Dim correo = File.ReadAllText(Directory.GetFiles(carpeta, "*.eml").Except(antes).Single())
+                       Assert.Contains("X-Envelope-To: cliente@correo.co", correo)
+                       Assert.Contains("application/pdf", correo)
+                       Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error"))
+                   End Sub))
     End Sub
 
     <Fact>

@@ -2,8 +2,9 @@
 ' ServicioRes) and for the tax authority (DIAN) behind them. The generaxml_data stand-in posts each
 ' document's XML here; this server checks that the XML carries what DIAN requires, keeps the
 ' document and its state, and answers the status queries; it also keeps the company logo, the PDFs
-' to be mailed and the invoices made offline.
-' Usage: dotnet ServiciosFE.dll --port 8093 --data <folder>
+' it mails to the customer (through the mail server given with --smtp; without one they are only
+' kept) and the invoices made offline.
+' Usage: dotnet ServiciosFE.dll --port 8093 --data <folder> [--smtp host:port]
 ' Requests (bodies and replies are UTF-8 text; each also names the client's database, base=):
 '   POST /documento?empresa=&clase=&prefijo=&numero=   the XML -> "00 ..." accepted, "99 ..." rejected
 '   GET  /estado?empresa=&clase=&prefijo=&numero=      <estado codigo= cufe= estado=><qr/></estado>
@@ -14,10 +15,13 @@
 ' clase: FE invoice, NC credit note, ND debit note, NE payroll, NA payroll adjustment, DS support
 ' document, EV RADIAN event.
 Imports System.Net
+Imports System.Net.Security
+Imports System.Net.Sockets
 Imports System.Threading
 
 Module Program
     Private datos As String = "serviciosfe"
+    Private smtp As String = ""
     Private ReadOnly candado As New Object
 
     Sub Main(args As String())
@@ -26,6 +30,7 @@ Module Program
             Select Case args(i)
                 Case "--port" : port = CInt(args(i + 1))
                 Case "--data" : datos = args(i + 1)
+                Case "--smtp" : smtp = args(i + 1)
             End Select
         Next
         Directory.CreateDirectory(datos)
@@ -226,8 +231,63 @@ Module Program
         Dim archivo = Path.Combine(Carpeta(empresa, "pdf"), Seguro(tipo & "_" & id))
         File.WriteAllBytes(archivo & ".pdf", bytes)
         File.WriteAllText(archivo & ".correo", If(correos, ""))
-        Return "El PDF del documento " & tipo & " " & id & " quedó guardado en el servidor para enviarlo a " & correos
+        If smtp = "" OrElse String.IsNullOrWhiteSpace(correos) Then Return "El PDF del documento " & tipo & " " & id & " quedó guardado en el servidor"
+        Try
+            Enviar(correos.Split({";"c, ","c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(c) c.Trim()).ToArray(),
+                   "Documento electrónico " & tipo & " " & id, "Adjuntamos el documento electrónico " & id & " validado por la DIAN.", bytes, Seguro(tipo & "_" & id) & ".pdf")
+        Catch ex As Exception
+            Return "El PDF del documento " & tipo & " " & id & " quedó guardado en el servidor; el correo no se pudo enviar: " & ex.Message
+        End Try
+        Return "El PDF del documento " & tipo & " " & id & " fue enviado por correo a " & correos
     End Function
+
+    ''' <summary>
+    ''' Mails a PDF through the mail server given with --smtp: EHLO, STARTTLS, AUTH PLAIN, one
+    ''' message with the text and the PDF attached.
+    ''' </summary>
+    Private Sub Enviar(para As String(), asunto As String, texto As String, pdf As Byte(), nombre As String)
+        Dim servidor = smtp.Split(":"c)
+        Using tcp As New TcpClient(servidor(0), CInt(servidor(1)))
+            Dim flujo As Stream = tcp.GetStream()
+            Dim lector As New StreamReader(flujo, Encoding.ASCII)
+            Dim orden = Sub(linea As String, codigo As String)
+                            If linea IsNot Nothing Then
+                                Dim b = Encoding.ASCII.GetBytes(linea & vbCrLf)
+                                flujo.Write(b, 0, b.Length)
+                            End If
+                            Dim r As String
+                            Do
+                                r = lector.ReadLine()
+                            Loop While r IsNot Nothing AndAlso r.Length > 3 AndAlso r(3) = "-"c
+                            If r Is Nothing OrElse Not r.StartsWith(codigo) Then Throw New IOException(If(r, "el servidor de correo cerró la conexión"))
+                        End Sub
+            orden(Nothing, "220")
+            orden("EHLO servicio-fe", "250")
+            orden("STARTTLS", "220")
+            Dim ssl As New SslStream(flujo)
+            ssl.AuthenticateAsClient(servidor(0))
+            flujo = ssl
+            lector = New StreamReader(ssl, Encoding.ASCII)
+            orden("EHLO servicio-fe", "250")
+            orden("AUTH PLAIN " & Convert.ToBase64String(Encoding.UTF8.GetBytes(ChrW(0) & "servicio-fe" & ChrW(0) & "servicio-fe")), "235")
+            orden("MAIL FROM:<facturacion@servicio-fe.example>", "250")
+            For Each c In para
+                orden("RCPT TO:<" & c & ">", "250")
+            Next
+            orden("DATA", "354")
+            Dim m As New StringBuilder()
+            m.Append("From: facturacion@servicio-fe.example" & vbCrLf & "To: " & String.Join(", ", para) & vbCrLf)
+            m.Append("Subject: =?utf-8?B?" & Convert.ToBase64String(Encoding.UTF8.GetBytes(asunto)) & "?=" & vbCrLf)
+            m.Append("MIME-Version: 1.0" & vbCrLf & "Content-Type: multipart/mixed; boundary=""limite""" & vbCrLf & vbCrLf)
+            m.Append("--limite" & vbCrLf & "Content-Type: text/plain; charset=utf-8" & vbCrLf & "Content-Transfer-Encoding: base64" & vbCrLf & vbCrLf)
+            m.Append(Convert.ToBase64String(Encoding.UTF8.GetBytes(texto), Base64FormattingOptions.InsertLineBreaks) & vbCrLf)
+            m.Append("--limite" & vbCrLf & "Content-Type: application/pdf; name=""" & nombre & """" & vbCrLf & "Content-Transfer-Encoding: base64" & vbCrLf)
+            m.Append("Content-Disposition: attachment; filename=""" & nombre & """" & vbCrLf & vbCrLf)
+            m.Append(Convert.ToBase64String(pdf, Base64FormattingOptions.InsertLineBreaks) & vbCrLf & "--limite--" & vbCrLf & ".")
+            orden(m.ToString(), "250")
+            orden("QUIT", "221")
+        End Using
+    End Sub
 
     Private Function GuardarOffline(empresa As String, cliente As String, campos As String) As String
         Dim archivo = Path.Combine(Carpeta(empresa), "offline.txt")
