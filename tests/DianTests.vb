@@ -172,6 +172,7 @@ Public Class DianTests
     <Fact>
     Public Sub TheAcceptedInvoiceIsMadeAPdfThatTheServiceMails()
         EnPrograma(Sub() Imprimiendo(Sub()
+                       File.Delete("C:\CalvaTo\CR001\Logo.jpg")
                        Dim f = AbrirVentas("CBTf4")
                        Dim n = FacturaElectronica(f)
                        Dim carpeta = Environment.GetEnvironmentVariable("CALVATO_CORREO")
