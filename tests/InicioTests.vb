@@ -72,4 +72,17 @@ Public Class InicioTests
                        Assert.True(ab.IsDisposed)
                    End Sub)
     End Sub
+
+    <Fact>
+    Public Sub F12RebuildsTheScreenLayoutCacheFromTheDatabase()
+        EnPrograma(Sub()
+                       Entrar("inicio_menu")
+                       IO.File.Delete("C:\CalvaTo\ParametrosCR001.txt")
+                       Tecla(Abierto("inicio"), Keys.F12)
+                       Dim lineas = IO.File.ReadAllLines("C:\CalvaTo\ParametrosCR001.txt")
+                       Assert.Equal("BeltaFen_Parametros", lineas(0))
+                       Assert.Contains(lineas, Function(l) l.StartsWith("CR001FACTURATB_14,CR001,"))
+                       Assert.Contains(CalvaTo.av_92, Mensajes)
+                   End Sub)
+    End Sub
 End Class
