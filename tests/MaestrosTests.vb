@@ -175,6 +175,7 @@ Public Class MaestrosTests
                        Responder("OK", "10", "10", "100", "50")
                        ConArchivo(logo, Ctl(Of Button)(f, "Button12"))
                        Assert.Equal(4L, New FileInfo("C:\CalvaTo\CR001\Logo.jpg").Length)
+                       File.Delete("C:\CalvaTo\CR001\Logo.jpg")
                        Responder("Yes")
                        Clic(Ctl(Of Button)(f, "Button4"))
                        Assert.Equal(5000L, Leer("SELECT [HASTA#] FROM cr_table30 WHERE COMPANY = 'CR001' AND TIP_CONS = 'NC' AND SEL = '0'"))
