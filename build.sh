@@ -1,5 +1,6 @@
 #!/usr/bin/env bash
-# Builds CalvaTo, its stand-ins and its tests, and runs the tests under Mono and Xvfb.
+# Builds CalvaTo, its stand-ins and its tests, and runs the tests under Mono and Xvfb (arguments
+# go to the xunit console, e.g. -class CalvaTo.Tests.VentasTests).
 set -euo pipefail
 cd "$(dirname "$0")"
 dotnet build tests/Tests.vbproj -nologo -v q
@@ -70,4 +71,4 @@ done
 bash stubs/Impresora/iniciar.sh
 cd tests/bin/Debug/net48
 xvfb-run -a -s "-screen 0 1280x1024x24" \
-    mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe Tests.dll -parallel none
+    mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe Tests.dll -parallel none "$@"

@@ -94,6 +94,21 @@ Public Class LocalTests
                    End Sub)
     End Sub
 
+    <Fact>
+    Public Sub AnOfflineInvoiceIsUploadedWhenTheInvoiceFormOpensAndDeletedLocally()
+        EnPrograma(Sub()
+                       ConServidorLocal()
+                       Consultar("master", "DELETE FROM cr_table7 WHERE Company = 'CR001'")
+                       Consultar("master", "INSERT INTO cr_table7 (DOC_COMP, Company, TIP_CONS, CLIENTE, VENDEDOR, FECHA_FRA, FORMA_PAGO, CAMPO1, CAMPO2, TOTAL_FACT, DCTO, VALT1, VALT2, OBSERV, CadenaFra) VALUES (1, 'CR001', 'POS', '2', 'AD', GETDATE(), '0', '', '', 11900, 0, 19, 1900, '', '1~101¬1¬10000¤¤1')")
+                       Entrar(Catalogo)
+                       Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf3"))
+                       Clic(Ctl(Of Button)(Abierto("SubMenu_2"), "CBTf4"))
+                       Assert.Equal(0L, CLng(Consultar("master", "Select COUNT(*) from cr_table7 WHERE Company = 'CR001'")))
+                       Assert.Contains("Se cargaran los datos a la nube", Mensajes)
+                       Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error"))
+                   End Sub)
+    End Sub
+
     Private Shared Sub Buscar(f As Form, caja As String, texto As String)
         Dim tb = Ctl(Of TextBox)(f, caja)
         tb.Text = texto
