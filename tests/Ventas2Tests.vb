@@ -131,6 +131,14 @@ Public Class Ventas2Tests
                        Assert.Equal("FACTURA", pedido.nameform)
                        Assert.Equal("CLIENTE DE PRUEBA", pedido.TB_14.Text)
                        Assert.Equal("103", pedido.rLbx_2.Items(0).SubItems(1).Text)
+                       pedido.CB_31.Text = "0"
+                       pedido.CB_30.Text = "CAJA"
+                       For Each retencion In {pedido.TB_36, pedido.TB_37, pedido.TB_38}
+                           If retencion.Visible Then Escribir(retencion, "0")
+                       Next
+                       Responder("Yes")
+                       Tecla(pedido, Keys.A Or Keys.Alt)
+                       Assert.Equal({"2", "CR002103"}, Filas("ventas2_agenda", "select A.CLIENTE, B.PTO from cr_table7 A, cr_table7det B where B.DOCUMENT = A.DOCUMENT and A.COMPANY = 'CR002'").Single().Cast(Of String)())
                        pedido.Close()
 
                        Celda(grilla, 2, 2, doble:=True)
