@@ -8,12 +8,11 @@ Public Class FormsTests
     End Sub
 
     Private Sub CrearCadaForma()
-        ' The placeholder form RESOL_FE throws by design.
         Dim formas As Type() = {GetType(CalvaTo.AB), GetType(CalvaTo.ABLEGAL), GetType(CalvaTo.ADD_TURNO), GetType(CalvaTo.AGENDA), GetType(CalvaTo.AI), GetType(CalvaTo.BARCODE),
             GetType(CalvaTo.CASH), GetType(CalvaTo.CHANGE_PRICES), GetType(CalvaTo.CLIENTE), GetType(CalvaTo.CODIGOS),
             GetType(CalvaTo.DETALLE), GetType(CalvaTo.DETALLES_CL), GetType(CalvaTo.DIALOGO1), GetType(CalvaTo.EVENTOS), GetType(CalvaTo.FILTRO),
             GetType(CalvaTo.inicio), GetType(CalvaTo.PasarAExcel), GetType(CalvaTo.PEDIDO), GetType(CalvaTo.PLACA),
-            GetType(CalvaTo.PRICES_CLIENT), GetType(CalvaTo.PROGRESS), GetType(CalvaTo.REENVIO_RADIAN), GetType(CalvaTo.REPORTES), GetType(CalvaTo.SINC),
+            GetType(CalvaTo.PRICES_CLIENT), GetType(CalvaTo.PROGRESS), GetType(CalvaTo.REENVIO_RADIAN), GetType(CalvaTo.REPORTES), GetType(CalvaTo.RESOL_FE), GetType(CalvaTo.SINC),
             GetType(CalvaTo.SubMenu_1), GetType(CalvaTo.SubMenu_2), GetType(CalvaTo.SubMenu_3), GetType(CalvaTo.SubMenu_4),
             GetType(CalvaTo.SubMenu_5), GetType(CalvaTo.SubMenu_6)}
         Dim fallos As New List(Of String)
