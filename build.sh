@@ -70,5 +70,19 @@ until (echo > /dev/tcp/127.0.0.1/$fepuerto) 2>/dev/null; do
 done
 bash stubs/Impresora/iniciar.sh
 cd tests/bin/Debug/net48
-xvfb-run -a -s "-screen 0 1280x1024x24" \
-    mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe Tests.dll -parallel none "$@"
+# A larger nursery means fewer collections, so the finalizer thread frees fonts less often while
+# the forms make others (libgdiplus can crash on that race). A run that Mono itself ends by a
+# crash (signal, or the hang of its crash reporter) is run once more.
+export MONO_GC_PARAMS=nursery-size=64m
+pruebas() {
+    timeout -k 10 900 xvfb-run -a -s "-screen 0 1280x1024x24" \
+        mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe Tests.dll -parallel none "$@"
+}
+estado=0
+pruebas "$@" || estado=$?
+if [ $estado -ge 124 ]; then
+    echo "The test run ended by a crash of Mono (status $estado): running it again."
+    estado=0
+    pruebas "$@" || estado=$?
+fi
+exit $estado

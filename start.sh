@@ -30,6 +30,9 @@ until (echo > /dev/tcp/127.0.0.1/8093) 2>/dev/null; do sleep 0.5; done
 bash stubs/Impresora/iniciar.sh
 cd .run/programa
 [ -f 'C:\CalvaTo\CalvaTo.txt' ] || printf '127.0.0.1,14330;12CON34RES2018;sa;clave;001\n' > 'C:\CalvaTo\CalvaTo.txt'
+# Fewer collections: libgdiplus can crash when the finalizer thread frees fonts while the forms
+# make others.
+export MONO_GC_PARAMS=nursery-size=64m
 if [ -n "${DISPLAY:-}" ]; then
     mono "$raiz/src/bin/Debug/net48/CalvaTo.exe"
 else

@@ -222,6 +222,9 @@ Public Module Programa
         Next
         ' The next start is a new run of the program: a licence blocked in this one is not.
         bloquedo_x_fecha = ""
+        ' The closed forms' fonts are finalized now, while this thread waits: libgdiplus can crash
+        ' when the finalizer thread frees fonts while this thread makes others.
+        ClearMemory()
         SyncLock respuestas
             respuestas.Clear()
         End SyncLock

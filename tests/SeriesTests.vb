@@ -130,6 +130,7 @@ Public Class SeriesTests
                        r.Close()
                        s.Close()
                        Abierto("CLIENTE").Close()
+                       Esperar()
                        Dim f = Abrir2("DS")
                        Assert.Equal("18764000009999", Ctl(Of TextBox)(f, "TB_9").Text)
                        Assert.Equal("5001", Ctl(Of TextBox)(f, "TB_1").Text)
