@@ -24,18 +24,8 @@ Public Class ComprasTests
         Return Abierto("PEDIDO")
     End Function
 
-    ' Types a search in a field, presses Enter and takes the first row of the pop-up.
-    Private Shared Sub Elegir(p As Form, caja As String, texto As String)
-        Dim tb = Ctl(Of TextBox)(p, caja)
-        tb.Text = texto
-        Tecla(tb, Keys.Enter)
-        Dim lista = Ctl(Of ListView)(p, "rrLbx_3")
-        lista.Items(0).Selected = True
-        Tecla(lista, Keys.Enter)
-    End Sub
-
     Private Shared Sub Linea(p As Form, producto As String, ParamArray valores() As String)
-        Elegir(p, "TB_16", producto)
+        Buscar(p, "TB_16", producto)
         Dim cajas = If(valores.Length = 2, {"TB_8", "TB_9"}, {"TB_9"})
         For i = 0 To cajas.Length - 1
             Escribir(Ctl(Of TextBox)(p, cajas(i)), valores(i))
@@ -46,7 +36,7 @@ Public Class ComprasTests
     ' with Alt+A without printing; its number stays in TextBox52. Returns PEDIDO.
     Private Shared Function Comprar(ParamArray lineas() As String) As Form
         Dim p = Abrir(Keys.D2)
-        Elegir(p, "TB_14", "PROVEEDOR")
+        Buscar(p, "TB_14", "PROVEEDOR")
         Escribir(Ctl(Of TextBox)(p, "TB_1"), "501")
         Ctl(Of ComboBox)(p, "CB_31").Text = "0"
         Ctl(Of ComboBox)(p, "CB_30").Text = "CAJA"
@@ -68,7 +58,7 @@ Public Class ComprasTests
                        Entrar(Catalogo)
                        Dim gravado = Existencia("CR001101"), excluido = Existencia("CR001102")
                        Dim p = Abrir(Keys.D2)
-                       Elegir(p, "TB_14", "PROVEEDOR")
+                       Buscar(p, "TB_14", "PROVEEDOR")
                        Escribir(Ctl(Of TextBox)(p, "TB_1"), "777")
                        Ctl(Of ComboBox)(p, "CB_31").Text = "0"
                        Ctl(Of ComboBox)(p, "CB_30").Text = "CAJA"
@@ -116,9 +106,9 @@ Public Class ComprasTests
         EnPrograma(Sub()
                        Entrar(Catalogo)
                        Dim p = Abrir(Keys.D1)
-                       Elegir(p, "TB_14", "PROVEEDOR")
+                       Buscar(p, "TB_14", "PROVEEDOR")
                        Ctl(Of ComboBox)(p, "CB_31").Text = "30"
-                       Elegir(p, "TB_16", "SERVICIO")
+                       Buscar(p, "TB_16", "SERVICIO")
                        Escribir(Ctl(Of TextBox)(p, "TB_8"), "6")
                        Responder("Yes", "No", "OK")
                        Tecla(p, Keys.A Or Keys.Alt)
@@ -163,19 +153,19 @@ Public Class ComprasTests
                        Tecla(Abierto("inicio"), Keys.D1 Or Keys.Alt)
                        Tecla(Abierto("SubMenu_1"), Keys.D3 Or Keys.Alt)
                        Dim p = Abierto("PEDIDO")
-                       Elegir(p, "TB_14", "SERVICIO")
+                       Buscar(p, "TB_14", "SERVICIO")
                        Linea(p, "GRAVADO", "2")
                        Linea(p, "EXCLUIDO", "1")
                        Responder("Yes", "OK")
                        Tecla(p, Keys.A Or Keys.Alt)
-                       Elegir(p, "TB_14", "SERVICIO")
+                       Buscar(p, "TB_14", "SERVICIO")
                        Dim lineas = Ctl(Of ListView)(p, "rLbx_2")
                        Assert.Equal(2, lineas.Items.Count)
                        lineas.Items.RemoveAt(1)
                        Responder("OK", "Yes", "OK")
                        Tecla(p, Keys.A Or Keys.Alt)
                        Assert.Equal(1, CInt(Valor("SELECT COUNT(*) FROM cr_table5det WHERE DOCUMENT = 'CR001103'")))
-                       Elegir(p, "TB_14", "SERVICIO")
+                       Buscar(p, "TB_14", "SERVICIO")
                        Responder("Yes", "OK")
                        Tecla(p, Keys.X Or Keys.Alt)
                        Assert.Equal(0, CInt(Valor("SELECT COUNT(*) FROM cr_table5det WHERE DOCUMENT = 'CR001103'")))

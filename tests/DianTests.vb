@@ -91,16 +91,6 @@ Public Class DianTests
         Return Abierto("PEDIDO")
     End Function
 
-    ''' <summary>Types a search into a box, presses Enter and picks the first row of the pop-up.</summary>
-    Private Shared Sub Buscar(f As Form, caja As String, texto As String)
-        Dim tb = Ctl(Of TextBox)(f, caja)
-        tb.Text = texto
-        Tecla(tb, Keys.Enter)
-        Dim lista = Ctl(Of ListView)(f, "rrLbx_3")
-        lista.Items(0).Selected = True
-        Tecla(lista, Keys.Enter)
-    End Sub
-
     ''' <summary>An electronic invoice (series FE) of the test client for one product; its number.</summary>
     Private Shared Function FacturaElectronica(f As Form) As Integer
         Ctl(Of ComboBox)(f, "CB_39").SelectedItem = "FE"

@@ -109,14 +109,4 @@ Public Class LocalTests
                    End Sub)
     End Sub
 
-    Private Shared Sub Buscar(f As Form, caja As String, texto As String)
-        Dim tb = Ctl(Of TextBox)(f, caja)
-        tb.Text = texto
-        Tecla(tb, Keys.Enter)
-        Dim lista = Ctl(Of ListView)(f, "rrLbx_3")
-        If lista.Items.Count > 0 Then
-            lista.Items(0).Selected = True
-            Tecla(lista, Keys.Enter)
-        End If
-    End Sub
 End Class

@@ -18,15 +18,6 @@ Public Class PdfTests
         End Using
     End Function
 
-    Private Shared Sub Buscar(f As Form, caja As String, texto As String)
-        Dim tb = Ctl(Of TextBox)(f, caja)
-        tb.Text = texto
-        Tecla(tb, Keys.Enter)
-        Dim lista = Ctl(Of ListView)(f, "rrLbx_3")
-        lista.Items(0).Selected = True
-        Tecla(lista, Keys.Enter)
-    End Sub
-
     ''' <summary>Logs in, opens FACTURA from the sales menu and saves a cash invoice of two lines (28,800.00); its number.</summary>
     Private Shared Function Facturar(correo As String, empresa As String, Optional porCorreo As Boolean = False) As Integer
         Entrar(Catalogo, correo)

@@ -146,6 +146,18 @@ Public Module Programa
         Esperar(20)
     End Sub
 
+    ''' <summary>Types a search into a box of the form, presses Enter and picks the first row of the pop-up list rrLbx_3.</summary>
+    Public Sub Buscar(form As Control, caja As String, texto As String)
+        Dim tb = Ctl(Of TextBox)(form, caja)
+        tb.Text = texto
+        Tecla(tb, Keys.Enter)
+        Dim lista = Ctl(Of ListView)(form, "rrLbx_3")
+        If lista.Items.Count > 0 Then
+            lista.Items(0).Selected = True
+            Tecla(lista, Keys.Enter)
+        End If
+    End Sub
+
     ''' <summary>Clicks a control, as the user can only where it is shown and enabled.</summary>
     Public Sub Clic(ctl As Control)
         If Not ctl.Visible OrElse Not ctl.Enabled Then Exit Sub

@@ -39,16 +39,6 @@ Public Class Ventas2Tests
         End If
     End Sub
 
-    ' Types a search text in a box of the form, presses Enter and picks the first match.
-    Private Shared Sub Buscar(form As Form, caja As String, texto As String)
-        Dim tb = Ctl(Of TextBox)(form, caja)
-        tb.Text = texto
-        Tecla(tb, Keys.Enter)
-        Dim lista = Ctl(Of ListView)(form, "rrLbx_3")
-        lista.Items(0).Selected = True
-        Tecla(lista, Keys.Enter)
-    End Sub
-
     Private Shared Function Placas(catalogo As String) As Form
         Entrar(catalogo, "placas@calvato.co")
         Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf3"))

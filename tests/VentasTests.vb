@@ -28,18 +28,6 @@ Public Class VentasTests
         Return Abierto("PEDIDO")
     End Function
 
-    ''' <summary>Types a search into a box, presses Enter and picks the first row of the pop-up.</summary>
-    Private Shared Sub Buscar(f As Form, caja As String, texto As String)
-        Dim tb = Ctl(Of TextBox)(f, caja)
-        tb.Text = texto
-        Tecla(tb, Keys.Enter)
-        Dim lista = Ctl(Of ListView)(f, "rrLbx_3")
-        If lista.Items.Count > 0 Then
-            lista.Items(0).Selected = True
-            Tecla(lista, Keys.Enter)
-        End If
-    End Sub
-
     ''' <summary>A product line: search, pick, quantity (and price where the price box is open).</summary>
     Private Shared Sub Linea(f As Form, producto As String, cantidad As String, Optional precio As String = Nothing)
         Buscar(f, "TB_16", producto)
