@@ -119,7 +119,7 @@ Public Class DETALLE
             ' The client's invoices on credit, less collections and credit notes (as PEDIDO counts).
             Sql.CommandText = "Select 'FACTURA' AS MOVIMIENTO, A7.DOC_COMP AS DOCUMENTO, A7.FECHA_FRA AS FECHA, A7.TOTAL_FACT AS VALOR, " &
                 "ISNULL((SELECT SUM(B8.VR_1 + B8.VR_2 + B8.VR_3 + B8.VR_4 + B8.VR_5) FROM cr_table8 A8, cr_table8det B8 WHERE B8.DOCUMENT = A8.DOCUMENT AND ISNULL(A8.ANNUL, '') <> 'S' AND B8.COMPANY = A7.COMPANY AND B8.FACTURA = A7.DOC_COMP), 0) " &
-                "+ ISNULL((SELECT SUM(B9.VR_1 * B9.VR_5) FROM cr_table9 A9, cr_table9det B9 WHERE B9.DOCUMENT = A9.DOCUMENT AND ISNULL(A9.ANNUL, '') <> 'S' AND B9.COMPANY = A7.COMPANY AND B9.FACTURA = A7.DOC_COMP), 0) AS ABONOS, CAST(0 AS FLOAT) AS SALDO " &
+                "+ ISNULL((SELECT SUM(B9.VR_1 * B9.VR_5 * (1 + ISNULL(B9.IVA_PTO, 0) / 100)) FROM cr_table9 A9, cr_table9det B9 WHERE B9.DOCUMENT = A9.DOCUMENT AND ISNULL(A9.ANNUL, '') <> 'S' AND B9.COMPANY = A7.COMPANY AND B9.FACTURA = A7.DOC_COMP), 0) AS ABONOS, CAST(0 AS FLOAT) AS SALDO " &
                 "FROM cr_table7 A7 WHERE A7.COMPANY = @empresa AND A7.CLIENTE = @codigo AND A7.FORMA_PAGO > 0 AND ISNULL(A7.ANNUL, '') <> 'S' ORDER BY A7.FECHA_FRA, A7.DOC_COMP"
             colent = 3
             colsal = 4

@@ -193,7 +193,7 @@ Partial Public Class PEDIDO
     Public Sub imp()
         DIALOGO1.Close()
         If TextBox52.Text = "" Then
-            If nameform = "FACTURA" Then
+            If nameform = "FACTURA" Or nameform = "NC" Or nameform = "NDE" Then
                 dctotoprint = consec_dialo1
             Else
                 dctotoprint = consec

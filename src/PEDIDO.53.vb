@@ -241,7 +241,7 @@ err_Renamed:
                 Item.SubItems.Add(FormatNumber(val1, 2))
                 Item.SubItems.Add(FormatNumber(val4, 2))
                 Item.SubItems.Add(FormatNumber(val5, 2))
-                Item.SubItems.Add(FormatNumber(val5, 2))
+                Item.SubItems.Add(FormatNumber(val4 * val5, 2))
                 Item.SubItems.Add(Format(fecha_ini_nom, "yyyy-MM-dd HH:mm"))
                 Item.SubItems.Add(Format(fecha_fin_nom, "yyyy-MM-dd HH:mm"))
                 rrLbx_5.Items.Add(Item)
@@ -262,7 +262,7 @@ err_Renamed:
                 rrLbx_5.SelectedItems(0).SubItems(4).Text = FormatNumber(val1, 2)
                 rrLbx_5.SelectedItems(0).SubItems(5).Text = FormatNumber(val4, 2)
                 rrLbx_5.SelectedItems(0).SubItems(6).Text = FormatNumber(val5, 2)
-                rrLbx_5.SelectedItems(0).SubItems(7).Text = FormatNumber(val5, 2)
+                rrLbx_5.SelectedItems(0).SubItems(7).Text = FormatNumber(val4 * val5, 2)
                 rrLbx_5.SelectedItems(0).SubItems(8).Text = Format(fecha_ini_nom, "yyyy-MM-dd HH:mm")
                 rrLbx_5.SelectedItems(0).SubItems(9).Text = Format(fecha_fin_nom, "yyyy-MM-dd HH:mm")
                 codeProd = ""
@@ -333,12 +333,13 @@ err_Renamed:
     ''' the layout company + form + "PDF" (savepdf_paginas; the document key is number + series) and
     ''' the page's lines from the layout company + form + "PDFDET", placed as the printed invoice
     ''' places IMPDET lines. It then readies what enviar_Mail reads: the sender settings that CLIENTE
-    ''' CONSECUTIVO keeps in cr_table1 and the customer's e-mail. A document that DIALOGO1 hands over
-    ''' with the DIAN's acceptance (nit_fe) goes to the vendor's service, which mails it (enviar_pdf).
+    ''' CONSECUTIVO keeps in cr_table1 and the customer's e-mail (a note's customer is CodCliente, which
+    ''' outlasts limpiar after the save). An invoice or note that DIALOGO1 hands over is consec_dialo1;
+    ''' with the DIAN's acceptance (nit_fe) it goes to the vendor's service, which mails it (enviar_pdf).
     ''' </summary>
     Public Sub Print_Pdf()
         If TextBox52.Text = "" Then
-            dctotoprint = If(nameform = "FACTURA", consec_dialo1, consec)
+            dctotoprint = If(nameform = "FACTURA" Or nameform = "NC" Or nameform = "NDE", consec_dialo1, consec)
         Else
             dctotoprint = CInt(TextBox52.Text)
         End If
@@ -350,7 +351,7 @@ err_Renamed:
         Sql2.Connection = datConnection2
         Sql2.CommandText = "SELECT IsNull(A1.COMENT2, 'N'), IsNull(A1.EMAIL_S, 'N'), IsNull(A1.PASSWORD_S, 'N'), IsNull(A1.PUERTO_MAIL, 'N'), " &
             "IsNull((SELECT A2.MAIL FROM cr_table2 A2 WHERE A2.DOCUMENT = A1.COMPANY + '_' + @cliente), '') FROM cr_table1 A1 WHERE A1.COMPANY = @company"
-        Sql2.Parameters.AddWithValue("@cliente", Lb_12.Text)
+        Sql2.Parameters.AddWithValue("@cliente", If(nameform = "NC" Or nameform = "NDE", CodCliente, Lb_12.Text))
         Sql2.Parameters.AddWithValue("@company", codempresa)
         recSet2 = Sql2.ExecuteReader()
         Sql2.Parameters.Clear()

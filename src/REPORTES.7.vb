@@ -421,8 +421,12 @@ Partial Public Class REPORTES
     End Sub
 
     Private Sub PrintPreviewDialog1_Imprimir(sender As Object, e As ToolBarButtonClickEventArgs)
-        ' The print button of the preview (the first one of its tool bar) prints the document.
-        If e.Button Is CType(sender, ToolBar).Buttons(0) Then PrintDocument1.Print()
+        ' The print button of the preview (the first one of its tool bar) prints the document, with a
+        ' controller of its own instead of the one the preview left on the document.
+        If e.Button Is CType(sender, ToolBar).Buttons(0) Then
+            PrintDocument1.PrintController = New StandardPrintController()
+            PrintDocument1.Print()
+        End If
     End Sub
 
 End Class

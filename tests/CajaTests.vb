@@ -145,6 +145,19 @@ Public Class CajaTests
     End Sub
 
     <Fact>
+    Public Sub AnInvoiceFullyCreditedWithItsVatIsNoLongerPending()
+        EnPrograma(Sub()
+                       Factura(3, 47600)
+                       Db("INSERT INTO cr_table9 (DOC_COMP, COMPANY, CLIENTE, TOTAL_NC) VALUES (1, 'CR001', '2', 47600) " &
+                          "INSERT INTO cr_table9det (DOCUMENT, COMPANY, FACTURA, PTO, VR_1, VR_5, TIP_CONS, IVA_PTO) SELECT MAX(DOCUMENT), 'CR001', '3', 'CR001101', 40000, 1, 'POS', 19 FROM cr_table9")
+                       Dim p = Abrir("CBTf6")
+                       Buscar(p, "TB_14", "CLIENTE")
+                       Assert.Null(Fila(p, "3"))
+                       SinError()
+                   End Sub)
+    End Sub
+
+    <Fact>
     Public Sub APaymentPaysAPurchase()
         EnPrograma(Sub()
                        Compra(1, 80000)
@@ -234,6 +247,26 @@ Public Class CajaTests
                        Dim sql = "FROM cr_table16 A, cr_table16det3 B WHERE A.DOCUMENT = B.DOCUMENT AND A.TIPO = 'E' AND A.TIP_CONS = 'NE' AND A.PROVEEDOR = '80012345' AND B.CUENTA = 'NOMIN1' AND B.CANTIDAD = 15"
                        Assert.Equal(New DateTime(2024, 5, 2, 8, 0, 0), Db("SELECT B.FECHA_HORA_INI " & sql))
                        Assert.Equal(New DateTime(2024, 5, 16, 17, 0, 0), Db("SELECT B.FECHA_HORA_FIN " & sql))
+                       Assert.Equal(649995.0, Db("SELECT B.VR_1 " & sql))
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub APayrollAdjustmentTakesThePayrollLinesAndIsPrinted()
+        EnPrograma(Sub()
+                       Db("INSERT INTO cr_table16 (DOC_COMP, COMPANY, FACTURA, PROVEEDOR, BANK, FORMA_PAGO, VAL_TOTAL, FECHA_M, TIPO, TIP_CONS) VALUES (5, 'CR001', 'NE-5', '80012345', 'CAJA', '0', 600000, GETDATE(), 'E', 'NE') " &
+                          "INSERT INTO cr_table16det3 (DOCUMENT, COMPANY, FACTURA, CUENTA, VR_1, OBSERV, CANTIDAD, VR_UND, PORCENT, FECHA_HORA_INI, FECHA_HORA_FIN) SELECT MAX(DOCUMENT), 'CR001', 'NE-5', 'NOMIN1', 600000, 'QUINCENA', 12, 50000, 100, '20240501 08:00', '20240515 17:00' FROM cr_table16")
+                       Dim p = Abrir("CBTf12")
+                       Elegir(p, "CB_39", "NE")
+                       Responder("Yes")
+                       Escribir(Ctl(Of TextBox)(p, "TB_1"), "5")
+                       Tecla(Ctl(Of TextBox)(p, "TB_1"), Keys.Enter)
+                       Ctl(Of ComboBox)(p, "CB_51").SelectedIndex = 0
+                       Elegir(p, "CB_30", "CAJA")
+                       Ctl(Of ComboBox)(p, "CB_31").Text = "0"
+                       Dim impreso = Imprimir(Sub() Grabar(p, "Yes", "OK", "Yes"), "NOTA DE AJUSTE DE NÓMINA")
+                       Assert.Matches("SALARIO BASICO +QUINCENA +12 +50,000.00 +600,000.00", impreso)
+                       Assert.Contains("EMPLEADO DE PRUEBA", impreso)
                    End Sub)
     End Sub
 

@@ -20,9 +20,9 @@ INSERT INTO cr_table7det (DOCUMENT, COMPANY, APTO, PTO, VALOR1, VALOR7, DATO2, I
 INSERT INTO cr_table7det (DOCUMENT, COMPANY, APTO, PTO, VALOR1, VALOR7, DATO2, IVA_PTO) VALUES (2, 'CR001', '2', 'CR001102', 5000, 4, '356000111', 0)
 INSERT INTO cr_table16 (DOC_COMP, COMPANY, FACTURA, VALOR1, PROVEEDOR, BANK, FORMA_PAGO, OBSERV, VAL_1, VAL_2, VAL_3, VAL_TOTAL, FECHA_M, CUFE, TIPO, USUARIO, ESTADO, [NOW]) VALUES (1, 'CR001', 'FP-77', 0, '900555111', 'CAJA', '30', '', 19, 0, 0, 60000, '20240302', '', 'C', 'admin@calvato.co', '1', '20240302 09:00')
 INSERT INTO cr_table16det (DOCUMENT, COMPANY, PTO, CANT, PRECIO, VALOR3) VALUES (1, 'CR001', '102', 10, 3000, 0)
-INSERT INTO cr_table19 (DOC_COMP, COMPANY, FECHAPAGO, BANK, TIP_COMP, USUARIO, [NOW]) VALUES (1, 'CR001', '20240310', 'BANCO1', '900555111', 'admin', '20240310')
+INSERT INTO cr_table19 (DOC_COMP, COMPANY, FECHAPAGO, BANK, TIP_COMP, USUARIO, [NOW]) VALUES (1, 'CR001', '20240310', 'CR001BANCO1', '900555111', 'admin', '20240310')
 INSERT INTO cr_table19det (DOCUMENT, COMPANY, COMPRA, VR_1, VR_2, VR_3, VR_4, VR_5, TIPO) VALUES (1, 'CR001', 1, 20000, 0, 0, 0, 0, 'C')
-INSERT INTO cr_table8 (DOC_COMP, COMPANY, FECHAPAGO, BANK, NIT_CLIENT, USUARIO, [NOW]) VALUES (1, 'CR001', '20240325', 'BANCO1', '2', 'admin', '20240325')
+INSERT INTO cr_table8 (DOC_COMP, COMPANY, FECHAPAGO, BANK, NIT_CLIENT, USUARIO, [NOW]) VALUES (1, 'CR001', '20240325', 'CR001BANCO1', '2', 'admin', '20240325')
 INSERT INTO cr_table8det (DOCUMENT, COMPANY, FACTURA, VR_1, VR_2, VR_3, VR_4, VR_5) VALUES (1, 'CR001', 2, 5000, 0, 0, 0, 0)
 INSERT INTO cr_table22 (DOC_COMP, COMPANY, FECHA_PED, VENDEDOR, CLIENTE, FORMA_PAGO, TOTAL_PED) VALUES (7, 'CR001', '20240310', 'ad', '2', '0', 20000)
 INSERT INTO cr_table22det (DOCUMENT, COMPANY, PTO, VALOR1, VALOR7, FECHA_ENTREGA, ENTREGADO) VALUES (1, 'CR001', 'CR001101', 10000, 2, '20240315', '')"
@@ -87,6 +87,8 @@ INSERT INTO cr_table22det (DOCUMENT, COMPANY, PTO, VALOR1, VALOR7, FECHA_ENTREGA
                                Sub(f) f.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick())
                        AlAbrir(Function(f) TypeOf f Is PrintPreviewDialog,
                                Sub(f)
+                                   ' The button is pressed once the preview shows the pages, as the user does.
+                                   Esperar(500)
                                    Dim barra = f.Controls.OfType(Of ToolBar).Single()
                                    GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(barra, {New ToolBarButtonClickEventArgs(barra.Buttons(0))})
                                    f.Close()
@@ -97,6 +99,17 @@ INSERT INTO cr_table22det (DOCUMENT, COMPANY, PTO, VALOR1, VALOR7, FECHA_ENTREGA
                        Assert.Contains("CUENTAS X COBRAR", texto)
                        Assert.Contains("SALDO", texto)
                        Assert.Matches("CLIENTE DE PRUEBA +20,000.00 +5,000.00 +15,000.00", texto)
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TheCashAndBankBalanceCountsTheReceiptsAndPaymentsOfEachBank()
+        EnPrograma(Sub()
+                       Dim rep = Reportes()
+                       Seleccionar(rep, av_66, "SALDO EN CAJA Y BANCOS", "2024-03-01", "2024-03-31")
+                       Correr(rep)
+                       Dim banco = Ctl(Of DataGridView)(rep, "DataGridView1").Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells(0).Value.ToString() = "BANCO1")
+                       Assert.Equal({"5000", "20000"}, {banco.Cells(4).Value.ToString(), banco.Cells(8).Value.ToString()})
                    End Sub)
     End Sub
 

@@ -196,8 +196,11 @@ Public Class Ventas2Tests
     <Fact>
     Public Sub AnAdvanceIsAppliedToAnInvoice()
         EnPrograma(Sub()
+                       ' A credit note of 10,000 plus its VAT on the invoice.
+                       Filas("ventas2_cruce", "insert into cr_table9 (DOC_COMP, COMPANY, ANNUL, CLIENTE, TOTAL_NC) values (1, 'CR001', '', '2', 11900)")
+                       Filas("ventas2_cruce", "insert into cr_table9det (DOCUMENT, COMPANY, FACTURA, PTO, VR_1, VR_5, TIP_CONS, IVA_PTO) select max(DOCUMENT), 'CR001', '7', 'CR001101', 10000, 1, 'POS', 19 from cr_table9")
                        Dim cruce = CruceDelCliente("ventas2_cruce")
-                       Assert.Equal("50,000.00", cruce.TB_5.Text)
+                       Assert.Equal("38,100.00", cruce.TB_5.Text)
                        Escribir(cruce.TB_5, "20000")
                        Responder("Yes")
                        Tecla(cruce, Keys.A Or Keys.Alt)
@@ -226,6 +229,29 @@ Public Class Ventas2Tests
                        Tecla(cruce, Keys.A Or Keys.Alt)
                        Assert.Equal(av_105, Mensajes.Last())
                        Assert.Empty(Filas("ventas2_cruce2", "select DOCUMENT from cr_table8det_cr"))
+                       SinErrores()
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AnAdvanceToASupplierIsOfferedWhatIsLeftOfAPurchaseAfterItsDebitNote()
+        EnPrograma(Sub()
+                       Const c = "ventas2_cruce_pv"
+                       Entrar(c)
+                       ' A purchase on credit of 92,582, a debit note on it of 16,200 plus 19% VAT, and an advance to the supplier.
+                       Filas(c, "insert into cr_table16 (DOC_COMP, COMPANY, ANNUL, FACTURA, PROVEEDOR, BANK, FORMA_PAGO, VAL_TOTAL, FECHA_M, TIPO) values (1, 'CR001', '', 'FP-1', '900555111', 'CAJA', '30', 92582, GETDATE(), 'C')")
+                       Filas(c, "insert into cr_table17 (DOC_COMP, COMPANY, ANNUL, PROVEEDOR, IVA, TOTAL_ND) values (1, 'CR001', '', '900555111', 19, 19278)")
+                       Filas(c, "insert into cr_table17det (DOCUMENT, COMPANY, COMPRA, PTO, PRECIO, CANT) select max(DOCUMENT), 'CR001', '1', 'CR001101', 16200, 1 from cr_table17")
+                       Filas(c, "insert into cr_table19 (DOC_COMP, COMPANY, ANNUL, FECHAPAGO, BANK, TIP_COMP, USUARIO) values (4, 'CR001', '', GETDATE(), 'CR001CAJA', '900555111', 'admin@calvato.co')")
+                       Filas(c, "insert into cr_table19det (DOCUMENT, COMPANY, COMPRA, VR_1, VR_2, VR_3, VR_4, VR_5, TIPO) select max(DOCUMENT), 'CR001', 0, 80000, 0, 0, 0, 0, 'C' from cr_table19")
+                       Dim cruce = Pedido("CBTf6", "CBTf4", "SubMenu_3")
+                       Buscar(cruce, "TB_14", "PROVEEDOR")
+                       cruce.rLbx_1.Items(0).Selected = True
+                       Responder("Yes")
+                       Tecla(cruce.rLbx_1, Keys.Enter)
+                       cruce.rLbx_1.Items(0).Selected = True
+                       Tecla(cruce.rLbx_1, Keys.Enter)
+                       Assert.Equal("73,304.00", cruce.TB_5.Text)
                        SinErrores()
                    End Sub)
     End Sub

@@ -279,8 +279,8 @@ Public Class VentasTests
     Public Sub CreditAndDebitNotesTakeTheInvoiceLinesAndAreVoided()
         EnPrograma(Sub()
                        Dim n = Facturar(Abrir("CBTf4"), "GRAVADO", "2", "EXCLUIDO", "1")
-                       For Each nota In {New With {.Boton = "CBTf5", .Tabla = "cr_table9", .Total = "TOTAL_NC"},
-                                         New With {.Boton = "CBTf8", .Tabla = "cr_table34", .Total = "TOTAL_ND"}}
+                       For Each nota In {New With {.Boton = "CBTf5", .Tabla = "cr_table9", .Total = "TOTAL_NC", .Titulo = "NOTA CRÉDITO"},
+                                         New With {.Boton = "CBTf8", .Tabla = "cr_table34", .Total = "TOTAL_ND", .Titulo = "NOTA DÉBITO"}}
                            Abierto("PEDIDO").Close()
                            Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf3"))
                            Clic(Ctl(Of Button)(Abierto("SubMenu_2"), nota.Boton))
@@ -300,12 +300,22 @@ Public Class VentasTests
                            Dim det = Leer("SELECT FACTURA, PTO FROM " & nota.Tabla & "det WHERE DOCUMENT = @p0", cab(3))
                            Assert.Equal(2, det.Rows.Count)
                            Assert.Equal(n.ToString(), det.Rows(0)(0))
-                           Abierto("DIALOGO1")?.Close()
+                           ' Printed from DIALOGO1 right after the save, then again from the note loaded by its number.
+                           Dim impreso = Imprimir(Sub() Clic(Ctl(Of Button)(Abierto("DIALOGO1"), "CBTf1")), nota.Titulo & " No. " & cab(0).ToString())
+                           Assert.Matches("PRODUCTO GRAVADO +2 +10,000.00 +20,000.00", impreso)
+                           Assert.Matches("TOTAL " & nota.Titulo & " +28,800.00", impreso)
                            Cargar(f, CInt(cab(0)))
                            Assert.Equal(FormatNumber(28800, 2), Ctl(Of Label)(f, "Lb_15").Text)
                            Responder("Yes", "DEVOLUCION ERRADA")
                            Tecla(f, Keys.X Or Keys.Alt)
                            Assert.Equal("S", Leer("SELECT ANNUL FROM " & nota.Tabla & " WHERE DOCUMENT = @p0", cab(3)).Rows(0)(0))
+                           Cargar(f, CInt(cab(0)))
+                           impreso = Imprimir(Sub()
+                                                  Tecla(f, Keys.I Or Keys.Alt)
+                                                  Clic(Ctl(Of Button)(Abierto("DIALOGO1"), "CBTf1"))
+                                              End Sub, nota.Titulo & " No. " & cab(0).ToString())
+                           Assert.Contains("ANULADA", impreso)
+                           Assert.Contains("PRODUCTO EXCLUIDO", impreso)
                        Next
                        Assert.True(SinErrores(), String.Join(" | ", Mensajes))
                    End Sub)

@@ -367,7 +367,7 @@ BEGIN
                   AND ISNULL(A8.ANNUL, '') <> 'S'), 0)
         + ISNULL((SELECT SUM(C.VR_1) FROM cr_table8det_cr C WHERE C.COMPANY = A7.COMPANY AND C.FACTURA = CAST(A7.DOC_COMP AS VARCHAR(20))
                   AND ISNULL(C.TIP_CONS, '') = ISNULL(A7.TIP_CONS, '') AND ISNULL(C.ANNUL, '') <> 'S'), 0),
-        ISNULL((SELECT SUM(B9.VR_1 * B9.VR_5) FROM cr_table9 A9, cr_table9det B9
+        ISNULL((SELECT SUM(B9.VR_1 * B9.VR_5 * (1 + ISNULL(B9.IVA_PTO, 0) / 100)) FROM cr_table9 A9, cr_table9det B9
                 WHERE B9.DOCUMENT = A9.DOCUMENT AND B9.COMPANY = A7.COMPANY AND B9.FACTURA = CAST(A7.DOC_COMP AS VARCHAR(20))
                   AND ISNULL(B9.TIP_CONS, '') = ISNULL(A7.TIP_CONS, '') AND ISNULL(A9.ANNUL, '') <> 'S'), 0),
         CONVERT(VARCHAR(10), ISNULL(A7.FECHA_FRA, A7.[NOW]), 111)
@@ -384,7 +384,7 @@ BEGIN
     SELECT CAST(A16.DOC_COMP AS VARCHAR(20)), CONVERT(VARCHAR(10), ISNULL(A16.FECHA_M, A16.[NOW]), 111), ISNULL(A16.FACTURA, ''), ISNULL(A16.VAL_TOTAL, 0),
         ISNULL((SELECT SUM(B19.VR_1) FROM cr_table19 A19, cr_table19det B19 WHERE B19.DOCUMENT = A19.DOCUMENT AND B19.COMPANY = A16.COMPANY
                 AND B19.COMPRA = A16.DOC_COMP AND B19.TIPO = A16.TIPO AND ISNULL(A19.ANNUL, '') <> 'S'), 0),
-        ISNULL((SELECT SUM(B17.PRECIO * B17.CANT) FROM cr_table17 A17, cr_table17det B17 WHERE B17.DOCUMENT = A17.DOCUMENT AND B17.COMPANY = A16.COMPANY
+        ISNULL((SELECT SUM(B17.PRECIO * B17.CANT * (1 + ISNULL(A17.IVA, 0) / 100)) FROM cr_table17 A17, cr_table17det B17 WHERE B17.DOCUMENT = A17.DOCUMENT AND B17.COMPANY = A16.COMPANY
                 AND B17.COMPRA = CAST(A16.DOC_COMP AS VARCHAR(20)) AND ISNULL(A17.ANNUL, '') <> 'S'), 0),
         ISNULL((SELECT SUM(C.VR_1) FROM cr_table19det_cr C WHERE C.COMPANY = A16.COMPANY AND C.COMPRA = A16.DOC_COMP AND C.TIPO = A16.TIPO
                 AND ISNULL(C.ANNUL, '') <> 'S'), 0),
@@ -663,4 +663,83 @@ INSERT INTO cr_parametrorepdet (NAME, COMPANY, ORDER_REPORT, FIELD_REPORT, ALIAS
 ('CR001PEDIDOIMPDET', 'CR001', 5, 'B7.VALOR1 * B7.VALOR7, ''450 180 110 018 NOR 09 NN'', ''#,##0.00'', ''xlRight''', '', '', '', ''),
 ('CR001PEDIDOIMPFIN', 'CR001', 1, '''TOTAL PEDIDO'', ''300 0030 120 018 NEG 10 NN'', '''', ''xlLeft''', '', '', '', ''),
 ('CR001PEDIDOIMPFIN', 'CR001', 2, 'A7.TOTAL_PED, ''420 0030 140 018 NEG 10 NN'', ''#,##0.00'', ''xlRight''', '', '', '', '')
+GO
+
+-- The printed credit note (NC) and electronic debit note (NDE), laid out as the invoice: the
+-- header with the invoice the note refers to and its concept, one line per item of cr_table9det or
+-- cr_table34det (VR_1 the price, VR_5 the quantity), the totals and the amount in words.
+INSERT INTO cr_parametrorep (NAME, COMPANY, CLASS, TABLESREPORT, CRITERIAREPORT, ORDERBYREPORT, FILTER1, FILTER2, TITTLE, DBTITTLE, FILTERDATE, SUBDETALLE, ORDEN) VALUES
+('CR001NCIMP', 'CR001', 'IMPRESION', 'FROM cr_table9 A7, cr_table1 A1, cr_table2 A2',
+ 'WHERE A7.COMPANY = ''CR001'' AND A1.COMPANY = A7.COMPANY AND A2.DOCUMENT = A7.COMPANY + ''_'' + A7.CLIENTE', '', '', '', '', '', '', '', 0),
+('CR001NCIMPDET', 'CR001', 'IMPRESION', 'FROM cr_table9 A7, cr_table9det B7, cr_table5 A5',
+ 'WHERE A7.COMPANY = ''CR001'' AND B7.DOCUMENT = A7.DOCUMENT AND A5.DOCUMENT = B7.PTO', ' ORDER BY ISNULL(B7.ORDENPTOS, 0)', '', '', '', '', '', '1', 0),
+('CR001NCIMPFIN', 'CR001', 'IMPRESION', 'FROM cr_table9 A7', 'WHERE A7.COMPANY = ''CR001''', '', '', '', '', '', '', '', 0),
+('CR001NDEIMP', 'CR001', 'IMPRESION', 'FROM cr_table34 A7, cr_table1 A1, cr_table2 A2',
+ 'WHERE A7.COMPANY = ''CR001'' AND A1.COMPANY = A7.COMPANY AND A2.DOCUMENT = A7.COMPANY + ''_'' + A7.CLIENTE', '', '', '', '', '', '', '', 0),
+('CR001NDEIMPDET', 'CR001', 'IMPRESION', 'FROM cr_table34 A7, cr_table34det B7, cr_table5 A5',
+ 'WHERE A7.COMPANY = ''CR001'' AND B7.DOCUMENT = A7.DOCUMENT AND A5.DOCUMENT = B7.PTO', ' ORDER BY B7.PTO', '', '', '', '', '', '1', 0),
+('CR001NDEIMPFIN', 'CR001', 'IMPRESION', 'FROM cr_table34 A7', 'WHERE A7.COMPANY = ''CR001''', '', '', '', '', '', '', '', 0)
+GO
+
+INSERT INTO cr_parametrorepdet (NAME, COMPANY, ORDER_REPORT, FIELD_REPORT, ALIAS_REPORT, WIDTH_REPORT, FORMAT_REPORT, ALIGNMENT_REPORT) VALUES
+('CR001NCIMP', 'CR001', 1, 'A1.NAME, ''020 0030 540 030 NEG 16 NN'', '''', ''xlCenter''', '', '', '', ''),
+('CR001NCIMP', 'CR001', 2, '''NOTA CRÉDITO No. '' + CAST(A7.DOC_COMP AS VARCHAR(20)), ''020 0060 540 025 NEG 12 NN'', '''', ''xlCenter''', '', '', '', ''),
+('CR001NCIMP', 'CR001', 3, 'CASE WHEN A7.ANNUL = ''S'' THEN ''ANULADA'' ELSE '''' END, ''400 0095 160 018 NEG 11 NN'', '''', ''xlRight''', '', '', '', ''),
+('CR001NCIMP', 'CR001', 4, '''CLIENTE:'', ''020 0115 080 018 NEG 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NCIMP', 'CR001', 5, 'A2.NAME, ''100 0115 290 018 NOR 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NCIMP', 'CR001', 6, '''NIT / CC:'', ''020 0133 080 018 NEG 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NCIMP', 'CR001', 7, 'A2.PASSW, ''100 0133 290 018 NOR 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NCIMP', 'CR001', 8, '''FECHA:'', ''400 0115 070 018 NEG 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NCIMP', 'CR001', 9, 'A7.[NOW], ''470 0115 090 018 NOR 09 NN'', ''yyyy/MM/dd'', ''xlLeft''', '', '', '', ''),
+('CR001NCIMP', 'CR001', 10, '''FACTURA:'', ''400 0133 070 018 NEG 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NCIMP', 'CR001', 11, 'ISNULL((SELECT TOP 1 ISNULL(B.TIP_CONS, '''') + '' '' + B.FACTURA FROM cr_table9det B WHERE B.DOCUMENT = A7.DOCUMENT), ''''), ''470 0133 090 018 NOR 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NCIMP', 'CR001', 12, '''CONCEPTO:'', ''020 0151 080 018 NEG 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NCIMP', 'CR001', 13, 'CASE A7.RESPONSECODE WHEN ''1'' THEN ''DEVOLUCIÓN PARCIAL'' WHEN ''2'' THEN ''ANULACIÓN DE FACTURA'' WHEN ''3'' THEN ''REBAJA O DESCUENTO'' WHEN ''4'' THEN ''AJUSTE DE PRECIO'' ELSE ''OTROS'' END + '' '' + ISNULL(A7.OBSERV, ''''), ''100 0151 460 018 NOR 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NCIMP', 'CR001', 14, '''CÓDIGO'', ''020 0178 060 018 NEG 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NCIMP', 'CR001', 15, '''DESCRIPCIÓN'', ''080 0178 220 018 NEG 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NCIMP', 'CR001', 16, '''CANT.'', ''300 0178 060 018 NEG 09 NN'', '''', ''xlRight''', '', '', '', ''),
+('CR001NCIMP', 'CR001', 17, '''PRECIO'', ''360 0178 090 018 NEG 09 NN'', '''', ''xlRight''', '', '', '', ''),
+('CR001NCIMP', 'CR001', 18, '''TOTAL'', ''450 0178 110 018 NEG 09 NN'', '''', ''xlRight''', '', '', '', ''),
+('CR001NCIMPDET', 'CR001', 1, 'SUBSTRING(B7.PTO, 6, 20), ''020 198 060 018 NOR 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NCIMPDET', 'CR001', 2, 'A5.DESCR, ''080 198 220 018 NOR 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NCIMPDET', 'CR001', 3, 'B7.VR_5, ''300 198 060 018 NOR 09 NN'', ''#,##0.##'', ''xlRight''', '', '', '', ''),
+('CR001NCIMPDET', 'CR001', 4, 'B7.VR_1, ''360 198 090 018 NOR 09 NN'', ''#,##0.00'', ''xlRight''', '', '', '', ''),
+('CR001NCIMPDET', 'CR001', 5, 'B7.VR_1 * B7.VR_5, ''450 198 110 018 NOR 09 NN'', ''#,##0.00'', ''xlRight''', '', '', '', ''),
+('CR001NCIMPFIN', 'CR001', 1, '''SUBTOTAL'', ''260 0030 160 018 NEG 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NCIMPFIN', 'CR001', 2, 'ISNULL((SELECT SUM(B.VR_1 * B.VR_5) FROM cr_table9det B WHERE B.DOCUMENT = A7.DOCUMENT), 0), ''420 0030 140 018 NOR 09 NN'', ''#,##0.00'', ''xlRight''', '', '', '', ''),
+('CR001NCIMPFIN', 'CR001', 3, '''IVA'', ''260 0050 160 018 NEG 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NCIMPFIN', 'CR001', 4, 'ISNULL((SELECT SUM(B.VR_1 * B.VR_5 * ISNULL(B.IVA_PTO, 0) / 100) FROM cr_table9det B WHERE B.DOCUMENT = A7.DOCUMENT), 0), ''420 0050 140 018 NOR 09 NN'', ''#,##0.00'', ''xlRight''', '', '', '', ''),
+('CR001NCIMPFIN', 'CR001', 5, '''TOTAL NOTA CRÉDITO'', ''260 0070 160 018 NEG 10 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NCIMPFIN', 'CR001', 6, 'A7.TOTAL_NC, ''420 0070 140 018 NEG 10 NN'', ''#,##0.00'', ''xlRight''', '', '', '', ''),
+('CR001NCIMPFIN', 'CR001', 7, 'A7.TOTAL_NC, ''020 0100 540 018 NOR 09 NN L'', '''', ''''', '', '', '', ''),
+('CR001NDEIMP', 'CR001', 1, 'A1.NAME, ''020 0030 540 030 NEG 16 NN'', '''', ''xlCenter''', '', '', '', ''),
+('CR001NDEIMP', 'CR001', 2, '''NOTA DÉBITO No. '' + CAST(A7.DOC_COMP AS VARCHAR(20)), ''020 0060 540 025 NEG 12 NN'', '''', ''xlCenter''', '', '', '', ''),
+('CR001NDEIMP', 'CR001', 3, 'CASE WHEN A7.ANNUL = ''S'' THEN ''ANULADA'' ELSE '''' END, ''400 0095 160 018 NEG 11 NN'', '''', ''xlRight''', '', '', '', ''),
+('CR001NDEIMP', 'CR001', 4, '''CLIENTE:'', ''020 0115 080 018 NEG 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NDEIMP', 'CR001', 5, 'A2.NAME, ''100 0115 290 018 NOR 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NDEIMP', 'CR001', 6, '''NIT / CC:'', ''020 0133 080 018 NEG 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NDEIMP', 'CR001', 7, 'A2.PASSW, ''100 0133 290 018 NOR 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NDEIMP', 'CR001', 8, '''FECHA:'', ''400 0115 070 018 NEG 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NDEIMP', 'CR001', 9, 'A7.[NOW], ''470 0115 090 018 NOR 09 NN'', ''yyyy/MM/dd'', ''xlLeft''', '', '', '', ''),
+('CR001NDEIMP', 'CR001', 10, '''FACTURA:'', ''400 0133 070 018 NEG 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NDEIMP', 'CR001', 11, 'ISNULL((SELECT TOP 1 ISNULL(B.TIP_CONS, '''') + '' '' + B.FACTURA FROM cr_table34det B WHERE B.DOCUMENT = A7.DOCUMENT), ''''), ''470 0133 090 018 NOR 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NDEIMP', 'CR001', 12, '''CONCEPTO:'', ''020 0151 080 018 NEG 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NDEIMP', 'CR001', 13, 'CASE A7.RESPONSECODE WHEN ''1'' THEN ''INTERESES'' WHEN ''2'' THEN ''GASTOS POR COBRAR'' WHEN ''3'' THEN ''CAMBIO DEL VALOR'' ELSE ''OTROS'' END + '' '' + ISNULL(A7.OBSERV, ''''), ''100 0151 460 018 NOR 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NDEIMP', 'CR001', 14, '''CÓDIGO'', ''020 0178 060 018 NEG 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NDEIMP', 'CR001', 15, '''DESCRIPCIÓN'', ''080 0178 220 018 NEG 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NDEIMP', 'CR001', 16, '''CANT.'', ''300 0178 060 018 NEG 09 NN'', '''', ''xlRight''', '', '', '', ''),
+('CR001NDEIMP', 'CR001', 17, '''PRECIO'', ''360 0178 090 018 NEG 09 NN'', '''', ''xlRight''', '', '', '', ''),
+('CR001NDEIMP', 'CR001', 18, '''TOTAL'', ''450 0178 110 018 NEG 09 NN'', '''', ''xlRight''', '', '', '', ''),
+('CR001NDEIMPDET', 'CR001', 1, 'SUBSTRING(B7.PTO, 6, 20), ''020 198 060 018 NOR 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NDEIMPDET', 'CR001', 2, 'A5.DESCR, ''080 198 220 018 NOR 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NDEIMPDET', 'CR001', 3, 'B7.VR_5, ''300 198 060 018 NOR 09 NN'', ''#,##0.##'', ''xlRight''', '', '', '', ''),
+('CR001NDEIMPDET', 'CR001', 4, 'B7.VR_1, ''360 198 090 018 NOR 09 NN'', ''#,##0.00'', ''xlRight''', '', '', '', ''),
+('CR001NDEIMPDET', 'CR001', 5, 'B7.VR_1 * B7.VR_5, ''450 198 110 018 NOR 09 NN'', ''#,##0.00'', ''xlRight''', '', '', '', ''),
+('CR001NDEIMPFIN', 'CR001', 1, '''SUBTOTAL'', ''260 0030 160 018 NEG 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NDEIMPFIN', 'CR001', 2, 'ISNULL((SELECT SUM(B.VR_1 * B.VR_5) FROM cr_table34det B WHERE B.DOCUMENT = A7.DOCUMENT), 0), ''420 0030 140 018 NOR 09 NN'', ''#,##0.00'', ''xlRight''', '', '', '', ''),
+('CR001NDEIMPFIN', 'CR001', 3, '''IVA'', ''260 0050 160 018 NEG 09 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NDEIMPFIN', 'CR001', 4, 'A7.TOTAL_ND - ISNULL((SELECT SUM(B.VR_1 * B.VR_5) FROM cr_table34det B WHERE B.DOCUMENT = A7.DOCUMENT), 0), ''420 0050 140 018 NOR 09 NN'', ''#,##0.00'', ''xlRight''', '', '', '', ''),
+('CR001NDEIMPFIN', 'CR001', 5, '''TOTAL NOTA DÉBITO'', ''260 0070 160 018 NEG 10 NN'', '''', ''xlLeft''', '', '', '', ''),
+('CR001NDEIMPFIN', 'CR001', 6, 'A7.TOTAL_ND, ''420 0070 140 018 NEG 10 NN'', ''#,##0.00'', ''xlRight''', '', '', '', ''),
+('CR001NDEIMPFIN', 'CR001', 7, 'A7.TOTAL_ND, ''020 0100 540 018 NOR 09 NN L'', '''', ''''', '', '', '', '')
 GO

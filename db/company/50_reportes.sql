@@ -1,7 +1,8 @@
 -- Reports (REPORTES, DETALLE): the money movements per cash box or bank, the stored procedures the
 -- reports call, and the report definitions of company CR001 (99_copias.sql copies them).
 
--- Money in and out of each cash box or bank (BANK is the code without company): cash sales,
+-- Money in and out of each cash box or bank (BANK is the code without company; receipts, loan
+-- payments, supplier payments, movements and loans store it after the company's): cash sales,
 -- collections, loan payments received; cash purchases and expense documents, payments to
 -- suppliers, expenses, loans made. Read by spProcedimiento23WTEMP and DETALLE (KARDEXFLUJOCAJA).
 CREATE VIEW cr_view_caja AS
@@ -10,12 +11,12 @@ SELECT A7.COMPANY, A7.CAMPO1 AS BANK, A7.FECHA_FRA AS FECHA, 'VENTA' AS TIPO, A7
 FROM cr_table7 A7
 WHERE ISNULL(A7.ANNUL, '') <> 'S' AND A7.FORMA_PAGO = 0
 UNION ALL
-SELECT A8.COMPANY, A8.BANK, A8.FECHAPAGO, 'COBRO', A8.DOC_COMP,
+SELECT A8.COMPANY, SUBSTRING(A8.BANK, 6, 25), A8.FECHAPAGO, 'COBRO', A8.DOC_COMP,
        ISNULL((SELECT SUM(B8.VR_1) FROM cr_table8det B8 WHERE B8.DOCUMENT = A8.DOCUMENT), 0), 0
 FROM cr_table8 A8
 WHERE ISNULL(A8.ANNUL, '') <> 'S'
 UNION ALL
-SELECT A33.COMPANY, A33.BANCO, A33.FECHA_PAGO, 'ABONO PRESTAMO', A33.DOC_COMP,
+SELECT A33.COMPANY, SUBSTRING(A33.BANCO, 6, 25), A33.FECHA_PAGO, 'ABONO PRESTAMO', A33.DOC_COMP,
        ISNULL((SELECT SUM(B33.ABONO + ISNULL(B33.INTERES, 0) + ISNULL(B33.INT_MORA, 0)) FROM cr_table33det B33 WHERE B33.DOCUMENT = A33.DOCUMENT), 0), 0
 FROM cr_table33 A33
 WHERE ISNULL(A33.ANNUL, '') <> 'S'
@@ -25,16 +26,16 @@ SELECT A16.COMPANY, A16.BANK, ISNULL(A16.FECHA_M, A16.[NOW]), CASE WHEN A16.TIPO
 FROM cr_table16 A16
 WHERE ISNULL(A16.ANNUL, '') <> 'S' AND A16.FORMA_PAGO = 0
 UNION ALL
-SELECT A19.COMPANY, A19.BANK, A19.FECHAPAGO, 'PAGO', A19.DOC_COMP,
+SELECT A19.COMPANY, SUBSTRING(A19.BANK, 6, 25), A19.FECHAPAGO, 'PAGO', A19.DOC_COMP,
        0, ISNULL((SELECT SUM(B19.VR_1) FROM cr_table19det B19 WHERE B19.DOCUMENT = A19.DOCUMENT), 0)
 FROM cr_table19 A19
 WHERE ISNULL(A19.ANNUL, '') <> 'S'
 UNION ALL
-SELECT A14.COMPANY, A14.BANK, A14.FECHA_FRA, 'GASTO', A14.DOC_COMP, 0, ISNULL(A14.VALOR, 0)
+SELECT A14.COMPANY, SUBSTRING(A14.BANK, 6, 25), A14.FECHA_FRA, 'GASTO', A14.DOC_COMP, 0, ISNULL(A14.VALOR, 0)
 FROM cr_table14 A14
 WHERE ISNULL(A14.ANNUL, '') <> 'S'
 UNION ALL
-SELECT A32.COMPANY, A32.BANK, A32.FECHA, 'PRESTAMO', A32.DOC_COMP, 0, ISNULL(A32.VALOR, 0)
+SELECT A32.COMPANY, SUBSTRING(A32.BANK, 6, 25), A32.FECHA, 'PRESTAMO', A32.DOC_COMP, 0, ISNULL(A32.VALOR, 0)
 FROM cr_table32 A32
 WHERE ISNULL(A32.ANNUL, '') <> 'S'
 GO
@@ -79,7 +80,7 @@ BEGIN
                  ISNULL((SELECT SUM(B8.VR_1 + B8.VR_2 + B8.VR_3 + B8.VR_4 + B8.VR_5) FROM cr_table8 A8, cr_table8det B8, cr_view3 V3
                          WHERE B8.DOCUMENT = A8.DOCUMENT AND ISNULL(A8.ANNUL, '') <> 'S' AND B8.COMPANY = V3.COMPANY AND B8.FACTURA = V3.DOC_COMP
                            AND V3.COMPANY = A2.COMPANY AND V3.APTO = A2.APTO AND V3.FORMA_PAGO > 0), 0)
-                 + ISNULL((SELECT SUM(B9.VR_1 * B9.VR_5) FROM cr_table9 A9, cr_table9det B9, cr_view3 V3
+                 + ISNULL((SELECT SUM(B9.VR_1 * B9.VR_5 * (1 + ISNULL(B9.IVA_PTO, 0) / 100)) FROM cr_table9 A9, cr_table9det B9, cr_view3 V3
                          WHERE B9.DOCUMENT = A9.DOCUMENT AND ISNULL(A9.ANNUL, '') <> 'S' AND B9.COMPANY = V3.COMPANY AND B9.FACTURA = V3.DOC_COMP
                            AND V3.COMPANY = A2.COMPANY AND V3.APTO = A2.APTO AND V3.FORMA_PAGO > 0), 0) AS ABONOS
           FROM cr_table2 A2 WHERE A2.COMPANY = @camp1) X

@@ -175,14 +175,14 @@ END
 GO
 
 -- The received supplier invoices (EVENTOS): 0 supplier, 1 prefix, 2 number, 3 date, 4 value,
--- 5 last event sent ('_' none), 6 supplier's NIT, 7 to 11 the state of the events 030, 032, the
+-- 5 last event accepted ('_' none), 6 supplier's NIT, 7 to 11 the state of the events 030, 032, the
 -- last reply, 033 and 031, 12 CUFE, 13 the invoice's key.
 CREATE PROCEDURE spProcedimiento199 @camp1 VARCHAR(10)
 AS
 BEGIN
     SET NOCOUNT ON
     SELECT F.PROVEEDOR, F.PREFIJO, F.NUMERO, CONVERT(VARCHAR(10), F.FECHA, 120), F.VALOR,
-        ISNULL((SELECT TOP 1 E.EVENTO FROM cr_radian_evento E WHERE E.COMPANY = F.COMPANY AND E.FACTURA = F.DOCUMENT ORDER BY E.DOCUMENT DESC), '_'),
+        ISNULL((SELECT TOP 1 E.EVENTO FROM cr_radian_evento E WHERE E.COMPANY = F.COMPANY AND E.FACTURA = F.DOCUMENT AND E.ESTADO = '4' ORDER BY E.DOCUMENT DESC), '_'),
         F.NIT_PROVEEDOR,
         ISNULL((SELECT TOP 1 CASE WHEN E.ESTADO = '4' THEN 'ACEPTADO ' ELSE 'PENDIENTE ' END + CONVERT(VARCHAR(10), E.[NOW], 120) FROM cr_radian_evento E WHERE E.COMPANY = F.COMPANY AND E.FACTURA = F.DOCUMENT AND E.EVENTO = '030' ORDER BY E.DOCUMENT DESC), ''),
         ISNULL((SELECT TOP 1 CASE WHEN E.ESTADO = '4' THEN 'ACEPTADO ' ELSE 'PENDIENTE ' END + CONVERT(VARCHAR(10), E.[NOW], 120) FROM cr_radian_evento E WHERE E.COMPANY = F.COMPANY AND E.FACTURA = F.DOCUMENT AND E.EVENTO = '032' ORDER BY E.DOCUMENT DESC), ''),
