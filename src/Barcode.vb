@@ -539,10 +539,9 @@ Public Class BARCODE
 
 
                 ' The short name is the description up to its first "_", so "SHIRT_RED" prints
-                ' "SHIRT". A description without "_" gives InStr 0, so separador is -1 and
-                ' Substring throws.
+                ' "SHIRT". A description without "_" prints whole.
                 Dim separador As Integer = InStr(1, rLbx_2.Items(i - 1).SubItems(2).Text, "_", CompareMethod.Text) - 1
-                code_impr = rLbx_2.Items(i - 1).SubItems(2).Text.Substring(0, separador)
+                code_impr = If(separador < 0, rLbx_2.Items(i - 1).SubItems(2).Text, rLbx_2.Items(i - 1).SubItems(2).Text.Substring(0, separador))
 
 
                 ' Cargando configuración de impresión

@@ -266,25 +266,25 @@ Public Class SubMenu_5
                             unidades = Format(CDate(Chars(7)), "yyyy-MM-dd")
 
                             If comprobarComas(Chars(0)) Then
-                                Chars(1) = valor
+                                Chars(0) = valor
                             End If
 
                             If comprobarComas(Chars(3)) Then
-                                Chars(4) = valor
+                                Chars(3) = valor
                             End If
 
                             If comprobarComas(Chars(4)) Then
-                                Chars(5) = valor
+                                Chars(4) = valor
                             End If
 
                             If comprobarComas(Chars(5)) Then
-                                Chars(6) = valor
+                                Chars(5) = valor
 
                             End If
 
-                            ' DOC_COMP is the current highest purchase number for this company
-                            ' with type 'C', or 0 when none exists.
-                            Sql.CommandText = "insert into [cr_table16] (DOC_COMP, COMPANY, VALOR1, VALOR2, PROVEEDOR, BANK, FORMA_PAGO, [OBSERV], VAL_1, VAL_2, VAL_3, VAL_TOTAL, FECHA_M, FACTURA, USUARIO, TIPO) values((Select IsNull(Max(DOC_COMP),0) as total from [cr_table16] Where COMPANY = @emp and tipo = 'C'), @emp,0,0, @proveedor, '0', '0', @observ, @val1, @val2, @val3, @total, @fecha, @factura, @usuario, 'C' )"
+                            ' DOC_COMP is the highest purchase number for this company with type
+                            ' 'C' plus one, so the first purchase gets 1.
+                            Sql.CommandText = "insert into [cr_table16] (DOC_COMP, COMPANY, VALOR1, VALOR2, PROVEEDOR, BANK, FORMA_PAGO, [OBSERV], VAL_1, VAL_2, VAL_3, VAL_TOTAL, FECHA_M, FACTURA, USUARIO, TIPO) values((Select IsNull(Max(DOC_COMP),0)+1 as total from [cr_table16] Where COMPANY = @emp and tipo = 'C'), @emp,0,0, @proveedor, '0', '0', @observ, @val1, @val2, @val3, @total, @fecha, @factura, @usuario, 'C' )"
                             Sql.Parameters.Clear()
                             AgregarParametro("@emp", codempresa)
                             AgregarParametro("@proveedor", Chars(8))
@@ -401,19 +401,19 @@ Public Class SubMenu_5
                             fechaHora = Format(CDate(Chars(7)), "yyyy-MM-dd")
 
                             If comprobarComas(Chars(0)) Then
-                                Chars(1) = valor
+                                Chars(0) = valor
                             End If
 
                             If comprobarComas(Chars(3)) Then
-                                Chars(4) = valor
+                                Chars(3) = valor
                             End If
 
                             If comprobarComas(Chars(4)) Then
-                                Chars(5) = valor
+                                Chars(4) = valor
                             End If
 
                             If comprobarComas(Chars(5)) Then
-                                Chars(6) = valor
+                                Chars(5) = valor
                             End If
 
 

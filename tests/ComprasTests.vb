@@ -279,14 +279,14 @@ Public Class ComprasTests
     Public Sub LabelsOfAPurchaseArePrintedWithTheirQrCodeForCR024()
         EnPrograma(Sub()
                        Entrar(Catalogo, "etiquetas@calvato.co")
-                       Dim p = Comprar("CAMISA", "2", "15000")
+                       Dim p = Comprar("CAMISA", "2", "15000", "GRAVADO", "1", "10000")
                        Tecla(p, Keys.I Or Keys.Alt)
                        Dim etiquetas = Abierto("BARCODE")
                        Assert.Equal("104", Ctl(Of ListView)(etiquetas, "rLbx_2").Items(0).SubItems(1).Text)
                        ' One label (two QR codes side by side) per unit, on the paper of coment_fra:
-                       ' 400 x 110 hundredths of an inch.
-                       Dim hechas = Hojas(Sub() Tecla(etiquetas, Keys.I Or Keys.Alt), 2)
-                       Assert.Equal({"Page size:       288 x 79 pts images 2", "Page size:       288 x 79 pts images 2"}, hechas)
+                       ' 400 x 110 hundredths of an inch; "PRODUCTO GRAVADO" holds no "_".
+                       Dim hechas = Hojas(Sub() Tecla(etiquetas, Keys.I Or Keys.Alt), 3)
+                       Assert.Equal(Enumerable.Repeat("Page size:       288 x 79 pts images 2", 3), hechas)
                        Assert.Null(Abierto("BARCODE"))
                    End Sub)
     End Sub

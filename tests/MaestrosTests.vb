@@ -289,9 +289,10 @@ Public Class MaestrosTests
     Public Sub SalesInvoicesAreImportedFromACsvFile()
         EnPrograma(Sub()
                        Entrar(Catalogo)
-                       Importar("CBTf7", "TOTAL,OBSERV,FORMA_PAGO,VALT1,VALT4,VALT5,TIPO,FECHA,CLIENTE,PRODUCTO,CANT,PRECIO,UNIDADES",
-                                "59500,FACTURA IMPORTADA,0,50000,9500,0,POS,2025-01-15,2,101,5,10000,UND")
-                       Dim documento = Leer("SELECT DOCUMENT FROM cr_table7 WHERE COMPANY = 'CR001' AND OBSERV = 'FACTURA IMPORTADA'")
+                       Importar("CBTf7", "TOTAL;OBSERV;FORMA_PAGO;VALT1;VALT4;VALT5;TIPO;FECHA;CLIENTE;PRODUCTO;CANT;PRECIO;UNIDADES",
+                                "59500,50;FACTURA IMPORTADA;0;50000,25;9500,25;0,00;POS;2025-01-15;2;101;5;10000;UND")
+                       Dim documento = Leer("SELECT DOCUMENT FROM cr_table7 WHERE COMPANY = 'CR001' AND OBSERV = 'FACTURA IMPORTADA' AND TIP_CONS = 'POS'")
+                       Assert.Equal(59500.5, Leer("SELECT TOTAL_FACT FROM cr_table7 WHERE DOCUMENT = " & documento))
                        Assert.Equal(5.0, Leer("SELECT VALOR7 FROM cr_table7det WHERE DOCUMENT = " & documento & " AND PTO = 'CR001101'"))
                        Assert.Contains(CalvaTo.Module1.av_165, Mensajes)
                    End Sub)
@@ -312,9 +313,12 @@ Public Class MaestrosTests
     Public Sub PurchasesAreImportedFromACsvFile()
         EnPrograma(Sub()
                        Entrar(Catalogo)
-                       Importar("CBTf5", "TOTAL,OBSERV,X,VAL1,VAL2,VAL3,FACTURA,FECHA,PROVEEDOR,PRODUCTO,CANT,PRECIO",
-                                "119000,COMPRA IMPORTADA,,100000,19000,0,FV-77,2025-02-01,900555111,101,10,10000")
-                       Dim documento = Leer("SELECT DOCUMENT FROM cr_table16 WHERE COMPANY = 'CR001' AND FACTURA = 'FV-77' AND TIPO = 'C'")
+                       Dim numero = CInt(Leer("SELECT ISNULL(MAX(DOC_COMP), 0) + 1 FROM cr_table16 WHERE COMPANY = 'CR001' AND TIPO = 'C'"))
+                       Importar("CBTf5", "TOTAL;OBSERV;X;VAL1;VAL2;VAL3;FACTURA;FECHA;PROVEEDOR;PRODUCTO;CANT;PRECIO",
+                                "119000,50;COMPRA IMPORTADA;;100000,25;19000,25;0,00;FV-77;2025-02-01;900555111;101;10;10000")
+                       Dim documento = Leer("SELECT DOCUMENT FROM cr_table16 WHERE COMPANY = 'CR001' AND FACTURA = 'FV-77' AND TIPO = 'C' AND OBSERV = 'COMPRA IMPORTADA'")
+                       Assert.Equal(119000.5, Leer("SELECT VAL_TOTAL FROM cr_table16 WHERE DOCUMENT = " & documento))
+                       Assert.Equal(numero, CInt(Leer("SELECT DOC_COMP FROM cr_table16 WHERE DOCUMENT = " & documento)))
                        Assert.Equal(10.0, Leer("SELECT CANT FROM cr_table16det WHERE DOCUMENT = " & documento & " AND PTO = '101'"))
                        Assert.Contains(CalvaTo.Module1.av_218, Mensajes)
                    End Sub)
