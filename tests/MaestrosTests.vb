@@ -185,6 +185,33 @@ Public Class MaestrosTests
     End Sub
 
     <Fact>
+    Public Sub TheInvoiceOffersANewSeries()
+        EnPrograma(Sub()
+                       ' The invoice reads the series by the name [12CON34RES2018], so the series is made there.
+                       Entrar("12CON34RES2018", "etiquetas@calvato.co")
+                       Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf2"))
+                       Clic(Ctl(Of Button)(Abierto("SubMenu_1"), "CBTf7"))
+                       Dim f = Abierto("CLIENTE")
+                       Escribir(Ctl(Of TextBox)(f, "TB_5"), "PV")
+                       Escribir(Ctl(Of TextBox)(f, "TB_1"), "1")
+                       Escribir(Ctl(Of TextBox)(f, "TB_2"), "500")
+                       Ctl(Of ComboBox)(f, "CB_30").Text = "N"
+                       Escribir(Ctl(Of TextBox)(f, "TB_7"), "19")
+                       Escribir(Ctl(Of TextBox)(f, "TB_6"), "1")
+                       Escribir(Ctl(Of TextBox)(f, "TB_8"), "2030-12-31")
+                       Escribir(Ctl(Of TextBox)(f, "TB_9"), "18760000000500")
+                       Escribir(Ctl(Of TextBox)(f, "TB_24"), "FACTURA PV")
+                       Responder("Yes")
+                       Clic(Ctl(Of Button)(f, "Button4"))
+                       f.Close()
+                       Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf3"))
+                       Clic(Ctl(Of Button)(Abierto("SubMenu_2"), "CBTf4"))
+                       Assert.Contains("PV", Ctl(Of ComboBox)(Abierto("PEDIDO"), "CB_39").Items.Cast(Of Object)().Select(Function(i) i.ToString()))
+                       SinErrores()
+                   End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ABudgetIsSavedForTwelveMonths()
         EnPrograma(Sub()
                        Dim f = Abrir("CBTf16")

@@ -80,11 +80,13 @@ BEGIN
 END
 GO
 -- The numbering series a user may sell with (every column of cr_table30: 0 TIP_CONS, 6 IVA,
--- 15 HAB_CysaRio). The company's default series (SEL '1') comes last, so it stays selected.
+-- 15 HAB_CysaRio, 'N' when null). The company's default series (SEL '1') comes last, so it
+-- stays selected.
 CREATE PROCEDURE spProcedimiento220 @emp VARCHAR(10), @usr VARCHAR(100)
 AS
 BEGIN
-    SELECT * FROM cr_table30 WHERE COMPANY = @emp ORDER BY SEL ASC, TIP_CONS ASC
+    SELECT TIP_CONS, COMPANY, [DESDE#], [HASTA#], RESOLUCION, [#COPIAS], IVA, SEL, VIGENCIA, TEXTO1, TEXTO2, TEXTO3, TITULO, NEIFRA, CONTABILIDAD, ISNULL(HAB_CysaRio, 'N') HAB_CysaRio,
+           T_AMB, CERTIFICADO_FIRMA, STRING1, FECHA_CAD_CERTIFI, FECHA_RES, CLAVE_TECNICA FROM cr_table30 WHERE COMPANY = @emp ORDER BY SEL ASC, TIP_CONS ASC
 END
 GO
 -- The last number used in an invoice series (the next one is this plus 1).
