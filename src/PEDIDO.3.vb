@@ -169,8 +169,8 @@ Partial Public Class PEDIDO
         ElseIf e.KeyData = Keys.F8 Then
             ' Price editing on the last line applies only to invoices whose T_e is 03 or 04.
             If nameform = "FACTURA" And rLbx_2.Items.Count > 0 And (T_e = "03" Or T_e = "04") Then
-                Dim VRHOCOMPE As Double = CDbl(rLbx_2.Items.Item(rLbx_2.Items.Count - 1).SubItems(3).Text)
-                Dim VRHOCOMP As Double = CDbl(rLbx_2.Items.Item(rLbx_2.Items.Count - 1).SubItems(4).Text)
+                Dim VRHOCOMPE As Double = CDbl(rLbx_2.Items.Item(rLbx_2.Items.Count - 1).SubItems(4).Text)
+                Dim VRHOCOMP As Double = CDbl(rLbx_2.Items.Item(rLbx_2.Items.Count - 1).SubItems(3).Text)
                 Try
                     ' Text that is not a number, or Cancel, throws here and the Catch shows
                     ' av_103. The cells already read above sit outside the Try, so they must hold
@@ -181,7 +181,7 @@ Partial Public Class PEDIDO
                         recSet.Close() : datConnection.Close()
                         Exit Sub
                     End If
-                    rLbx_2.Items.Item(rLbx_2.Items.Count - 1).SubItems(3).Text = FormatNumber(CDbl(VRHOCOMPE), 2)
+                    rLbx_2.Items.Item(rLbx_2.Items.Count - 1).SubItems(4).Text = FormatNumber(CDbl(VRHOCOMPE), 2)
                     ' Column 5 becomes column 3 times column 4, rounded to two decimals. For
                     ' example, 12.5 and 4 give 50.00.
                     rLbx_2.Items.Item(rLbx_2.Items.Count - 1).SubItems(5).Text = FormatNumber(CDbl(VRHOCOMPE * VRHOCOMP), 2)

@@ -244,13 +244,14 @@ Public Class VentasTests
         EnPrograma(Sub()
                        Dim f = Abrir("CBTf4", "precios@calvato.co")
                        Buscar(f, "TB_14", "PRUEBA")
-                       Linea(f, "GRAVADO", "1")
-                       Responder("3")
+                       Linea(f, "GRAVADO", "3")
+                       Responder("12000")
                        Tecla(f, Keys.F8)
                        Dim fila = Ctl(Of ListView)(f, "rLbx_2").Items(0)
                        Assert.Equal(FormatNumber(3, 2), fila.SubItems(3).Text)
-                       Assert.Equal(FormatNumber(30000, 2), fila.SubItems(5).Text)
-                       Assert.Equal(FormatNumber(35700, 2), Ctl(Of Label)(f, "Lb_15").Text)
+                       Assert.Equal(FormatNumber(12000, 2), fila.SubItems(4).Text)
+                       Assert.Equal(FormatNumber(36000, 2), fila.SubItems(5).Text)
+                       Assert.Equal(FormatNumber(42840, 2), Ctl(Of Label)(f, "Lb_15").Text)
                    End Sub)
     End Sub
     <Fact>
