@@ -132,6 +132,7 @@ Partial Public Class PEDIDO
                 ' depends on picking the customer before the product.
                 If tipo_cliente = "X" Then
                     TB_9.Text = rrLbx_3.SelectedItems.Item(0).SubItems(3).Text
+                    val5 = rrLbx_3.SelectedItems.Item(0).SubItems(3).Text
                 Else
                     ' The SubItems(2) text is converted to a number for the comparison with 10, so
                     ' it must be numeric here. When the test passes, the value goes to val4 and
@@ -140,6 +141,7 @@ Partial Public Class PEDIDO
                         val4 = rrLbx_3.SelectedItems.Item(0).SubItems(2).Text
                     Else
                         TB_9.Text = rrLbx_3.SelectedItems.Item(0).SubItems(2).Text
+                        val5 = rrLbx_3.SelectedItems.Item(0).SubItems(2).Text
                     End If
                 End If
             ElseIf nameform = "PEDIDO" And fromcontrl = "TB_16" Then

@@ -146,15 +146,15 @@ Public Module Programa
         Esperar(20)
     End Sub
 
-    ''' <summary>Types a search into a box of the form, presses Enter and picks the first row of the pop-up list rrLbx_3.</summary>
-    Public Sub Buscar(form As Control, caja As String, texto As String)
+    ''' <summary>Types a search into a box of the form, presses Enter and picks the first row of the pop-up list rrLbx_3 (Enter, or a double-click).</summary>
+    Public Sub Buscar(form As Control, caja As String, texto As String, Optional conDobleClic As Boolean = False)
         Dim tb = Ctl(Of TextBox)(form, caja)
         tb.Text = texto
         Tecla(tb, Keys.Enter)
         Dim lista = Ctl(Of ListView)(form, "rrLbx_3")
         If lista.Items.Count > 0 Then
             lista.Items(0).Selected = True
-            Tecla(lista, Keys.Enter)
+            If conDobleClic Then DobleClic(lista) Else Tecla(lista, Keys.Enter)
         End If
     End Sub
 

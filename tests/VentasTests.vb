@@ -68,7 +68,9 @@ Public Class VentasTests
                        Ctl(Of ComboBox)(f, "CB_31").Text = "0"
                        Ctl(Of ComboBox)(f, "CB_30").Text = "CAJA"
                        Linea(f, "GRAVADO", "2")
-                       Linea(f, "EXCLUIDO", "1")
+                       ' The second product is picked with a double-click.
+                       Buscar(f, "TB_16", "EXCLUIDO", conDobleClic:=True)
+                       Escribir(Ctl(Of TextBox)(f, "TB_8"), "1")
                        Assert.Equal(2, Ctl(Of ListView)(f, "rLbx_2").Items.Count)
                        Assert.Equal(FormatNumber(28800, 2), Ctl(Of Label)(f, "Lb_15").Text)
                        Dim antes = Impresos()
