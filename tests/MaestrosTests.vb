@@ -61,7 +61,7 @@ Public Class MaestrosTests
                        Dim codigo As String = Leer("SELECT APTO FROM cr_table2 WHERE NAME = 'FERRETERIA EL TORNILLO'")
                        Assert.Equal(500000.0, Leer("SELECT CUOTA FROM cr_table2 WHERE DOCUMENT = 'CR001_" & codigo & "'"))
                        Assert.Equal("1", Leer("SELECT TIP_TRIB FROM cr_table2 WHERE DOCUMENT = 'CR001_" & codigo & "'"))
-                       Assert.Equal("1", Mid(Leer("SELECT SINC_W FROM cr_table2 WHERE DOCUMENT = 'CR001_1'"), 2, 1))
+                       Assert.Equal("1", Mid(Leer("SELECT SINC_W FROM cr_table2 WHERE DOCUMENT = 'CR001_4'"), 2, 1))
 
                        Enter(Ctl(Of TextBox)(f, "TB_1"), codigo)
                        Assert.Equal("800111222", Ctl(Of TextBox)(f, "TB_2").Text)
@@ -89,7 +89,7 @@ Public Class MaestrosTests
                        Clic(Ctl(Of Button)(f, "Button4"))
                        Dim codigo = Mid(Leer("SELECT DOCUMENT FROM cr_table5 WHERE DESCR = 'TALADRO PERCUTOR'"), 6)
                        Assert.Equal(250000.0, Leer("SELECT VALOR1 FROM cr_table5 WHERE DOCUMENT = 'CR001" & codigo & "'"))
-                       Assert.Equal("1", Mid(Leer("SELECT SINC_W FROM cr_table2 WHERE DOCUMENT = 'CR001_1'"), 3, 1))
+                       Assert.Equal("1", Mid(Leer("SELECT SINC_W FROM cr_table2 WHERE DOCUMENT = 'CR001_4'"), 3, 1))
                        Assert.Equal(codigo, CType(Abierto("CODIGOS"), CalvaTo.CODIGOS).codeProd)
                        Abierto("CODIGOS").Close()
 
@@ -134,7 +134,7 @@ Public Class MaestrosTests
                        Responder("Yes")
                        Clic(Ctl(Of Button)(f, "Button4"))
                        Assert.Equal("D", Leer("SELECT TIPO FROM cr_table11 WHERE DOCUMENT = 'CR0013' AND DESCR = 'PUBLICIDAD'"))
-                       Assert.Equal("1", Mid(Leer("SELECT SINC_W FROM cr_table2 WHERE DOCUMENT = 'CR001_1'"), 5, 1))
+                       Assert.Equal("1", Mid(Leer("SELECT SINC_W FROM cr_table2 WHERE DOCUMENT = 'CR001_4'"), 5, 1))
                        SinErrores()
                    End Sub)
     End Sub
@@ -148,7 +148,7 @@ Public Class MaestrosTests
                        Responder("Yes")
                        Clic(Ctl(Of Button)(f, "Button4"))
                        Assert.Equal("1", Leer("SELECT ACTIVO FROM cr_table15 WHERE DOCUMENT = 'CR001BANCO2' AND DESCR = 'BANCO DE OCCIDENTE'"))
-                       Assert.Equal("1", Mid(Leer("SELECT SINC_W FROM cr_table2 WHERE DOCUMENT = 'CR001_1'"), 4, 1))
+                       Assert.Equal("1", Mid(Leer("SELECT SINC_W FROM cr_table2 WHERE DOCUMENT = 'CR001_4'"), 4, 1))
                        SinErrores()
                    End Sub)
     End Sub
@@ -179,7 +179,7 @@ Public Class MaestrosTests
                        Responder("Yes")
                        Clic(Ctl(Of Button)(f, "Button4"))
                        Assert.Equal(5000L, Leer("SELECT [HASTA#] FROM cr_table30 WHERE COMPANY = 'CR001' AND TIP_CONS = 'NC' AND SEL = '0'"))
-                       Assert.Equal("1", Mid(Leer("SELECT SINC_W FROM cr_table2 WHERE DOCUMENT = 'CR001_1'"), 6, 1))
+                       Assert.Equal("1", Mid(Leer("SELECT SINC_W FROM cr_table2 WHERE DOCUMENT = 'CR001_4'"), 6, 1))
                        SinErrores()
                    End Sub)
     End Sub
@@ -379,14 +379,14 @@ Public Class MaestrosTests
     Public Sub TheRowsOfUsersAreNotLoadedSavedOrDeletedAsCustomers()
         EnPrograma(Sub()
                        Dim f = Abrir("CBTf1")
-                       Enter(Ctl(Of TextBox)(f, "TB_1"), "1")
+                       Enter(Ctl(Of TextBox)(f, "TB_1"), "4")
                        Assert.Contains(CalvaTo.Module1.av_98, Mensajes)
                        Assert.Equal("", Ctl(Of TextBox)(f, "TB_14").Text)
-                       Ctl(Of TextBox)(f, "TB_1").Text = "1"
+                       Ctl(Of TextBox)(f, "TB_1").Text = "4"
                        Responder("Yes")
                        Clic(Ctl(Of Button)(f, "Button3"))
                        Assert.Contains("NO SE PUEDE ELIMINAR", Mensajes)
-                       Assert.Equal("A", Leer("SELECT TIPO FROM cr_table2 WHERE DOCUMENT = 'CR001_1'"))
+                       Assert.Equal("A", Leer("SELECT TIPO FROM cr_table2 WHERE DOCUMENT = 'CR001_4'"))
                        Ctl(Of TextBox)(f, "TB_1").Text = ""
                        Escribir(Ctl(Of TextBox)(f, "TB_14"), "OTRO ADMINISTRADOR")
                        Ctl(Of ComboBox)(f, "CB_32").Text = "A"
@@ -403,7 +403,7 @@ Public Class MaestrosTests
     Public Sub AChangeOnAnotherServerIsMirroredToServer001()
         EnPrograma(Sub()
                        CalvaTo.My.MySettings.Default("Servidor001") = Servidor
-                       Dim banderas = "SELECT SINC_W FROM cr_table2 WHERE DOCUMENT = 'CR001_1'"
+                       Dim banderas = "SELECT SINC_W FROM cr_table2 WHERE DOCUMENT = 'CR001_4'"
                        Assert.Equal("0", Mid(Leer(banderas, "12CON34RES2018"), 4, 1))
                        Dim f = Abrir("CBTf17", servidor:="002")
                        Escribir(Ctl(Of TextBox)(f, "TB_1"), "BANCO3")
@@ -427,8 +427,8 @@ Public Class MaestrosTests
                        Clic(Ctl(Of Button)(f, "Button4"))
                        Dim clave As New CalvaTo.Simple3Des("<ENCRYPTION_KEY>")
                        For Each servidor001 In {Catalogo, "<DATABASE>"}
-                           Assert.Equal(Servidor, clave.DecryptData(Leer("SELECT RUTA FROM cr_table2 WHERE DOCUMENT = 'CR002_1'", servidor001)))
-                           Assert.Equal("clave", clave.DecryptData(Leer("SELECT ADRESS2 FROM cr_table2 WHERE DOCUMENT = 'CR002_1'", servidor001)))
+                           Assert.Equal(Servidor, clave.DecryptData(Leer("SELECT RUTA FROM cr_table2 WHERE DOCUMENT = 'CR002_4'", servidor001)))
+                           Assert.Equal("clave", clave.DecryptData(Leer("SELECT ADRESS2 FROM cr_table2 WHERE DOCUMENT = 'CR002_4'", servidor001)))
                        Next
                        SinErrores()
                    End Sub)

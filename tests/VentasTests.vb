@@ -120,6 +120,10 @@ Public Class VentasTests
                        Tecla(f, Keys.L Or Keys.Alt)
                        Assert.Equal(0, lineas.Items.Count)
                        Assert.Equal("", Ctl(Of TextBox)(f, "TB_14").Text)
+                       ' With no customer picked, the line takes the shop's default customer.
+                       Linea(f, "GRAVADO", "1")
+                       Assert.Equal("CONSUMIDOR FINAL", Ctl(Of TextBox)(f, "TB_14").Text)
+                       Assert.Equal("222222222222", Ctl(Of Label)(f, "Lb_46").Text)
                    End Sub)
     End Sub
 
