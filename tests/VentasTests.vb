@@ -68,7 +68,9 @@ Public Class VentasTests
                        Ctl(Of ComboBox)(f, "CB_31").Text = "0"
                        Ctl(Of ComboBox)(f, "CB_30").Text = "CAJA"
                        Linea(f, "GRAVADO", "2")
-                       Linea(f, "EXCLUIDO", "1")
+                       ' The second product is picked with a double-click.
+                       Buscar(f, "TB_16", "EXCLUIDO", conDobleClic:=True)
+                       Escribir(Ctl(Of TextBox)(f, "TB_8"), "1")
                        Assert.Equal(2, Ctl(Of ListView)(f, "rLbx_2").Items.Count)
                        Assert.Equal(FormatNumber(28800, 2), Ctl(Of Label)(f, "Lb_15").Text)
                        Dim antes = Impresos()
@@ -118,6 +120,10 @@ Public Class VentasTests
                        Tecla(f, Keys.L Or Keys.Alt)
                        Assert.Equal(0, lineas.Items.Count)
                        Assert.Equal("", Ctl(Of TextBox)(f, "TB_14").Text)
+                       ' With no customer picked, the line takes the shop's default customer.
+                       Linea(f, "GRAVADO", "1")
+                       Assert.Equal("CONSUMIDOR FINAL", Ctl(Of TextBox)(f, "TB_14").Text)
+                       Assert.Equal("222222222222", Ctl(Of Label)(f, "Lb_46").Text)
                    End Sub)
     End Sub
 
@@ -244,13 +250,14 @@ Public Class VentasTests
         EnPrograma(Sub()
                        Dim f = Abrir("CBTf4", "precios@calvato.co")
                        Buscar(f, "TB_14", "PRUEBA")
-                       Linea(f, "GRAVADO", "1")
-                       Responder("3")
+                       Linea(f, "GRAVADO", "3")
+                       Responder("12000")
                        Tecla(f, Keys.F8)
                        Dim fila = Ctl(Of ListView)(f, "rLbx_2").Items(0)
                        Assert.Equal(FormatNumber(3, 2), fila.SubItems(3).Text)
-                       Assert.Equal(FormatNumber(30000, 2), fila.SubItems(5).Text)
-                       Assert.Equal(FormatNumber(35700, 2), Ctl(Of Label)(f, "Lb_15").Text)
+                       Assert.Equal(FormatNumber(12000, 2), fila.SubItems(4).Text)
+                       Assert.Equal(FormatNumber(36000, 2), fila.SubItems(5).Text)
+                       Assert.Equal(FormatNumber(42840, 2), Ctl(Of Label)(f, "Lb_15").Text)
                    End Sub)
     End Sub
     <Fact>
