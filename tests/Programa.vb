@@ -232,8 +232,10 @@ Public Module Programa
         For Each f As Form In Application.OpenForms.Cast(Of Form)().Reverse().ToList()
             f.Dispose()
         Next
-        ' The next start is a new run of the program: a licence blocked in this one is not.
+        ' The next start is a new run of the program: a licence blocked in this one is not, and no
+        ' new customer is pending (CLIENTE would return to PEDIDO instead of its menu).
         bloquedo_x_fecha = ""
+        newClient = ""
         ' The closed forms' fonts are finalized now, while this thread waits: libgdiplus can crash
         ' when the finalizer thread frees fonts while this thread makes others.
         ClearMemory()
