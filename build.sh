@@ -15,14 +15,18 @@ fi
 raiz=$(pwd)
 sqlpid= apipid= smtppid= fepid=
 trap 'kill $sqlpid $apipid $smtppid $fepid 2>/dev/null || true' EXIT
+# Waits until the stand-in of that process answers on its port; shows its log if it ended.
+esperar() {
+    until (echo > /dev/tcp/127.0.0.1/$2) 2>/dev/null; do
+        kill -0 $1 2>/dev/null || { cat "$3"; exit 1; }
+        sleep 0.5
+    done
+}
 iniciar_sql() {
     rm -rf "$raiz/.run/sqldata"
     dotnet "$raiz/stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll" --port $CALVATO_SQL_PORT --data "$raiz/.run/sqldata" --scripts "$raiz/db" > "$raiz/.run/sqlserver.log" 2>&1 &
     sqlpid=$!
-    until (echo > /dev/tcp/127.0.0.1/$CALVATO_SQL_PORT) 2>/dev/null; do
-        kill -0 $sqlpid 2>/dev/null || { cat "$raiz/.run/sqlserver.log"; exit 1; }
-        sleep 0.5
-    done
+    esperar $sqlpid $CALVATO_SQL_PORT "$raiz/.run/sqlserver.log"
 }
 iniciar_sql
 # The vendor's REST API stand-in (stubs/ApiRest), the AI assistant's back end, on 127.0.0.1:8091
@@ -34,10 +38,7 @@ if (echo > /dev/tcp/127.0.0.1/8091) 2>/dev/null; then
 fi
 dotnet stubs/ApiRest/bin/Debug/net10.0/ApiRest.dll --port $CALVATO_API_PORT > .run/apirest.log 2>&1 &
 apipid=$!
-until (echo > /dev/tcp/127.0.0.1/$CALVATO_API_PORT) 2>/dev/null; do
-    kill -0 $apipid 2>/dev/null || { cat .run/apirest.log; exit 1; }
-    sleep 0.5
-done
+esperar $apipid $CALVATO_API_PORT .run/apirest.log
 # The mail server stand-in (stubs/Correo): SMTP with STARTTLS on 127.0.0.1:2525 or a free port
 # when another run holds it (the tests read CALVATO_SMTP_PORT), its certificate from a local CA
 # that this machine trusts; each message is written to .run/correo (CALVATO_CORREO).
@@ -51,10 +52,7 @@ fi
 OPENSSL_CONF=stubs/Correo/openssl.cnf dotnet stubs/Correo/bin/Debug/net10.0/Correo.dll --port $CALVATO_SMTP_PORT \
     --dir .run/correo --cert .run/correo-cert/server.crt --key .run/correo-cert/server.key > .run/correo.log 2>&1 &
 smtppid=$!
-until (echo > /dev/tcp/127.0.0.1/$CALVATO_SMTP_PORT) 2>/dev/null; do
-    kill -0 $smtppid 2>/dev/null || { cat .run/correo.log; exit 1; }
-    sleep 0.5
-done
+esperar $smtppid $CALVATO_SMTP_PORT .run/correo.log
 # The stand-in of the e-invoice services and the tax authority (stubs/ServiciosFE) on 127.0.0.1:8093,
 # or a free port when another run holds it (the generaxml_data stand-in reads CALVATO_SERVICIO_FE);
 # it mails the documents' PDFs through the mail server stand-in.
@@ -68,10 +66,7 @@ iniciar_fe() {
     rm -rf "$raiz/.run/serviciosfe"
     dotnet "$raiz/stubs/ServiciosFE/bin/Debug/net10.0/ServiciosFE.dll" --port $fepuerto --data "$raiz/.run/serviciosfe" --smtp localhost:$CALVATO_SMTP_PORT > "$raiz/.run/serviciosfe.log" 2>&1 &
     fepid=$!
-    until (echo > /dev/tcp/127.0.0.1/$fepuerto) 2>/dev/null; do
-        kill -0 $fepid 2>/dev/null || { cat "$raiz/.run/serviciosfe.log"; exit 1; }
-        sleep 0.5
-    done
+    esperar $fepid $fepuerto "$raiz/.run/serviciosfe.log"
 }
 iniciar_fe
 bash stubs/Impresora/iniciar.sh
