@@ -592,15 +592,16 @@ Public Class BARCODE
         Dim marg_iz2 As Integer = CInt(coment_fra.Substring(23, 3))
 
 
-        ' The same QR is drawn at two left offsets to make the two-up pair. Both use the default
-        ' printer units, hundredths of an inch.
-        ev.Graphics.DrawImage(PictureBox1.Image, marg_iz1, marg_sup)
-        ev.Graphics.DrawImage(PictureBox1.Image, marg_iz2, marg_sup)
+        ' The same QR is drawn at two left offsets to make the two-up pair. Positions and sizes are
+        ' hundredths of an inch, drawn in points (x 0.72), a unit every printer's graphics keep.
+        ev.Graphics.PageUnit = GraphicsUnit.Point
+        ev.Graphics.DrawImage(PictureBox1.Image, marg_iz1 * 0.72F, marg_sup * 0.72F, PictureBox1.Image.Width * 0.72F, PictureBox1.Image.Height * 0.72F)
+        ev.Graphics.DrawImage(PictureBox1.Image, marg_iz2 * 0.72F, marg_sup * 0.72F, PictureBox1.Image.Width * 0.72F, PictureBox1.Image.Height * 0.72F)
 
         f5 = New Font("Arial", 9)
         ' The short name sits 86 units below the top of each QR, which places it under the image.
-        ev.Graphics.DrawString(code_impr, f5, Brushes.Black, marg_iz1, marg_sup + 86)
-        ev.Graphics.DrawString(code_impr, f5, Brushes.Black, marg_iz2, marg_sup + 86)
+        ev.Graphics.DrawString(code_impr, f5, Brushes.Black, marg_iz1 * 0.72F, (marg_sup + 86) * 0.72F)
+        ev.Graphics.DrawString(code_impr, f5, Brushes.Black, marg_iz2 * 0.72F, (marg_sup + 86) * 0.72F)
 
 
         ' Zero converts to False, so each job ends after this one page.

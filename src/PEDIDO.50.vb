@@ -96,7 +96,7 @@ Partial Public Class PEDIDO
             recSet.Read()
             orderbyfin = recSet.Item(2)
             campos = recSet.Item(3)
-            If nameform = "FACTURA" Then
+            If nameform = "FACTURA" Or nameform = "NUEVO_GASTO" Then
                 consultaini = " " & recSet.Item(0) & " " & recSet.Item(1) & " AND A7.DOC_COMP = '" & dctotoprint.ToString() & "' AND IsNull(A7.[TIP_CONS],'') = '" & CB_39.Text & "'"
             Else
                 consultaini = " " & recSet.Item(0) & " " & recSet.Item(1) & " AND A7.DOC_COMP = '" & dctotoprint.ToString() & "'"
@@ -236,7 +236,7 @@ finmarca:
                     arr2 = 1
                 End If
 
-                If nameform = "FACTURA" Then
+                If nameform = "FACTURA" Or nameform = "NUEVO_GASTO" Then
                     consultaini = " " & recSet.Item(0) & " " & recSet.Item(1) & " AND A7.DOC_COMP = '" & dctotoprint.ToString() & "' AND IsNull(A7.[TIP_CONS],'') = '" & CB_39.Text & "'"
                 Else
                     consultaini = " " & recSet.Item(0) & " " & recSet.Item(1) & " AND A7.DOC_COMP = '" & dctotoprint.ToString() & "'"
@@ -377,7 +377,7 @@ finmarca1:
                     arr2 = 1
                 End If
 
-                If nameform = "FACTURA" Then
+                If nameform = "FACTURA" Or nameform = "NUEVO_GASTO" Then
                     consultaini = " " & recSet.Item(0) & " " & recSet.Item(1) & " AND A7.DOC_COMP = '" & dctotoprint.ToString() & "' AND IsNull(A7.[TIP_CONS],'') = '" & CB_39.Text & "'"
                 Else
                     consultaini = " " & recSet.Item(0) & " " & recSet.Item(1) & " AND A7.DOC_COMP = '" & dctotoprint.ToString() & "'"
@@ -510,7 +510,7 @@ finmarca2:
             recSet.Read()
             orderbyfin = recSet.Item(2)
             campos = recSet.Item(3)
-            If nameform = "FACTURA" Then
+            If nameform = "FACTURA" Or nameform = "NUEVO_GASTO" Then
                 consultaini = " " & recSet.Item(0) & " " & recSet.Item(1) & " AND A7.DOC_COMP = '" & dctotoprint.ToString() & "' AND IsNull(A7.[TIP_CONS],'') = '" & CB_39.Text & "'"
             Else
                 consultaini = " " & recSet.Item(0) & " " & recSet.Item(1) & " AND A7.DOC_COMP = '" & dctotoprint.ToString() & "'"

@@ -161,15 +161,19 @@ Public Class CajaTests
     Public Sub APaymentPaysAPurchase()
         EnPrograma(Sub()
                        Compra(1, 80000)
+                       ' A debit note on the purchase of 10,000 plus 19% VAT.
+                       Db("INSERT INTO cr_table17 (DOC_COMP, COMPANY, ANNUL, PROVEEDOR, IVA, TOTAL_ND) VALUES (1, 'CR001', '', '900555111', 19, 11900) " &
+                          "INSERT INTO cr_table17det (DOCUMENT, COMPANY, COMPRA, PTO, PRECIO, CANT) SELECT MAX(DOCUMENT), 'CR001', '1', 'CR001101', 10000, 1 FROM cr_table17")
                        Dim p = Abrir("CBTf19")
                        Buscar(p, "TB_14", "PROVEEDOR")
+                       Assert.Equal("68,100.00", Fila(p, "1", "C").SubItems(5).Text)
                        Pendiente(p, "1", "C")
                        Campos(p, "TB_5", "30000", "TB_6", "0", "TB_7", "0", "TB_8", "0", "TB_9", "0")
                        Elegir(p, "CB_30", "BANCO1")
                        Grabar(p, "Yes", "No")
                        Assert.Equal(30000.0, Db("SELECT B.VR_1 FROM cr_table19 A, cr_table19det B WHERE A.DOCUMENT = B.DOCUMENT AND A.TIP_COMP = '900555111' AND B.COMPRA = 1 AND B.TIPO = 'C' AND A.BANK = 'CR001BANCO1'"))
                        Buscar(p, "TB_14", "PROVEEDOR")
-                       Assert.Equal("50,000.00", Fila(p, "1", "C").SubItems(5).Text)
+                       Assert.Equal("38,100.00", Fila(p, "1", "C").SubItems(5).Text)
                        SinError()
                    End Sub)
     End Sub
@@ -222,7 +226,8 @@ Public Class CajaTests
                        Ctl(Of ComboBox)(p, "CB_31").Text = "30"
                        Buscar(p, "TB_16", "GASTOS")
                        Campos(p, "TB_9", "800000")
-                       Grabar(p, "Yes", "No")
+                       Dim impreso = Imprimir(Sub() Grabar(p, "Yes", "Yes"), "COMPROBANTE DE GASTO")
+                       Assert.Matches("ARRIENDO LOCAL +800,000.00", impreso)
                        Assert.Equal(800000.0, Db("SELECT A.VAL_TOTAL FROM cr_table16 A, cr_table16det3 B WHERE A.DOCUMENT = B.DOCUMENT AND A.TIPO = 'G' AND A.PROVEEDOR = '900555111' AND A.FACTURA = 'FV-77' AND B.CUENTA = 'CR0011' AND B.VR_1 = 800000 AND B.OBSERV = 'ARRIENDO LOCAL'"))
                        SinError()
                    End Sub)
@@ -243,7 +248,13 @@ Public Class CajaTests
                        Elegir(p, "CB_30", "CAJA")
                        Ctl(Of ComboBox)(p, "CB_31").Text = "0"
                        Campos(p, "TB_40", "NE-1")
-                       Grabar(p, "Yes")
+                       ' An expense under the number the payroll takes: the payroll's print leaves it out.
+                       Dim n = Db("SELECT ISNULL(MAX(DOC_COMP), 0) + 1 FROM cr_table16 WHERE COMPANY = 'CR001' AND TIP_CONS = 'NE'")
+                       Db("INSERT INTO cr_table16 (DOC_COMP, COMPANY, FACTURA, PROVEEDOR, BANK, FORMA_PAGO, VAL_TOTAL, FECHA_M, TIPO, TIP_CONS) VALUES (" & n & ", 'CR001', 'FV-1', '900555111', 'CAJA', '0', 5000, GETDATE(), 'G', '') " &
+                          "INSERT INTO cr_table16det3 (DOCUMENT, COMPANY, FACTURA, CUENTA, VR_1, OBSERV) SELECT MAX(DOCUMENT), 'CR001', 'FV-1', 'CR0011', 5000, 'CAFETERIA' FROM cr_table16")
+                       Dim impreso = Imprimir(Sub() Grabar(p, "Yes", "OK", "Yes"), "NÓMINA ELECTRÓNICA")
+                       Assert.Matches("QUINCENA +649,995.00", impreso)
+                       Assert.DoesNotContain("CAFETERIA", impreso)
                        Dim sql = "FROM cr_table16 A, cr_table16det3 B WHERE A.DOCUMENT = B.DOCUMENT AND A.TIPO = 'E' AND A.TIP_CONS = 'NE' AND A.PROVEEDOR = '80012345' AND B.CUENTA = 'NOMIN1' AND B.CANTIDAD = 15"
                        Assert.Equal(New DateTime(2024, 5, 2, 8, 0, 0), Db("SELECT B.FECHA_HORA_INI " & sql))
                        Assert.Equal(New DateTime(2024, 5, 16, 17, 0, 0), Db("SELECT B.FECHA_HORA_FIN " & sql))

@@ -251,7 +251,8 @@ Public Class ComprasTests
                    End Sub)
     End Sub
 
-    ' The page size and the number of images of each PDF printed by the action (pdfinfo, pdfimages).
+    ' The page size, the number of images and the words of each PDF printed by the action (pdfinfo,
+    ' pdfimages, pdftotext).
     Private Shared Function Hojas(accion As Action, cuantas As Integer) As List(Of String)
         Dim antes = Impresos()
         accion()
@@ -262,7 +263,8 @@ Public Class ComprasTests
             hechas.Clear()
             For Each f In Impresos().Except(antes)
                 Dim info = Salida("pdfinfo", f), imagenes = Salida("pdfimages", "-list " & f)
-                If info.Contains("288 x 79 pts") Then hechas.Add(info.Split({vbLf}, StringSplitOptions.None).First(Function(l) l.StartsWith("Page size")) & " images " & (imagenes.Split(vbLf).Length - 3))
+                If info.Contains("288 x 79 pts") Then hechas.Add(info.Split({vbLf}, StringSplitOptions.None).First(Function(l) l.StartsWith("Page size")) & " images " & (imagenes.Split(vbLf).Length - 3) &
+                                                          " " & String.Join(" ", TextoPdf(f).Split(New Char() {}, StringSplitOptions.RemoveEmptyEntries)))
             Next
         Loop
         Return hechas
@@ -284,9 +286,11 @@ Public Class ComprasTests
                        Dim etiquetas = Abierto("BARCODE")
                        Assert.Equal("104", Ctl(Of ListView)(etiquetas, "rLbx_2").Items(0).SubItems(1).Text)
                        ' One label (two QR codes side by side) per unit, on the paper of coment_fra:
-                       ' 400 x 110 hundredths of an inch; "PRODUCTO GRAVADO" holds no "_".
+                       ' 400 x 110 hundredths of an inch, the name under each code up to its "_"
+                       ' ("PRODUCTO GRAVADO" holds none).
                        Dim hechas = Hojas(Sub() Tecla(etiquetas, Keys.I Or Keys.Alt), 3)
-                       Assert.Equal(Enumerable.Repeat("Page size:       288 x 79 pts images 2", 3), hechas)
+                       Dim hoja = "Page size:       288 x 79 pts images 2 "
+                       Assert.Equal({hoja & "CAMISA CAMISA", hoja & "CAMISA CAMISA", hoja & "PRODUCTO GRAVADO PRODUCTO GRAVADO"}, hechas.OrderBy(Function(h) h))
                        Assert.Null(Abierto("BARCODE"))
                    End Sub)
     End Sub

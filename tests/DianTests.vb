@@ -85,7 +85,7 @@ Public Class DianTests
 
     ''' <summary>Logs in and opens PEDIDO from the sales menu's button.</summary>
     Private Shared Function AbrirVentas(boton As String) As Form
-        Entrar(Catalogo)
+        If Abierto("inicio") Is Nothing Then Entrar(Catalogo)
         Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf3"))
         Clic(Ctl(Of Button)(Abierto("SubMenu_2"), boton))
         Return Abierto("PEDIDO")
@@ -178,34 +178,37 @@ Public Class DianTests
     End Sub
 
     <Fact>
-    Public Sub ACreditNoteIsSentAndItsCudeStored()
+    Public Sub ACreditOrDebitNoteIsSentAndItsCudeStoredAndItsPdfMailed()
         EnPrograma(Sub() Imprimiendo(Sub()
-                       Dim n = FacturaElectronica(AbrirVentas("CBTf4"))
-                       Abierto("PEDIDO").Close()
-                       Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf3"))
-                       Clic(Ctl(Of Button)(Abierto("SubMenu_2"), "CBTf5"))
-                       Dim f = Abierto("PEDIDO")
-                       Ctl(Of ComboBox)(f, "CB_39").SelectedItem = "FE"
-                       Dim factura = Ctl(Of TextBox)(f, "TB_1")
-                       factura.Text = n.ToString()
-                       Responder("Yes")
-                       Tecla(factura, Keys.Enter)
-                       Ctl(Of ComboBox)(f, "CB_51").SelectedIndex = 1
-                       Responder("Yes")
-                       Tecla(f, Keys.A Or Keys.Alt)
-                       Dim nc = CInt(Valor("SELECT MAX(DOC_COMP) FROM cr_table9 WHERE COMPANY = 'CR001'"))
-                       Assert.Contains(Mensajes, Function(m) m.StartsWith("00 Procesado correctamente: documento NC" & nc))
-                       Dim carpeta = Environment.GetEnvironmentVariable("CALVATO_CORREO")
-                       Dim antes = Directory.GetFiles(carpeta, "*.eml")
-                       PdfOCorreo(Abierto("DIALOGO1"))
-                       Assert.Contains("la Nota Crédito está en estado EXITOSA", Mensajes)
-                       Assert.Equal("4", Valor("SELECT ESTADO_CUFE FROM cr_table9 WHERE COMPANY = 'CR001' AND DOC_COMP = @n", "@n", nc))
-                       ' The PDF is the note handed over, with its lines and totals, mailed to the customer.
-                       Dim pdf = TextoPdf("C:\CalvaTo\CR001\NC" & nc & "FE.pdf")
-                       Assert.Contains("NOTA CRÉDITO No. " & nc, pdf)
-                       Assert.Matches("PRODUCTO GRAVADO +2 +10,000.00 +20,000.00", pdf)
-                       Assert.Matches("TOTAL NOTA CRÉDITO +23,800.00", pdf)
-                       Assert.Contains("X-Envelope-To: cliente@correo.co", File.ReadAllText(Directory.GetFiles(carpeta, "*.eml").Except(antes).Single()))
+                       For Each nota In {New With {.Boton = "CBTf5", .Tipo = "NC", .Enviado = "NC", .Tabla = "cr_table9", .Nombre = "Nota Crédito", .Titulo = "NOTA CRÉDITO"},
+                                         New With {.Boton = "CBTf8", .Tipo = "NDE", .Enviado = "ND", .Tabla = "cr_table34", .Nombre = "Nota Débito", .Titulo = "NOTA DÉBITO"}}
+                           Dim n = FacturaElectronica(AbrirVentas("CBTf4"))
+                           Abierto("PEDIDO").Close()
+                           Dim f = AbrirVentas(nota.Boton)
+                           Ctl(Of ComboBox)(f, "CB_39").SelectedItem = "FE"
+                           Dim factura = Ctl(Of TextBox)(f, "TB_1")
+                           factura.Text = n.ToString()
+                           Responder("Yes")
+                           Tecla(factura, Keys.Enter)
+                           Ctl(Of ComboBox)(f, "CB_51").SelectedIndex = 1
+                           Responder("Yes")
+                           Tecla(f, Keys.A Or Keys.Alt)
+                           Dim numero = CInt(Valor("SELECT MAX(DOC_COMP) FROM " & nota.Tabla & " WHERE COMPANY = 'CR001'"))
+                           Assert.Contains(Mensajes, Function(m) m.StartsWith("00 Procesado correctamente: documento " & nota.Enviado & numero))
+                           Dim carpeta = Environment.GetEnvironmentVariable("CALVATO_CORREO")
+                           Dim antes = Directory.GetFiles(carpeta, "*.eml")
+                           PdfOCorreo(Abierto("DIALOGO1"))
+                           Assert.Contains("la " & nota.Nombre & " está en estado EXITOSA", Mensajes)
+                           Assert.Equal("4", Valor("SELECT ESTADO_CUFE FROM " & nota.Tabla & " WHERE COMPANY = 'CR001' AND DOC_COMP = @n", "@n", numero))
+                           ' The PDF is the note handed over, with its lines and totals, mailed to the customer.
+                           Dim pdf = TextoPdf("C:\CalvaTo\CR001\" & nota.Tipo & numero & "FE.pdf")
+                           Assert.Contains(nota.Titulo & " No. " & numero, pdf)
+                           Assert.Matches("PRODUCTO GRAVADO +2 +10,000.00 +20,000.00", pdf)
+                           Assert.Matches("IVA +3,800.00", pdf)
+                           Assert.Matches("TOTAL " & nota.Titulo & " +23,800.00", pdf)
+                           Assert.Contains("X-Envelope-To: cliente@correo.co", File.ReadAllText(Directory.GetFiles(carpeta, "*.eml").Except(antes).Single()))
+                           f.Close()
+                       Next
                        Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error"))
                    End Sub))
     End Sub
@@ -249,6 +252,7 @@ Public Class DianTests
     <Fact>
     Public Sub ASupportDocumentIsSentAndItsCudsStored()
         EnPrograma(Sub() Imprimiendo(Sub()
+                       Dim antes = Impresos()
                        Dim f = AbrirGastos()
                        Dim serie = Ctl(Of ComboBox)(f, "CB_39")
                        serie.SelectedIndex = serie.FindStringExact("DS")
@@ -260,8 +264,9 @@ Public Class DianTests
                        Ctl(Of ComboBox)(f, "CB_31").Text = "0"
                        Buscar(f, "TB_16", "GASTOS")
                        Escribir(Ctl(Of TextBox)(f, "TB_9"), "250000")
-                       Responder("Yes", "No")
+                       Responder("Yes", "OK", "Yes")
                        Tecla(f, Keys.A Or Keys.Alt)
+                       Assert.Matches("REPARACION LOCAL +250,000.00", TextoImpreso(antes, "DOCUMENTO SOPORTE"))
                        Dim n = CInt(Valor("SELECT MAX(DOC_COMP) FROM cr_table16 WHERE COMPANY = 'CR001' AND TIP_CONS = 'DS'"))
                        Assert.Contains(Mensajes, Function(m) m.StartsWith("00 Procesado correctamente: documento DS" & n))
                        PdfOCorreo(Dialogo(f, n))

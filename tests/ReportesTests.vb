@@ -12,7 +12,8 @@ Public Class ReportesTests
 
     ' Documents of March 2024 as the selling and buying jobs save them: a cash invoice and a credit
     ' invoice of the client APTO 2 (with a serial on its line), a credit purchase of product 102
-    ' from the supplier 900555111, a payment and a collection, and an order to deliver.
+    ' from the supplier 900555111, a payment and a collection, a cash movement into CAJA, and an
+    ' order to deliver.
     Private Const Documentos As String = "
 INSERT INTO cr_table7 (DOC_COMP, COMPANY, TIP_CONS, CLIENTE, VENDEDOR, FECHA_FRA, FORMA_PAGO, CAMPO1, TOTAL_FACT, DCTO, VALT1, [NOW]) VALUES (1, 'CR001', 'POS', '2', 'ad', '20240305 10:00', '0', 'CAJA', 11900, 0, 19, '20240305 10:00')
 INSERT INTO cr_table7 (DOC_COMP, COMPANY, TIP_CONS, CLIENTE, VENDEDOR, FECHA_FRA, FORMA_PAGO, CAMPO1, TOTAL_FACT, DCTO, VALT1, [NOW]) VALUES (2, 'CR001', 'POS', '2', 'ad', '20240320 11:00', '30', 'CAJA', 20000, 0, 0, '20240320 11:00')
@@ -24,6 +25,7 @@ INSERT INTO cr_table19 (DOC_COMP, COMPANY, FECHAPAGO, BANK, TIP_COMP, USUARIO, [
 INSERT INTO cr_table19det (DOCUMENT, COMPANY, COMPRA, VR_1, VR_2, VR_3, VR_4, VR_5, TIPO) VALUES (1, 'CR001', 1, 20000, 0, 0, 0, 0, 'C')
 INSERT INTO cr_table8 (DOC_COMP, COMPANY, FECHAPAGO, BANK, NIT_CLIENT, USUARIO, [NOW]) VALUES (1, 'CR001', '20240325', 'CR001BANCO1', '2', 'admin', '20240325')
 INSERT INTO cr_table8det (DOCUMENT, COMPANY, FACTURA, VR_1, VR_2, VR_3, VR_4, VR_5) VALUES (1, 'CR001', 2, 5000, 0, 0, 0, 0)
+INSERT INTO cr_table14 (DOC_COMP, COMPANY, VALOR, OBSERV, BANK, FECHA_FRA) VALUES (1, 'CR001', 100000, 'APORTE', 'CR001CAJA', '20240315')
 INSERT INTO cr_table22 (DOC_COMP, COMPANY, FECHA_PED, VENDEDOR, CLIENTE, FORMA_PAGO, TOTAL_PED) VALUES (7, 'CR001', '20240310', 'ad', '2', '0', 20000)
 INSERT INTO cr_table22det (DOCUMENT, COMPANY, PTO, VALOR1, VALOR7, FECHA_ENTREGA, ENTREGADO) VALUES (1, 'CR001', 'CR001101', 10000, 2, '20240315', '')"
 
@@ -108,8 +110,11 @@ INSERT INTO cr_table22det (DOCUMENT, COMPANY, PTO, VALOR1, VALOR7, FECHA_ENTREGA
                        Dim rep = Reportes()
                        Seleccionar(rep, av_66, "SALDO EN CAJA Y BANCOS", "2024-03-01", "2024-03-31")
                        Correr(rep)
-                       Dim banco = Ctl(Of DataGridView)(rep, "DataGridView1").Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells(0).Value.ToString() = "BANCO1")
+                       Dim filas = Ctl(Of DataGridView)(rep, "DataGridView1").Rows.Cast(Of DataGridViewRow)
+                       Dim banco = filas.Single(Function(r) r.Cells(0).Value.ToString() = "BANCO1")
                        Assert.Equal({"5000", "20000"}, {banco.Cells(4).Value.ToString(), banco.Cells(8).Value.ToString()})
+                       ' CAJA: the cash invoice and the movement in (the credit purchase moves no money).
+                       Assert.Equal("111900", filas.Single(Function(r) r.Cells(0).Value.ToString() = "CAJA").Cells(12).Value.ToString())
                    End Sub)
     End Sub
 

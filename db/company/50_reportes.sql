@@ -4,7 +4,7 @@
 -- Money in and out of each cash box or bank (BANK is the code without company; receipts, loan
 -- payments, supplier payments, movements and loans store it after the company's): cash sales,
 -- collections, loan payments received; cash purchases and expense documents, payments to
--- suppliers, expenses, loans made. Read by spProcedimiento23WTEMP and DETALLE (KARDEXFLUJOCAJA).
+-- suppliers, loans made; a movement (cr_table14, VALOR negative when money goes out) by its sign. Read by spProcedimiento23WTEMP and DETALLE (KARDEXFLUJOCAJA).
 CREATE VIEW cr_view_caja AS
 SELECT A7.COMPANY, A7.CAMPO1 AS BANK, A7.FECHA_FRA AS FECHA, 'VENTA' AS TIPO, A7.DOC_COMP,
        ISNULL(A7.TOTAL_FACT, 0) AS ENTRADA, CAST(0 AS FLOAT) AS SALIDA
@@ -31,7 +31,8 @@ SELECT A19.COMPANY, SUBSTRING(A19.BANK, 6, 25), A19.FECHAPAGO, 'PAGO', A19.DOC_C
 FROM cr_table19 A19
 WHERE ISNULL(A19.ANNUL, '') <> 'S'
 UNION ALL
-SELECT A14.COMPANY, SUBSTRING(A14.BANK, 6, 25), A14.FECHA_FRA, 'GASTO', A14.DOC_COMP, 0, ISNULL(A14.VALOR, 0)
+SELECT A14.COMPANY, SUBSTRING(A14.BANK, 6, 25), A14.FECHA_FRA, 'GASTO', A14.DOC_COMP,
+       CASE WHEN A14.VALOR > 0 THEN A14.VALOR ELSE 0 END, CASE WHEN A14.VALOR < 0 THEN -A14.VALOR ELSE 0 END
 FROM cr_table14 A14
 WHERE ISNULL(A14.ANNUL, '') <> 'S'
 UNION ALL
@@ -42,7 +43,8 @@ GO
 
 -- FLUJO DE CAJA / SALDO EN CAJA Y BANCOS (company, from, to as yyyyMMdd, user): one row per cash box
 -- or bank (those of cr_table2_bancos when the user has rows there). DETALLE reads 0 the code,
--- 1 the name, 2 the opening balance and 12 the closing balance.
+-- 1 the name, 2 the opening balance and 12 the closing balance. GASTOS nets the movements out
+-- less those in.
 CREATE PROCEDURE spProcedimiento23WTEMP @camp1 VARCHAR(10), @camp2 VARCHAR(20), @camp3 VARCHAR(20), @camp4 VARCHAR(100) AS
 BEGIN
     DECLARE @fin DATETIME = DATEADD(day, 1, @camp3)
@@ -58,7 +60,7 @@ BEGIN
                  SUM(CASE WHEN V.FECHA >= @camp2 AND V.FECHA < @fin AND V.TIPO = 'ABONO PRESTAMO' THEN V.ENTRADA ELSE 0 END) AS [ABONOS PRESTAMOS],
                  SUM(CASE WHEN V.FECHA >= @camp2 AND V.FECHA < @fin AND V.TIPO = 'COMPRA' THEN V.SALIDA ELSE 0 END) AS COMPRAS,
                  SUM(CASE WHEN V.FECHA >= @camp2 AND V.FECHA < @fin AND V.TIPO = 'PAGO' THEN V.SALIDA ELSE 0 END) AS PAGOS,
-                 SUM(CASE WHEN V.FECHA >= @camp2 AND V.FECHA < @fin AND V.TIPO = 'GASTO' THEN V.SALIDA ELSE 0 END) AS GASTOS,
+                 SUM(CASE WHEN V.FECHA >= @camp2 AND V.FECHA < @fin AND V.TIPO = 'GASTO' THEN V.SALIDA - V.ENTRADA ELSE 0 END) AS GASTOS,
                  SUM(CASE WHEN V.FECHA >= @camp2 AND V.FECHA < @fin AND V.TIPO = 'PRESTAMO' THEN V.SALIDA ELSE 0 END) AS PRESTAMOS
           FROM cr_table15 A15 LEFT JOIN cr_view_caja V ON V.COMPANY = A15.COMPANY AND V.BANK = SUBSTRING(A15.DOCUMENT, 6, 25)
           WHERE A15.COMPANY = @camp1

@@ -104,3 +104,49 @@ INSERT INTO cr_parametrorepdet (NAME, COMPANY, ORDER_REPORT, FIELD_REPORT, ALIAS
 ('CR001NCPDFDET', 'CR001', 4, 'B7.VR_1, ''540 188 120 018 NOR 09 NN'', ''##,##0.00'', ''xlRight''', '', '', '', ''),
 ('CR001NCPDFDET', 'CR001', 5, 'B7.VR_1 * B7.VR_5, ''660 188 130 018 NOR 09 NN'', ''##,##0.00'', ''xlRight''', '', '', '', '')
 GO
+
+-- The electronic debit note's PDF, laid out as the credit note's (its lines have no VAT of their
+-- own: the VAT is the total less the lines).
+CREATE VIEW cr_view34pdf AS
+SELECT A34.DOCUMENT, A34.COMPANY, CAST(A34.DOC_COMP AS VARCHAR(20)) + ISNULL((SELECT TOP 1 B34.TIP_CONS FROM cr_table34det B34 WHERE B34.DOCUMENT = A34.DOCUMENT), '') AS DOC_COMP
+FROM cr_table34 A34
+GO
+
+INSERT INTO cr_parametrorep (NAME, COMPANY, CLASS, TABLESREPORT, CRITERIAREPORT, ORDERBYREPORT, FILTER1, FILTER2, TITTLE, DBTITTLE, FILTERDATE, SUBDETALLE, ORDEN) VALUES
+('CR001NDEPDF', 'CR001', 'PDF', 'FROM cr_view34pdf A7, cr_table34 F7, cr_table1 A1, cr_table2 A2',
+ 'WHERE A7.COMPANY = ''CR001'' AND F7.DOCUMENT = A7.DOCUMENT AND A1.COMPANY = F7.COMPANY AND A2.DOCUMENT = F7.COMPANY + ''_'' + F7.CLIENTE', '', '', '', '', '', '', '', 0),
+('CR001NDEPDFDET', 'CR001', 'PDF', 'FROM cr_view34pdf A7, cr_table34det B7, cr_table5 A5',
+ 'WHERE A7.COMPANY = ''CR001'' AND B7.DOCUMENT = A7.DOCUMENT AND A5.DOCUMENT = B7.PTO', '', '', '', '', '', '', '', 0)
+GO
+
+INSERT INTO cr_parametrorepdet (NAME, COMPANY, ORDER_REPORT, FIELD_REPORT, ALIAS_REPORT, WIDTH_REPORT, FORMAT_REPORT, ALIGNMENT_REPORT) VALUES
+('CR001NDEPDF', 'CR001', 1, 'A1.NAME, ''205 0030 440 030 NEG 16 NN'', '''', ''xlCenter''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 2, '''NOTA DÉBITO No. '' + CAST(F7.DOC_COMP AS VARCHAR(20)), ''205 0060 440 025 NEG 12 NN'', '''', ''xlCenter''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 3, 'CASE WHEN F7.ANNUL = ''S'' THEN ''ANULADA'' ELSE '''' END, ''500 0105 290 018 NEG 11 NN'', '''', ''xlRight''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 4, '''CLIENTE:'', ''040 0125 090 018 NEG 09 NN'', '''', ''''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 5, 'A2.NAME, ''130 0125 400 018 NOR 09 NN'', '''', ''''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 6, '''NIT / CC:'', ''040 0143 090 018 NEG 09 NN'', '''', ''''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 7, 'A2.PASSW, ''130 0143 400 018 NOR 09 NN'', '''', ''''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 8, '''FECHA:'', ''560 0125 120 018 NEG 09 NN'', '''', ''''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 9, 'SUBSTRING(CONVERT(VARCHAR(8), F7.[NOW], 112), 1, 4) + ''/'' + SUBSTRING(CONVERT(VARCHAR(8), F7.[NOW], 112), 5, 2) + ''/'' + SUBSTRING(CONVERT(VARCHAR(8), F7.[NOW], 112), 7, 2), ''680 0125 110 018 NOR 09 NN'', '''', ''''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 10, '''FACTURA:'', ''560 0143 120 018 NEG 09 NN'', '''', ''''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 11, 'ISNULL((SELECT TOP 1 ISNULL(B.TIP_CONS, '''') + '' '' + B.FACTURA FROM cr_table34det B WHERE B.DOCUMENT = F7.DOCUMENT), ''''), ''680 0143 110 018 NOR 09 NN'', '''', ''''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 12, '''CÓDIGO'', ''040 0165 080 020 NEG 09 CC'', '''', ''''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 13, '''DESCRIPCIÓN'', ''120 0165 340 020 NEG 09 CC'', '''', ''''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 14, '''CANT.'', ''460 0165 080 020 NEG 09 CC'', '''', ''xlRight''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 15, '''PRECIO'', ''540 0165 120 020 NEG 09 CC'', '''', ''xlRight''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 16, '''TOTAL'', ''660 0165 130 020 NEG 09 CC'', '''', ''xlRight''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 17, '''SUBTOTAL'', ''460 0600 200 018 NEG 09 NN'', '''', ''''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 18, 'ISNULL((SELECT SUM(B.VR_1 * B.VR_5) FROM cr_table34det B WHERE B.DOCUMENT = F7.DOCUMENT), 0), ''660 0600 130 018 NOR 09 NN'', ''##,##0.00'', ''xlRight''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 19, '''IVA'', ''460 0620 200 018 NEG 09 NN'', '''', ''''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 20, 'F7.TOTAL_ND - ISNULL((SELECT SUM(B.VR_1 * B.VR_5) FROM cr_table34det B WHERE B.DOCUMENT = F7.DOCUMENT), 0), ''660 0620 130 018 NOR 09 NN'', ''##,##0.00'', ''xlRight''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 21, '''TOTAL NOTA DÉBITO'', ''460 0640 200 022 NEG 10 CC'', '''', ''''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 22, 'F7.TOTAL_ND, ''660 0640 130 022 NEG 10 CC'', ''##,##0.00'', ''xlRight''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 23, '''SON:'', ''040 0675 050 018 NEG 09 NN'', '''', ''''', '', '', '', ''),
+('CR001NDEPDF', 'CR001', 24, 'F7.TOTAL_ND, ''090 0675 700 018 NOR 09 NN L'', '''', ''''', '', '', '', ''),
+('CR001NDEPDFDET', 'CR001', 1, 'SUBSTRING(B7.PTO, 6, 20), ''040 188 080 018 NOR 09 NN'', '''', ''''', '', '', '', ''),
+('CR001NDEPDFDET', 'CR001', 2, 'A5.DESCR, ''120 188 340 018 NOR 09 NN'', '''', ''''', '', '', '', ''),
+('CR001NDEPDFDET', 'CR001', 3, 'B7.VR_5, ''460 188 080 018 NOR 09 NN'', '''', ''xlRight''', '', '', '', ''),
+('CR001NDEPDFDET', 'CR001', 4, 'B7.VR_1, ''540 188 120 018 NOR 09 NN'', ''##,##0.00'', ''xlRight''', '', '', '', ''),
+('CR001NDEPDFDET', 'CR001', 5, 'B7.VR_1 * B7.VR_5, ''660 188 130 018 NOR 09 NN'', ''##,##0.00'', ''xlRight''', '', '', '', '')
+GO
