@@ -4,7 +4,8 @@
 -- Money in and out of each cash box or bank (BANK is the code without company; receipts, loan
 -- payments, supplier payments, movements and loans store it after the company's): cash sales,
 -- collections, loan payments received; cash purchases and expense documents, payments to
--- suppliers, loans made; a movement (cr_table14, VALOR negative when money goes out) by its sign. Read by spProcedimiento23WTEMP and DETALLE (KARDEXFLUJOCAJA).
+-- suppliers, loans made; a movement (cr_table14, VALOR negative when money goes out) by its sign.
+-- Read by spProcedimiento23WTEMP and DETALLE (KARDEXFLUJOCAJA).
 CREATE VIEW cr_view_caja AS
 SELECT A7.COMPANY, A7.CAMPO1 AS BANK, A7.FECHA_FRA AS FECHA, 'VENTA' AS TIPO, A7.DOC_COMP,
        ISNULL(A7.TOTAL_FACT, 0) AS ENTRADA, CAST(0 AS FLOAT) AS SALIDA
