@@ -304,7 +304,7 @@ err_Renamed:
                     If hpm2 = "E" Then
 
                         ' Same columns as call_Detalles_empleado_nomina: code, description, note,
-                        ' percent, quantity, unit value twice, start, end.
+                        ' percent, quantity, unit value, saved line amount, start, end.
                         Dim as6 As New ListViewItem(CStr(rrLbx_5.Items.Count + 1))
                         as6.SubItems.Add(recSet(0))
                         as6.SubItems.Add(recSet(3))
@@ -318,7 +318,7 @@ err_Renamed:
 
                         val3 = recSet(5)
                         as6.SubItems.Add(FormatNumber(val3, 2))
-                        as6.SubItems.Add(FormatNumber(val3, 2))
+                        as6.SubItems.Add(FormatNumber(recSet(1), 2))
 
                         fecha_ini_nom = recSet(7)
                         as6.SubItems.Add(Format(fecha_ini_nom, "yyyy-MM-dd HH:mm"))

@@ -259,6 +259,12 @@ Public Class CajaTests
                        Assert.Equal(New DateTime(2024, 5, 2, 8, 0, 0), Db("SELECT B.FECHA_HORA_INI " & sql))
                        Assert.Equal(New DateTime(2024, 5, 16, 17, 0, 0), Db("SELECT B.FECHA_HORA_FIN " & sql))
                        Assert.Equal(649995.0, Db("SELECT B.VR_1 " & sql))
+                       ' Loaded again by its number, the line shows its saved amount and the total adds it.
+                       Dim caja = Ctl(Of TextBox)(p, "TextBox52")
+                       caja.Text = Db("SELECT A.DOC_COMP " & sql).ToString()
+                       Tecla(caja, Keys.Enter)
+                       Assert.Equal("649,995.00", Ctl(Of ListView)(p, "rrLbx_5").Items(0).SubItems(7).Text)
+                       Assert.Equal("649,995.00", Ctl(Of Label)(p, "Lb_15").Text)
                    End Sub)
     End Sub
 

@@ -12,8 +12,8 @@ Public Class ReportesTests
 
     ' Documents of March 2024 as the selling and buying jobs save them: a cash invoice and a credit
     ' invoice of the client APTO 2 (with a serial on its line), a credit purchase of product 102
-    ' from the supplier 900555111, a payment and a collection, a cash movement into CAJA, and an
-    ' order to deliver.
+    ' from the supplier 900555111 with a debit note of 10,000 + VAT, a payment and a collection, a
+    ' cash movement into CAJA, and an order to deliver.
     Private Const Documentos As String = "
 INSERT INTO cr_table7 (DOC_COMP, COMPANY, TIP_CONS, CLIENTE, VENDEDOR, FECHA_FRA, FORMA_PAGO, CAMPO1, TOTAL_FACT, DCTO, VALT1, [NOW]) VALUES (1, 'CR001', 'POS', '2', 'ad', '20240305 10:00', '0', 'CAJA', 11900, 0, 19, '20240305 10:00')
 INSERT INTO cr_table7 (DOC_COMP, COMPANY, TIP_CONS, CLIENTE, VENDEDOR, FECHA_FRA, FORMA_PAGO, CAMPO1, TOTAL_FACT, DCTO, VALT1, [NOW]) VALUES (2, 'CR001', 'POS', '2', 'ad', '20240320 11:00', '30', 'CAJA', 20000, 0, 0, '20240320 11:00')
@@ -23,6 +23,8 @@ INSERT INTO cr_table16 (DOC_COMP, COMPANY, FACTURA, VALOR1, PROVEEDOR, BANK, FOR
 INSERT INTO cr_table16det (DOCUMENT, COMPANY, PTO, CANT, PRECIO, VALOR3) VALUES (1, 'CR001', '102', 10, 3000, 0)
 INSERT INTO cr_table19 (DOC_COMP, COMPANY, FECHAPAGO, BANK, TIP_COMP, USUARIO, [NOW]) VALUES (1, 'CR001', '20240310', 'CR001BANCO1', '900555111', 'admin', '20240310')
 INSERT INTO cr_table19det (DOCUMENT, COMPANY, COMPRA, VR_1, VR_2, VR_3, VR_4, VR_5, TIPO) VALUES (1, 'CR001', 1, 20000, 0, 0, 0, 0, 'C')
+INSERT INTO cr_table17 (DOC_COMP, COMPANY, ANNUL, PROVEEDOR, IVA, TOTAL_ND) VALUES (1, 'CR001', '', '900555111', 19, 11900)
+INSERT INTO cr_table17det (DOCUMENT, COMPANY, COMPRA, PTO, PRECIO, CANT) VALUES (1, 'CR001', '1', 'CR001102', 10000, 1)
 INSERT INTO cr_table8 (DOC_COMP, COMPANY, FECHAPAGO, BANK, NIT_CLIENT, USUARIO, [NOW]) VALUES (1, 'CR001', '20240325', 'CR001BANCO1', '2', 'admin', '20240325')
 INSERT INTO cr_table8det (DOCUMENT, COMPANY, FACTURA, VR_1, VR_2, VR_3, VR_4, VR_5) VALUES (1, 'CR001', 2, 5000, 0, 0, 0, 0)
 INSERT INTO cr_table14 (DOC_COMP, COMPANY, VALOR, OBSERV, BANK, FECHA_FRA) VALUES (1, 'CR001', 100000, 'APORTE', 'CR001CAJA', '20240315')
@@ -183,11 +185,13 @@ INSERT INTO cr_table22det (DOCUMENT, COMPANY, PTO, VALOR1, VALOR7, FECHA_ENTREGA
                        Seleccionar(rep, av_61, "CUENTAS X PAGAR")
                        Correr(rep)
                        Dim grid = Ctl(Of DataGridView)(rep, "DataGridView1")
+                       ' PAGOS holds the payment and the debit note with its VAT.
+                       Assert.Equal({"PROVEEDOR DE PRUEBA", "60000", "31900", "28100"}, {2, 3, 4, 5}.Select(Function(c) grid(c, 0).Value.ToString()))
                        grid.CurrentCell = grid(0, 0)
                        DobleClic(grid)
                        Dim detalle = Abierto("DETALLE")
                        Dim filas = Ctl(Of DataGridView)(detalle, "DataGridView1")
-                       Assert.Equal({"COMPRA", "1", "60000", "20000", "40000"}, {0, 1, 3, 4, 5}.Select(Function(c) filas(c, 0).Value.ToString()))
+                       Assert.Equal({"COMPRA", "1", "60000", "31900", "28100"}, {0, 1, 3, 4, 5}.Select(Function(c) filas(c, 0).Value.ToString()))
                        filas.CurrentCell = filas(0, 0)
                        DobleClic(filas)
                        Dim pedido = CType(Abierto("PEDIDO"), CalvaTo.PEDIDO)

@@ -92,7 +92,8 @@ BEGIN
 END
 GO
 
--- CUENTAS X PAGAR (company): the suppliers whose purchases on credit are not paid. DETALLE reads
+-- CUENTAS X PAGAR (company): the suppliers whose purchases on credit are not paid; PAGOS adds the
+-- purchases' debit notes with their VAT, as CR001rLbx_1PAGO does. DETALLE reads
 -- 0 the NIT, 1, 2 the name, 3 and 4 the amounts.
 CREATE PROCEDURE spProcedimiento25W @camp1 VARCHAR(10) AS
 BEGIN
@@ -102,6 +103,10 @@ BEGIN
                          AND A16.TIPO = 'C' AND A16.FORMA_PAGO > 0 AND ISNULL(A16.ANNUL, '') <> 'S'), 0) AS COMPRAS,
                  ISNULL((SELECT SUM(B19.VR_1 + B19.VR_2 + B19.VR_3 + B19.VR_4 + B19.VR_5) FROM cr_table19 A19, cr_table19det B19, cr_table16 A16
                          WHERE B19.DOCUMENT = A19.DOCUMENT AND ISNULL(A19.ANNUL, '') <> 'S' AND A16.COMPANY = A19.COMPANY AND A16.DOC_COMP = B19.COMPRA
+                           AND A16.TIPO = 'C' AND A16.FORMA_PAGO > 0 AND ISNULL(A16.ANNUL, '') <> 'S'
+                           AND A16.COMPANY = A12.COMPANY AND A16.PROVEEDOR = SUBSTRING(A12.DOCUMENT, 6, 25)), 0)
+                 + ISNULL((SELECT SUM(B17.PRECIO * B17.CANT * (1 + ISNULL(A17.IVA, 0) / 100)) FROM cr_table17 A17, cr_table17det B17, cr_table16 A16
+                         WHERE B17.DOCUMENT = A17.DOCUMENT AND ISNULL(A17.ANNUL, '') <> 'S' AND A16.COMPANY = B17.COMPANY AND B17.COMPRA = CAST(A16.DOC_COMP AS VARCHAR(20))
                            AND A16.TIPO = 'C' AND A16.FORMA_PAGO > 0 AND ISNULL(A16.ANNUL, '') <> 'S'
                            AND A16.COMPANY = A12.COMPANY AND A16.PROVEEDOR = SUBSTRING(A12.DOCUMENT, 6, 25)), 0) AS PAGOS
           FROM cr_table12 A12 WHERE A12.COMPANY = @camp1 AND A12.TIPO = 'P') X
