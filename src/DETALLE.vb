@@ -124,7 +124,8 @@ Public Class DETALLE
             colent = 3
             colsal = 4
         ElseIf nameKardex = "CUENTAS X PAGAR" Then
-            ' The supplier's purchases on credit, less the payments made to them and their debit notes (as PAGO counts).
+            ' The supplier's purchases on credit, less the payments made to them and the purchases'
+            ' debit notes with their VAT (as PAGO counts).
             Sql.CommandText = "Select 'COMPRA' AS MOVIMIENTO, A16.DOC_COMP AS DOCUMENTO, ISNULL(A16.FECHA_M, A16.[NOW]) AS FECHA, A16.VAL_TOTAL AS VALOR, " &
                 "ISNULL((SELECT SUM(B19.VR_1 + B19.VR_2 + B19.VR_3 + B19.VR_4 + B19.VR_5) FROM cr_table19 A19, cr_table19det B19 WHERE B19.DOCUMENT = A19.DOCUMENT AND ISNULL(A19.ANNUL, '') <> 'S' AND A19.COMPANY = A16.COMPANY AND B19.COMPRA = A16.DOC_COMP), 0) " &
                 "+ ISNULL((SELECT SUM(B17.PRECIO * B17.CANT * (1 + ISNULL(A17.IVA, 0) / 100)) FROM cr_table17 A17, cr_table17det B17 WHERE B17.DOCUMENT = A17.DOCUMENT AND ISNULL(A17.ANNUL, '') <> 'S' AND B17.COMPANY = A16.COMPANY AND B17.COMPRA = CAST(A16.DOC_COMP AS VARCHAR(20))), 0) AS PAGOS, CAST(0 AS FLOAT) AS SALDO " &
