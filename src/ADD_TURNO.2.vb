@@ -295,7 +295,7 @@ ErrHandler:
         Call conexionppal()
         If fromcontrl = "TB_14" Then
             Sql.Parameters.Clear()
-            Sql.CommandText = "Select DOCUMENT, NAME, TIPO FROM (Select SUBSTRING(DOCUMENT,7,10) DOCUMENT, NAME, TIPO, ROW_NUMBER() OVER (ORDER BY NAME) as row FROM cr_table2 Where COMPANY = @company AND TIPO <> 'V' AND TIPO <> 'A' AND NAME LIKE '%' + @texto + '%') as alias Where row > " & filaini.ToString & " and row <= " & (filaini + 5).ToString
+            Sql.CommandText = "Select DOCUMENT, NAME, TIPO FROM (Select SUBSTRING(DOCUMENT,7,10) DOCUMENT, NAME, TIPO, ROW_NUMBER() OVER (ORDER BY NAME) as row FROM cr_table2 Where COMPANY = @company AND TIPO <> 'V' AND APTO <> '0000' AND NAME LIKE '%' + @texto + '%') as alias Where row > " & filaini.ToString & " and row <= " & (filaini + 5).ToString
             AddParam("@company", codempresa)
             AddParam("@texto", TB_14.Text)
         ElseIf fromcontrl = "TB_16" Then
