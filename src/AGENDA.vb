@@ -330,18 +330,21 @@ L0:
         If e.KeyData = (Keys.Control Or Keys.X) Then
             If DataGridView1(DataGridView1.CurrentCell.ColumnIndex, DataGridView1.CurrentCell.RowIndex).Value.ToString <> "" Then
                 row_fin = 0
+                row_ini = Integer.MaxValue
                 For LL As Integer = 0 To DataGridView1.GetCellCount(DataGridViewElementStates.Selected) - 1
-                    If row_fin = 0 Then
+                    If DataGridView1.SelectedCells(LL).RowIndex > row_fin Then
                         row_fin = DataGridView1.SelectedCells(LL).RowIndex
                     End If
-                    row_ini = DataGridView1.SelectedCells(LL).RowIndex
+                    If DataGridView1.SelectedCells(LL).RowIndex < row_ini Then
+                        row_ini = DataGridView1.SelectedCells(LL).RowIndex
+                    End If
                     ' The employee code is characters 2 and 3 of the column header. The header
                     ' text loaded from spProcedimiento171 must keep that layout, or cut, paste,
                     ' add and invoice all match the wrong employee.
                     empleado_copiado = Mid(DataGridView1.Columns(DataGridView1.CurrentCell.ColumnIndex).HeaderText.ToString, 2, 2)
                 Next
-                ' The cut must be one unbroken run of rows. Here row_fin is the first selected row
-                ' seen and row_ini the last. Selecting rows 3 to 5 gives 5 + 1 - 3 = 3, which
+                ' The cut must be one unbroken run of rows. Here row_fin is the highest selected row
+                ' and row_ini the lowest. Selecting rows 3 to 5 gives 5 + 1 - 3 = 3, which
                 ' matches 3 selected cells.
                 If row_fin + 1 - row_ini <> DataGridView1.GetCellCount(DataGridViewElementStates.Selected) Then
                     MsgBox(av_118)
@@ -370,6 +373,9 @@ L0:
             For kkil As Integer = 1 To filas_copiadas
                 'Primera verificación
                 Sql.Parameters.Clear()
+                If DataGridView1.CurrentCell.RowIndex + kkil > DataGridView1.DataSource.Rows.Count Then
+                    agenda_ocupada = "S"
+                End If
                 ' Every target slot is checked before anything moves, so if one slot is taken, no
                 ' row of the block is updated.
                 Sql.CommandText = "Select FECHA From [cr_table25] Where FECHA = @fecha AND HORA = @hora AND EMPLEADO = @empleado"
