@@ -25,6 +25,7 @@ Public Class CHANGE_PRICES
         ' Needs KeyPreview, set in the designer, for the form to see Alt+A before the focused box
         ' does.
         If e.KeyData = (Keys.Alt Or Keys.A) And Button4.Visible = True Then
+            Button4.Focus()
             act_precios()
         ElseIf e.KeyData = Keys.Escape Then
             Me.Close()
@@ -175,7 +176,7 @@ errores:
             'si hay datos los traemos
             recSet.Read()
             TB_14.Text = recSet(1)
-            TB_10.Text = recSet(3)
+            If Not IsDBNull(recSet(3)) Then TB_10.Text = recSet(3)
 
 
             If Not IsDBNull(recSet(4)) Then
