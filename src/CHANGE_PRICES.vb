@@ -27,7 +27,10 @@ Public Class CHANGE_PRICES
 
     Private Sub PEDIDO_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         ' Alt+A saves only while the save button is visible.
-        If e.KeyData = Keys.Alt + Keys.A And Button4.Visible Then act_precios()
+        If e.KeyData = Keys.Alt + Keys.A And Button4.Visible Then
+            Button4.Focus()
+            act_precios()
+        End If
         If e.KeyData = Keys.Escape Then Me.Close()
     End Sub
 
@@ -180,7 +183,7 @@ MENSAJEERROR:
             ' lands here.
             TB_14.Text = recSet.Item(1)
 
-            TB_10.Text = recSet.Item(3)
+            TB_10.Text = recSet.Item(3).ToString
 
             If Not IsDBNull(recSet.Item(4)) Then
                 numero1 = recSet.Item(4)
