@@ -197,7 +197,7 @@ error_t:
         ' An error between adding and clearing the parameter would leave @camp1 on the shared
         ' command, so it is cleared here. State 1 is ConnectionState.Open.
         Sql.Parameters.Clear()
-        If recSet.IsClosed = False Then recSet.Close()
+        If recSet IsNot Nothing AndAlso recSet.IsClosed = False Then recSet.Close()
         If datConnection.State = 1 Then datConnection.Close()
         MsgBox("error " & Err.Description)
 
