@@ -28,8 +28,10 @@ Partial Public Class CLIENTE
         ' for the next lookup with the same @camp1 name.
         Sql.Parameters.Clear()
 
-        ' When no row is found, code_city and nomina_par_empl keep the values from an earlier
-        ' lookup, and the city and payroll steps below use them.
+        ' When no row is found, code_city and nomina_par_empl stay empty, so the city and
+        ' payroll steps below do not load data from an earlier lookup.
+        code_city = ""
+        nomina_par_empl = ""
         If recSet.HasRows = True Then
             recSet.Read()
             TB_14.Text = recSet(0)
@@ -175,7 +177,7 @@ Partial Public Class CLIENTE
 
                 End If
                 recSet.Close()
-                rLbx_2.Items(rLbx_2.Items.Count - 1).EnsureVisible()
+                If rLbx_2.Items.Count > 0 Then rLbx_2.Items(rLbx_2.Items.Count - 1).EnsureVisible()
 
                 strcont_com = strcont_com + 1
             End While
@@ -200,9 +202,10 @@ com_err1:
     End Sub
 
     ''' <summary>
-    ''' This method has no error handler, so database errors reach the caller of the key handler.
+    ''' Database errors are reported in a message box after the reader and connection are closed.
     ''' </summary>
     Private Sub call_presup()
+        On Error GoTo com_err1
 
         conexionppal()
         Sql.CommandText = "Select A13.*, A11.DESCR from cr_table13 A13, cr_table11 A11 WHERE A13.CUENTA = A11.DOCUMENT AND A13.DOCUMENT = @camp1"
@@ -226,6 +229,17 @@ com_err1:
         End If
         recSet.Close()
         datConnection.Close()
+
+        Exit Sub
+com_err1:
+        Sql.Parameters.Clear()
+
+        If recSet.IsClosed = False Then SqlConnection.ClearPool(datConnection)
+        If recSet.IsClosed = False Then recSet.Close()
+        If datConnection.State = ConnectionState.Open Then SqlConnection.ClearPool(datConnection)
+        If datConnection.State = ConnectionState.Open Then datConnection.Close()
+
+        MsgBox("error " & Err.Description)
 
     End Sub
 
