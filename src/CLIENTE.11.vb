@@ -24,6 +24,9 @@ Partial Public Class CLIENTE
         ' is reused for every query. The handler at fallo clears them as well, for errors raised
         ' before this point.
         Sql.Parameters.Clear()
+        ' With no row found, the city and payroll steps below must not load an earlier lookup's.
+        code_city = ""
+        nomina_par_empl = ""
         If recSet.HasRows = True Then
             recSet.Read()
             TB_14.Text = recSet(0)
@@ -162,7 +165,7 @@ Partial Public Class CLIENTE
                     rLbx_2.Items.Add(rLbx_21)
                 End If
                 recSet.Close()
-                rLbx_2.Items(rLbx_2.Items.Count - 1).EnsureVisible()
+                If rLbx_2.Items.Count > 0 Then rLbx_2.Items(rLbx_2.Items.Count - 1).EnsureVisible()
                 Iconti_det += 1
             End While
             ' calcpaque recomputes the totals from the rows now in rLbx_2. Deleting a row calls it
@@ -179,10 +182,11 @@ fallo:
     End Sub
 
     ''' <summary>
-    ''' Unlike the other lookups, this method has no error handler, so a failure leaves the
-    ''' connection open.
+    ''' Like the other lookups, a failure clears the parameters and closes the reader and the
+    ''' connection.
     ''' </summary>
     Private Sub call_presup()
+        On Error GoTo fallo
         conexionppal()
         Sql.CommandText = "Select A13.*, A11.DESCR from cr_table13 A13, cr_table11 A11 WHERE A13.CUENTA = A11.DOCUMENT AND A13.DOCUMENT = @camp1"
         ' The key is built from the company code, the current Lb_21 text and the trimmed TB_2
@@ -203,6 +207,12 @@ fallo:
         End If
         recSet.Close()
         datConnection.Close()
+        Exit Sub
+fallo:
+        Sql.Parameters.Clear()
+        If recSet.IsClosed = False Then recSet.Close()
+        If datConnection.State = ConnectionState.Open Then datConnection.Close()
+        MsgBox("error " & Err.Description)
     End Sub
 
     Private Sub call_banco()
@@ -377,6 +387,7 @@ fallo:
     End Sub
 
     Private Sub nexttop()
+        On Error GoTo fallo
         conexionppal()
         If nameform = "USUARIOS" And fromcontrl = "TB_17" Then
             Sql.CommandText = "Select DOCUMENT, CITY FROM " & _
@@ -450,5 +461,11 @@ fallo:
         End If
         recSet.Close()
         datConnection.Close()
+        Exit Sub
+fallo:
+        Sql.Parameters.Clear()
+        If recSet.IsClosed = False Then recSet.Close()
+        If datConnection.State = ConnectionState.Open Then datConnection.Close()
+        MsgBox("error " & Err.Description)
     End Sub
 End Class
