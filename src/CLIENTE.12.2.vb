@@ -22,12 +22,12 @@ Partial Public Class CLIENTE
             ' Only the sequence type that was loaded may be deleted. If TB_5 was edited since, the
             ' request is refused.
             If tipoConse <> TB_5.Text Then
-                MsgBox(av_177, MsgBoxStyle.Information + MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.YesNo, "CalvaTo")
+                MsgBox(av_177, MsgBoxStyle.Information, "CalvaTo")
                 Exit Sub
             End If
             ' The default sequence is never deleted.
             If defecto = True Then
-                MsgBox(av_178, MsgBoxStyle.Information + MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.YesNo, "CalvaTo")
+                MsgBox(av_178, MsgBoxStyle.Information, "CalvaTo")
                 Exit Sub
             End If
             Mensaje = av_81
