@@ -74,8 +74,8 @@ Partial Public Class CLIENTE
     End Sub
     Private Sub TB_9_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TB_9.KeyPress, TB_34.KeyPress, TB_35.KeyPress, TB_36.KeyPress, TB_38.KeyPress, TB_39.KeyPress, TB_40.KeyPress, TB_41.KeyPress, TB_43.KeyPress, TB_44.KeyPress, TB_45.KeyPress
         ' In CONSECUTIVO, Enter is not turned into Tab for these fields. TB_45 is also wired to
-        ' TB_7_KeyPress, so it still tabs there. In other forms both handlers run for TB_45.
-        If e.KeyChar = Convert.ToChar(Keys.Return) And nameform <> "CONSECUTIVO" Then
+        ' TB_7_KeyPress, so it still tabs there. In other forms TB_45 tabs only through TB_7_KeyPress.
+        If e.KeyChar = Convert.ToChar(Keys.Return) And nameform <> "CONSECUTIVO" And sender IsNot TB_45 Then
             e.Handled = True
             SendKeys.Send("{TAB}")
         End If
@@ -190,18 +190,15 @@ Partial Public Class CLIENTE
             If MessageBox.Show("Ya existe un logo registrado. ¿Deseas reemplazarlo con uno nuevo?", "Confirmación", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                 ' Si decide reemplazar el logo
                 If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
-                    ' Eliminar el logo existente antes de copiar el nuevo
-                    My.Computer.FileSystem.DeleteFile(logoPath)
-
                     ' Leer archivo seleccionado
                     Dim sr As New IO.StreamReader(OpenFileDialog1.FileName)
+                    sr.Close()
                     Dim ord As String = IO.Path.GetDirectoryName(OpenFileDialog1.FileName)
                     Dim baseName = IO.Path.GetFileName(OpenFileDialog1.FileName)
                     Dim s As String = ord + "\" + baseName
-                    ' Copiar el nuevo archivo seleccionado
-                    My.Computer.FileSystem.CopyFile(s, logoPath)
+                    ' Copiar el nuevo archivo seleccionado sobre el logo existente
+                    My.Computer.FileSystem.CopyFile(s, logoPath, True)
 
-                    sr.Close()
                     MessageBox.Show("El logo ha sido reemplazado correctamente.", "CysaRio", MessageBoxButtons.OK)
                     ' A successful upload goes straight to adjusting the logo position and size.
                     consulta_medidas()
@@ -220,6 +217,7 @@ Partial Public Class CLIENTE
 
                 ' Leer archivo seleccionado
                 Dim sr As New IO.StreamReader(OpenFileDialog1.FileName)
+                sr.Close()
                 Dim dir As String = IO.Path.GetDirectoryName(OpenFileDialog1.FileName)
                 Dim baseName = IO.Path.GetFileName(OpenFileDialog1.FileName)
                 Dim s As String = dir + "\" + baseName
@@ -227,7 +225,6 @@ Partial Public Class CLIENTE
                 ' Copiar el archivo seleccionado al directorio del cliente
                 My.Computer.FileSystem.CopyFile(s, logoPath)
 
-                sr.Close()
                 MessageBox.Show("El logo ha sido agregado correctamente.", "CysaRio", MessageBoxButtons.OK)
                 consulta_medidas()
             End If
@@ -261,10 +258,9 @@ erroArch:
 
             ' Each prompt defaults to the stored value, so accepting all four keeps the current
             ' layout.
-            sw = InputBox(av_306, "CysaRio", recSet(0))
-            sh = InputBox(av_307, "CysaRio", recSet(1))
-            swid = InputBox(av_308, "CysaRio", recSet(2))
-            shei = InputBox(av_309, "CysaRio", recSet(3))
+            If Not (leer_medida(av_306, recSet(0), sw) AndAlso leer_medida(av_307, recSet(1), sh) AndAlso leer_medida(av_308, recSet(2), swid) AndAlso leer_medida(av_309, recSet(3), shei)) Then
+                swid = 0
+            End If
         End If
         recSet.Close()
 
@@ -285,6 +281,13 @@ erroArch:
         ' Shown whether or not an update ran.
         MessageBox.Show(av_310, "CysaRio", MessageBoxButtons.OK)
     End Sub
+
+    Private Function leer_medida(ByVal prompt As String, ByVal actual As Object, ByRef valor As Integer) As Boolean
+        Dim v As String = InputBox(prompt, "CysaRio", actual)
+        If Not IsNumeric(v) Then Return False
+        valor = v
+        Return True
+    End Function
 
     Private Sub Button9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button9.Click
         If TB_1.Text = "" Then Exit Sub
