@@ -373,7 +373,7 @@ Partial Public Class CLIENTE
             'DESENCRIPTAR
             Dim passphrase As String = "<PASSPHRASE>"
             Dim _3DES As New Simple3Des(passphrase)
-            If recSet(0) <> "N" And recSet(1) <> "N" And recSet(1) <> "N" Then
+            If recSet(0) <> "N" And recSet(1) <> "N" And recSet(2) <> "N" Then
                 Dim ruta_ As String = _3DES.DecryptData(recSet(0))
                 Dim user_ As String = _3DES.DecryptData(recSet(1))
                 Dim passw_ser_ As String = _3DES.DecryptData(recSet(2))
@@ -423,7 +423,7 @@ Partial Public Class CLIENTE
             ayuda()
         ElseIf e.KeyData = (Keys.Alt + Keys.B) And nameform = "PARAMETRO" Then
             actualizaciones_bases_de_datos()
-        ElseIf e.KeyData = (Keys.Alt + Keys.P) And Button6.Enabled = True Then
+        ElseIf e.KeyData = (Keys.Alt + Keys.P) And Button6.Visible = True Then
             If TB_1.Text <> "" Then
                 PRICES_CLIENT.code_client = TB_1.Text
                 PRICES_CLIENT.Text = Button6.Text & "  " & empresa
@@ -469,6 +469,7 @@ Partial Public Class CLIENTE
         Dim ruta_ As String = TB_1.Text
         Dim user_ As String = TB_5.Text
         Dim passw_ser_ As String = TB_6.Text
+        mensajefin = ""
 
         If Respuesta = MsgBoxResult.Yes Then
 
