@@ -280,8 +280,9 @@ Partial Public Class CLIENTE
         If newClient <> "" Then
             TB_14.Text = newClient
             TB_2.Focus()
+        Else
+            TB_14.Focus()
         End If
-        TB_14.Focus()
     End Sub
     Private Sub combParametro()
         exists = File.Exists("C:\CalvaTo\Parametros" & codempresa & ".txt")
@@ -358,7 +359,7 @@ Partial Public Class CLIENTE
 
         ElseIf e.KeyData = (Keys.B Or Keys.Alt) And nameform = "PARAMETRO" Then
             actualizaciones_bases_de_datos()
-        ElseIf e.KeyData = (Keys.P Or Keys.Alt) And Button6.Enabled Then
+        ElseIf e.KeyData = (Keys.P Or Keys.Alt) And Button6.Visible Then
 
             If TB_1.Text <> "" Then
                 PRICES_CLIENT.code_client = TB_1.Text
@@ -391,6 +392,7 @@ Partial Public Class CLIENTE
             Dim camp1 = TB_1.Text
             Dim camp2 = TB_5.Text
             Dim camp3 = TB_6.Text
+            mensajefin = ""
             conexionppal()
             Mensaje = aviso14 : Estilo = 292 : Título = aviso13 : Respuesta = MsgBox(Mensaje, Estilo, Título)
             If Respuesta = vbYes Then
