@@ -63,6 +63,7 @@ Partial Public Class CLIENTE
             ' inserts.
             If modific = "NO" Then
                 If rChB_1.Checked Then
+                    Sql.Transaction = datConnection.BeginTransaction()
                     ' This compares the first nine characters of PERIODO with codempresa plus the
                     ' first four characters of TB_2, so it only matches when those two together
                     ' are exactly nine characters long.
@@ -90,6 +91,8 @@ Partial Public Class CLIENTE
                         Sql.Parameters.Clear()
                         recSet.Close()
                     Next
+                    Sql.Transaction.Commit()
+                    Sql.Transaction = Nothing
                 Else
                     Sql.CommandText = "insert into cr_table13 (DOCUMENT, CUENTA, PERIODO, COMPANY, VALOR1, OBSERV) values(@camp1, @camp2, @camp4, @camp5, @camp6, @camp7)"
                     Sql.Parameters.Add("@camp1", System.Data.SqlDbType.VarChar).Value = codempresa & Lb_21.Text & Trim(TB_2.Text)
@@ -124,7 +127,9 @@ Partial Public Class CLIENTE
 mal:
         ' Clearing here leaves the shared command empty for the next save. The reader and
         ' connection are closed only if still open, and State 1 is ConnectionState.Open.
+        ' Closing the connection rolls back any pending month writes.
         Sql.Parameters.Clear()
+        Sql.Transaction = Nothing
         If recSet.IsClosed = False Then
             recSet.Close()
         End If
