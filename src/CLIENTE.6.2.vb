@@ -197,10 +197,10 @@ Partial Public Class CLIENTE
                 ElseIf modific = "SI" Then
                     If CB_30.Text = "S" Then
                         If MsgBox(av_171, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                            ' The current series is excluded here because the update below sets
-                            ' its SEL to '1' anyway; this keeps at most one default row per
-                            ' company.
-                            Sql.CommandText = "UPDATE [dbo].[cr_table30] SET SEL = '0' WHERE COMPANY = @emp AND TIP_CONS <> @camp1 "
+                            ' Every company row is cleared here first because the update below
+                            ' sets SEL to '1' on the current series; this keeps no other series
+                            ' as a default.
+                            Sql.CommandText = "UPDATE [dbo].[cr_table30] SET SEL = '0' WHERE COMPANY = @emp "
                             Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
                             Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = TB_5.Text
                             Sql.Connection = datConnection
@@ -242,7 +242,7 @@ Partial Public Class CLIENTE
                         If defecto = True Then
                             ' The answer is not read; the update below runs whatever button is
                             ' pressed.
-                            MsgBox(av_173, MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.YesNo)
+                            MsgBox(av_173, MsgBoxStyle.Exclamation)
                         End If
                         ' This branch leaves SEL as it is, so answering N on an existing default
                         ' series does not remove its default mark.
