@@ -138,6 +138,8 @@ Partial Public Class CLIENTE
         ' closes below.
         If Respuesta = vbYes Then
 
+            mensajefin = ""
+
             If modific = "NO" Then
 
                 ' Option Compare Text makes these comparisons case-insensitive, so "s" and "n"
@@ -228,9 +230,9 @@ Partial Public Class CLIENTE
 
                     If MsgBox(av_171, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
 
-                        ' Every other type of the company loses the default flag. This type is
-                        ' left out because the update below sets its SEL to '1'.
-                        Sql.CommandText = "UPDATE [dbo].[cr_table30] SET SEL = '0' WHERE COMPANY = '" & codempresa & "' AND TIP_CONS <> @camp1 "
+                        ' Every range of the company loses the default flag. The update below then
+                        ' sets SEL to '1' on the range being edited.
+                        Sql.CommandText = "UPDATE [dbo].[cr_table30] SET SEL = '0' WHERE COMPANY = '" & codempresa & "'"
                         Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = TB_5.Text
                         Sql.Connection = datConnection
                         recSet = Sql.ExecuteReader
@@ -267,10 +269,9 @@ Partial Public Class CLIENTE
                     End If
 
                 ElseIf CB_30.Text = "N" Then
-                    ' The answer to av_173 is not read; the update below runs whichever button is
-                    ' pressed.
+                    ' av_173 only tells that the range stays the default; the update below runs.
                     If defecto = True Then
-                        MsgBox(av_173, MsgBoxStyle.YesNo + MsgBoxStyle.AbortRetryIgnore)
+                        MsgBox(av_173, MsgBoxStyle.Exclamation)
                     End If
                     ' SEL is not touched here, so a range that was already the default stays the
                     ' default.
@@ -301,14 +302,16 @@ Partial Public Class CLIENTE
                 End If
             End If
 
-            ' This runs after any confirmed choice. Clearing the list, resetting the fields and
-            ' setting bandera happen only on that path.
+            ' This runs only after a confirmed choice that wrote a row. Clearing the list,
+            ' resetting the fields and setting bandera happen only on that path.
+            If mensajefin <> "" Then
             MsgBox(mensajefin, MsgBoxStyle.Information, "GARVIRO®")
             rLbx_2.Items.Clear()
             bandera = True
 
             combnovedad()
             limpiar()
+            End If
 
         End If
 
