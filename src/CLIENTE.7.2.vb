@@ -49,7 +49,7 @@ Partial Public Class CLIENTE
         Sql.CommandText = "Select DOCUMENT from cr_table12 Where DOCUMENT = @camp1"
         ' The document key is the company code followed by the typed document number, so the same
         ' number under another company is a different record.
-        Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = codempresa & TB_1.Text
+        Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = codempresa & Trim(TB_1.Text)
         Sql.Connection = datConnection
         recSet = Sql.ExecuteReader()
         ' Sql is a shared command; its parameters are cleared here so that adding @camp1 or the
@@ -86,6 +86,7 @@ Partial Public Class CLIENTE
             cat = "5"
         End If
 
+        CB_33.Items.Clear()
         CB_33.Items.Add(av_371)
         CB_33.Items.Add(av_372)
         CB_33.Items.Add(av_373)
