@@ -52,7 +52,7 @@ Partial Public Class CLIENTE
         Sql.CommandText = "Select DOCUMENT from cr_table12 Where DOCUMENT = @camp1"
         ' The stored key is codempresa followed by the document text. The insert and update use
         ' the same key, built from the trimmed text.
-        Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = codempresa & TB_1.Text
+        Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = codempresa & Trim(TB_1.Text)
         Sql.Connection = datConnection
         recSet = Sql.ExecuteReader
         ' The Sql command object is reused for the later write, so its parameters are emptied
@@ -97,11 +97,11 @@ Partial Public Class CLIENTE
             XX = "5"
         End If
 
-        CB_33.Items.Add(av_371)
-        CB_33.Items.Add(av_372)
-        CB_33.Items.Add(av_373)
-        CB_33.Items.Add(av_374)
-        CB_33.Items.Add(av_375)
+        If Not CB_33.Items.Contains(av_371) Then CB_33.Items.Add(av_371)
+        If Not CB_33.Items.Contains(av_372) Then CB_33.Items.Add(av_372)
+        If Not CB_33.Items.Contains(av_373) Then CB_33.Items.Add(av_373)
+        If Not CB_33.Items.Contains(av_374) Then CB_33.Items.Add(av_374)
+        If Not CB_33.Items.Contains(av_375) Then CB_33.Items.Add(av_375)
 
         If CB_42.Text = av_367 Then
             tipoemp = "E"
@@ -202,7 +202,7 @@ Partial Public Class CLIENTE
 ' the same state.
 Err_proc:
         Sql.Parameters.Clear()
-        If recSet.IsClosed = False Then recSet.Close()
+        If recSet IsNot Nothing AndAlso recSet.IsClosed = False Then recSet.Close()
         If datConnection.State = ConnectionState.Open Then datConnection.Close()
         MsgBox("error " & Err.Description)
     End Sub
