@@ -253,6 +253,12 @@ errores:
         If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
         End If
+        If recSet3 IsNot Nothing AndAlso recSet3.IsClosed = False Then
+            recSet3.Close()
+        End If
+        If datConnection3.State <> ConnectionState.Closed Then
+            datConnection3.Close()
+        End If
         MsgBox("error " + Err.Description)
     End Sub
     Private Sub Sinc_server001(ByVal f_1 As String, ByVal f_2 As String, ByVal f_3 As String)
