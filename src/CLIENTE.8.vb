@@ -290,11 +290,15 @@ ManejadorErrores:
         If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
         End If
+        If datConnection3.State <> ConnectionState.Closed Then
+            datConnection3.Close()
+        End If
         MsgBox("error " & Err.Description)
 
     End Sub
     Private Sub Sinc_server001(f_1 As String, f_2 As String, f_3 As String)
-
+        ' A connection left open by an earlier failed call is closed first.
+        If datConnection3.State <> ConnectionState.Closed Then datConnection3.Close()
         datConnection3.ConnectionString = "data source = " & My.Settings.Servidor001 & "; initial catalog =12CON34RES2018; user id = <DB_USER>; password = <DB_PASSWORD>"
 
         datConnection3.Open()
@@ -314,7 +318,7 @@ ManejadorErrores:
 
     End Sub
     Private Sub guarda_local(bd_local As String, tipo_cliente_local As String, f_1 As String, f_2 As String, f_3 As String, f_4 As String, f_5 As String, f_6 As String, f_7 As String, f_8 As String, f_9 As String, f_10 As String, f_11 As String, f_12 As String, f_13 As String, f_14 As String, f_15 As String)
-
+        If datConnection3.State <> ConnectionState.Closed Then datConnection3.Close()
         datConnection3.ConnectionString = "data source = " & ruta_local & "; initial catalog =master; user id = " & user_local & "; password = " & passw_ser_local
 
         datConnection3.Open()
