@@ -136,6 +136,7 @@ Error_TB_17_KeyUp:
         If validacionSQL(TB_14.Text, av_154) = True Then TB_14.Focus() : Exit Sub
         If TB_14.Text <> "" And e.KeyCode = Keys.Enter Then
             conexionppal()
+            fromcontrl = ""
             If nameform = "USUARIOS" Then
                 tabla = "cr_table2"
                 ' APTO '0000' is excluded along with types A and V, so those rows can never be
