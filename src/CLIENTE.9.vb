@@ -166,6 +166,7 @@ myerror:
 
         If TB_14.Text <> "" And e.KeyCode = Keys.Enter Then 'busqueda del cliente
             conexionppal()
+            fromcontrl = ""
             If nameform = "USUARIOS" Then
                 tabla = "cr_table2" 'clientes
 
