@@ -245,9 +245,11 @@ SALIR:
             Respuesta = MsgBox(Mensaje, Estilo, Título)
             If Respuesta = vbYes Then
                 Cursor = Cursors.WaitCursor
-                ' Each code is inserted separately and existing cr_table23 rows are kept. If one
-                ' insert fails, the earlier ones stay saved and SALIR reports the error.
+                ' Each code not loaded from cr_table23 is inserted separately and existing cr_table23
+                ' rows are kept. If one insert fails, the earlier ones stay saved and SALIR reports
+                ' the error.
                 For s = 1 To rLbx_2.Items.Count
+                    If rLbx_2.Items(s - 1).Tag IsNot Nothing Then Continue For
                     c1 = rLbx_2.Items(s - 1).SubItems(1).Text
                     Sql.CommandText = "insert into [cr_table23] (COMPANY, CODE1) values(@empresa, @codigo)"
                     agregar_parametro(Sql, "@empresa", codempresa)
@@ -279,11 +281,11 @@ SALIR:
         ' Values between 0 and 1 pass the caller's "> 0" test but stop here. For example, a
         ' quantity of 0.5 shows the error and no purchase is created.
         If cantidad < 1 Then
-            MsgBox(aviso9 & " " & av_211 & " " & aviso10, MsgBoxStyle.Critical)
+            MsgBox(aviso9 & " " & av_210 & " " & aviso10, MsgBoxStyle.Critical)
             Exit Sub
         End If
         If costo < 1 Then
-            MsgBox(aviso9 & " " & av_212 & " " & aviso10, MsgBoxStyle.Critical)
+            MsgBox(aviso9 & " " & av_211 & " " & aviso10, MsgBoxStyle.Critical)
             Exit Sub
         End If
         conexionppal()
@@ -377,16 +379,6 @@ SALIR:
                     Título = "Reemplazar Códigos"
                     Respuesta = MsgBox(Mensaje, Estilo, Título)
                     If Respuesta = vbYes Then
-                        Sql.CommandText = "Delete from [cr_table16det2] where DOC_COMP = @compra AND COMPANY = @empresa AND PTO = @prod"
-                        agregar_parametro(Sql, "@compra", Compra_N)
-                        agregar_parametro(Sql, "@empresa", codempresa)
-                        agregar_parametro(Sql, "@prod", codeProd)
-                        Sql.Connection = datConnection
-                        recSet = Sql.ExecuteReader
-                        Sql.Parameters.Clear()
-                        recSet.Close()
-                        If Swb <> "001" Then Call Sinc_server001(codempresa, usuario, "1")
-
                         Sql.CommandText = "Select A.DOCUMENT from [cr_table16] A, [cr_table16det] B where A.DOCUMENT = B.DOCUMENT AND A.DOC_COMP = @compra AND A.COMPANY = @empresa AND B.PTO = @prod"
                         agregar_parametro(Sql, "@compra", Compra_N)
                         agregar_parametro(Sql, "@empresa", codempresa)
@@ -402,6 +394,18 @@ SALIR:
                         End If
                         recSet.Close()
                         If prod_existe = "S" Then
+                            Sql.CommandText = "Delete from [cr_table16det2] where DOC_COMP = @compra AND COMPANY = @empresa AND PTO = @prod"
+                            agregar_parametro(Sql, "@compra", Compra_N)
+                            agregar_parametro(Sql, "@empresa", codempresa)
+                            agregar_parametro(Sql, "@prod", codeProd)
+                            Sql.Connection = datConnection
+                            recSet = Sql.ExecuteReader
+                            Sql.Parameters.Clear()
+                            recSet.Close()
+                            On Error Resume Next
+                            If Swb <> "001" Then Call Sinc_server001(codempresa, usuario, "1")
+                            On Error GoTo SALIR
+
                             For s = 1 To rLbx_2.Items.Count
                                 c1 = rLbx_2.Items(s - 1).SubItems(1).Text
 
@@ -505,6 +509,8 @@ SALIR:
     ''' Error handler.
     ''' </summary>
     Private Sub Sinc_server001(ByVal f_1 As String, ByVal f_2 As String, ByVal f_3 As String)
+        If datConnection3.State <> ConnectionState.Closed Then datConnection3.Close()
+        Sql3.Parameters.Clear()
         datConnection3.ConnectionString = "data source = " & My.Settings.Servidor001 & "; initial catalog =<DATABASE>; user id = <USER>; password = <PASSWORD>"
         datConnection3.Open()
         ' The parameters are passed as @f1,@f3,@f2, so Sinc_server001(codempresa, usuario, "1")
@@ -601,6 +607,7 @@ salir:
                 ' the saved codes again.
                 Dim myitem As New ListViewItem(rLbx_2.Items.Count + 1)
                 myitem.SubItems.Add(recSet.Item(0))
+                myitem.Tag = "BD"
                 rLbx_2.Items.Add(myitem)
             End While
         End If
