@@ -37,11 +37,10 @@ Public Class ConfigService
         If File.Exists(rutaConfig) Then
             Dim contentText = File.ReadAllText(rutaConfig)
             Try
-                ' A file that fails to parse, or whose root is not an object, is replaced by an
-                ' empty object, so its earlier contents are not kept when the file is written
-                ' back.
+                ' A file that fails to parse, or whose root is not an object, stops the save,
+                ' so its earlier contents are left as they are. An empty file starts anew.
                 configJson = DirectCast(JsonNode.Parse(contentText), JsonObject)
-            Catch
+            Catch When String.IsNullOrWhiteSpace(contentText)
                 configJson = New JsonObject()
             End Try
         Else
