@@ -47,18 +47,20 @@ Public Class DETALLE
             End If
 
 
-            ' With no cells selected the loop never runs, so the label keeps its previous text.
-            Lb_9.Text = "SUMA: " & FormatNumber(SUM, 2).ToString
         Next
+        ' With no cells selected the loop never runs, so the label shows zero.
+        Lb_9.Text = "SUMA: " & FormatNumber(SUM, 2).ToString
     End Sub
 
     Private Sub DataGridView1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles DataGridView1.DoubleClick
+        If DataGridView1.CurrentCell Is Nothing Then Exit Sub
         Dim col As Integer = DataGridView1.CurrentCell.ColumnIndex
         Dim name_col = DataGridView1.Columns(col).HeaderText
         Dim row As Integer = DataGridView1.CurrentCell.RowIndex
-        Dim strFormName As String = DataGridView1.Item(0, row).Value.ToString
+        Dim strFormName As String = Convert.ToString(DataGridView1.Item(0, row).Value)
         ' Rows are expected to carry the record type in column 0 and an integer id in column 1.
-        Dim intFormID As Integer = CInt(DataGridView1.Item(1, row).Value.ToString)
+        Dim intFormID As Integer
+        If Not Integer.TryParse(Convert.ToString(DataGridView1.Item(1, row).Value), intFormID) Then Exit Sub
 
         ' Option Compare Text makes these comparisons case-insensitive, so "compra" or "Purchase"
         ' also opens the window.
