@@ -421,7 +421,7 @@ erayu: MsgBox("No se encuentra el archivo de ayuda")
             conexionppal()
             '
             If nameform = "SIT_ENVIO" Then
-                fromcontrl = "TB_7" : tabla = "cr_table28"
+                fromcontrl = "TB_7" : tabla = "cr_table28" : filaini = 0
                 Sql.Parameters.Clear()
                 ' The first page is five cities ordered by name, which equals nexttop with filaini
                 ' 0. The text may match anywhere in the name.
@@ -575,6 +575,7 @@ erayu: MsgBox("No se encuentra el archivo de ayuda")
     '
     Private Sub sav_del_places()
         On Error GoTo errorgra
+        Dim trans As System.Data.Common.DbTransaction = Nothing
         '
         verduplicado() : If rLbx_2.Items.Count < 1 Then MsgBox(av_105, MsgBoxStyle.Critical) : Exit Sub
         If duplicado = "SI" Then MsgBox(av_106, MsgBoxStyle.Critical, "CalvaTo") : Exit Sub
@@ -588,10 +589,11 @@ erayu: MsgBox("No se encuentra el archivo de ayuda")
         Respuesta = MsgBox(Mensaje, Estilo, Título)
         If Respuesta = vbYes Then
             Cursor = Cursors.WaitCursor
+            trans = datConnection.BeginTransaction() : Sql.Transaction = trans
             Sql.Parameters.Clear()
             ' Saving replaces the stored rows: it deletes every row of this client, then inserts
-            ' one per list row. These are separate commands, so an error inside the loop reaches
-            ' errorgra after the delete has already run.
+            ' one per list row. These commands share one transaction, so an error inside the loop
+            ' reaches errorgra, which rolls the delete back.
             Sql.CommandText = "Delete from cr_table2pd WHERE DOCUMENT = @document AND COMPANY = @company"
             Sql.Parameters.AddWithValue("@document", codempresa & "_" & code_client)
             Sql.Parameters.AddWithValue("@company", codempresa)
@@ -627,6 +629,7 @@ erayu: MsgBox("No se encuentra el archivo de ayuda")
                 recSet.Close()
             Next
             '
+            trans.Commit() : Sql.Transaction = Nothing
             datConnection.Close()
             '
             mensajefin = av_112
@@ -642,6 +645,8 @@ erayu: MsgBox("No se encuentra el archivo de ayuda")
 errorgra:
         Cursor = Cursors.Default
         If recSet.IsClosed = False Then recSet.Close()
+        If Not trans Is Nothing AndAlso Not trans.Connection Is Nothing Then trans.Rollback()
+        Sql.Transaction = Nothing
         If datConnection.State = ConnectionState.Open Then datConnection.Close()
         MsgBox("error " & Err.Description)
     End Sub
@@ -657,9 +662,11 @@ errorgra:
         Estilo = MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2
         Mensaje = aviso14
         Título = aviso13
+        Dim trans As System.Data.Common.DbTransaction = Nothing
         Respuesta = MsgBox(Mensaje, Estilo, Título)
         If Respuesta = vbYes Then
             Cursor = Cursors.WaitCursor
+            trans = datConnection.BeginTransaction() : Sql.Transaction = trans
             Sql.Parameters.Clear()
             Sql.CommandText = "Delete from cr_table2lc WHERE DOCUMENT = @document AND COMPANY = @company"
             Sql.Parameters.AddWithValue("@document", codempresa & "_" & code_client)
@@ -695,6 +702,7 @@ errorgra:
                 recSet.Close()
             Next
             '
+            trans.Commit() : Sql.Transaction = Nothing
             datConnection.Close()
             '
             mensajefin = av_112
@@ -710,6 +718,8 @@ errorgra:
 errorgra:
         Cursor = Cursors.Default
         If recSet.IsClosed = False Then recSet.Close()
+        If Not trans Is Nothing AndAlso Not trans.Connection Is Nothing Then trans.Rollback()
+        Sql.Transaction = Nothing
         If datConnection.State = ConnectionState.Open Then datConnection.Close()
         MsgBox("error " & Err.Description)
     End Sub
