@@ -301,10 +301,11 @@ mierror:
         End If
     End Sub
     Private Sub TB_6_Leave(sender As Object, e As System.EventArgs) Handles TB_6.Leave
-        ' Leaving TB_6 with both TB_6 and TB_1 filled commits the fields to the list. An empty
+        ' Leaving TB_6 with both TB_6 and TB_1 filled, and for addresses a city picked from the
+        ' popup, commits the fields to the list. An empty
         ' indexlistv appends a new row; otherwise the selected row is overwritten. Pressing Enter
         ' gets here through the Tab sent by TB_1_KeyPress.
-        If TB_6.Text <> "" And TB_1.Text <> "" Then
+        If TB_6.Text <> "" And TB_1.Text <> "" And (nameform <> "SIT_ENVIO" Or code_city <> "") Then
             If indexlistv = "" Then
                 Dim LvlItmX As ListViewItem = New ListViewItem(rLbx_2.Items.Count + 1)
                 LvlItmX.SubItems.Add(TB_1.Text)
@@ -371,7 +372,7 @@ mierror:
             If TB_7.Text <> "" And e.KeyCode = Keys.Enter And nameform = "SIT_ENVIO" Then
                 Call conexionppal()
                 If nameform = "SIT_ENVIO" Then
-                    fromcontrl = "TB_7"
+                    fromcontrl = "TB_7" : filaini = 0
                     tabla = "cr_table28"
                     Sql.CommandText = "Select TOP 5 DOCUMENT, CITY from " & tabla & " WHERE CITY LIKE '%" & textoSql(TB_7.Text) & "%' ORDER BY CITY ASC"
                 End If
@@ -408,6 +409,9 @@ mierror:
         Else
             rrLbx_3.Visible = False
         End If
+    End Sub
+    Private Sub TB_7_TextChanged(sender As Object, e As System.EventArgs) Handles TB_7.TextChanged
+        code_city = ""
     End Sub
     Private Sub rrLbx_3_KeyUp(sender As System.Object, e As System.Windows.Forms.KeyEventArgs) Handles rrLbx_3.KeyUp
         ' The + and - keys page the popup 5 rows at a time. filaini counts the rows before the
@@ -453,8 +457,8 @@ mierror:
                 If nameform = "SIT_ENVIO" And fromcontrl = "TB_7" Then
                     ' The item text is the city DOCUMENT, later stored as CODE_CITY. SubItems(1)
                     ' is the name shown in TB_7.
-                    code_city = rrLbx_3.SelectedItems.Item(0).Text
                     TB_7.Text = rrLbx_3.SelectedItems.Item(0).SubItems(1).Text
+                    code_city = rrLbx_3.SelectedItems.Item(0).Text
                 End If
             End If
             Call salirlistview3()
@@ -476,8 +480,8 @@ mierror:
                 indexlistv = rLbx_2.SelectedItems.Item(0).Text
             ElseIf nameform = "SIT_ENVIO" Then
                 TB_1.Text = rLbx_2.SelectedItems.Item(0).SubItems(1).Text
-                code_city = rLbx_2.SelectedItems.Item(0).SubItems(2).Text
                 TB_7.Text = rLbx_2.SelectedItems.Item(0).SubItems(3).Text
+                code_city = rLbx_2.SelectedItems.Item(0).SubItems(2).Text
                 TB_3.Text = rLbx_2.SelectedItems.Item(0).SubItems(4).Text
                 TB_4.Text = rLbx_2.SelectedItems.Item(0).SubItems(5).Text
                 TB_6.Text = rLbx_2.SelectedItems.Item(0).SubItems(6).Text
@@ -524,6 +528,7 @@ mierror:
     Private Sub sav_del_places()
         On Error GoTo mierror
         Call verduplicado()
+        Dim trans As SqlClient.SqlTransaction = Nothing
         ' An empty list is refused, so clearing every stored row goes through anular instead.
         If rLbx_2.Items.Count < 1 Then
             MsgBox(av_105, MsgBoxStyle.Critical)
@@ -548,6 +553,8 @@ mierror:
             ' give "01_C100".
             Sql.CommandText = "Delete from cr_table2pd WHERE DOCUMENT = '" & textoSql(codempresa & "_" & code_client) & "' AND COMPANY = '" & textoSql(codempresa) & "'"
             Sql.Connection = datConnection
+            trans = datConnection.BeginTransaction()
+            Sql.Transaction = trans
             recSet = Sql.ExecuteReader()
             recSet.Close()
             datascount = (rLbx_2.Items.Count)
@@ -565,6 +572,8 @@ mierror:
                 recSet = Sql.ExecuteReader()
                 recSet.Close()
             Next
+            trans.Commit()
+            Sql.Transaction = Nothing
             datConnection.Close()
             mensajefin = av_112  'grabo satisfactoriamente
             Dim button As MessageBoxButtons = MessageBoxButtons.OK
@@ -578,12 +587,14 @@ mierror:
 mierror:
         Me.Cursor = Cursors.Default
         If recSet.IsClosed = False Then recSet.Close()
+        Call deshacer(trans)
         If datConnection.State = ConnectionState.Open Then datConnection.Close()
         MsgBox("error " & Err.Description)
     End Sub
     Private Sub sav_contact()
         On Error GoTo mierror
         Call verduplicado()
+        Dim trans As SqlClient.SqlTransaction = Nothing
         ' Same rules as sav_del_places, applied to cr_table2lc with the contact columns.
         If rLbx_2.Items.Count < 1 Then
             MsgBox(av_105, MsgBoxStyle.Critical)
@@ -603,6 +614,8 @@ mierror:
             Me.Cursor = Cursors.WaitCursor
             Sql.CommandText = "Delete from cr_table2lc WHERE DOCUMENT = '" & textoSql(codempresa & "_" & code_client) & "' AND COMPANY = '" & textoSql(codempresa) & "'"
             Sql.Connection = datConnection
+            trans = datConnection.BeginTransaction()
+            Sql.Transaction = trans
             recSet = Sql.ExecuteReader()
             recSet.Close()
             datascount = (rLbx_2.Items.Count)
@@ -618,6 +631,8 @@ mierror:
                 recSet = Sql.ExecuteReader()
                 recSet.Close()
             Next
+            trans.Commit()
+            Sql.Transaction = Nothing
             datConnection.Close()
             mensajefin = av_112  'grabo satisfactoriamente
             Dim button As MessageBoxButtons = MessageBoxButtons.OK
@@ -631,8 +646,16 @@ mierror:
 mierror:
         Me.Cursor = Cursors.Default
         If recSet.IsClosed = False Then recSet.Close()
+        Call deshacer(trans)
         If datConnection.State = ConnectionState.Open Then datConnection.Close()
         MsgBox("error " & Err.Description)
+    End Sub
+    Private Sub deshacer(ByVal trans As SqlClient.SqlTransaction)
+        Try
+            If trans IsNot Nothing Then trans.Rollback()
+        Catch
+        End Try
+        Sql.Transaction = Nothing
     End Sub
     ''' <summary>
     ''' Doubles each single quote so the value can sit inside a '...' SQL literal; "it's" becomes
