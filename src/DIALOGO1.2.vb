@@ -522,6 +522,7 @@ Public Class DIALOGO1
         ElseIf hab_Pos_m_fe <> "S" Then
             crear_qr("opa") ''paso opa cualquier cosa para que traiga los otros datos  con el || grande o pequeño
             PEDIDO.consec_dialo1 = doc_a_imp
+            PEDIDO.Print_Pdf()
         End If
 
         PEDIDO.limpiar()
@@ -956,7 +957,7 @@ err_func:
         exists = System.IO.File.Exists("C:/CalvaTo/" & codempresa & "/LOGO.png")
         If Not exists Then
 
-            Dim foler_antiguo As String = "C:/CalvaTo/" & codempresa & "/LOGO.png"
+            Dim foler_antiguo As String = "C:/CalvaTo/" & codempresa
 
             My.Computer.FileSystem.CreateDirectory(foler_antiguo)
 
