@@ -492,8 +492,8 @@ Public Class DIALOGO1
             ' & converts the integer document number to text.
             InvoiceNumber = PEDIDO.CB_39.Text & doc_a_imp
         End If
-        ' A PDF is produced only for state "4" or a reply starting with "0". With e-invoicing off,
-        ' only the code image and consec_dialo1 are set. Any other reply ends with nothing saved.
+        ' A PDF is produced for state "4", a reply starting with "0", or with e-invoicing off.
+        ' Any other reply ends with nothing saved.
         If hab_Pos_m_fe = "S" And estado_cufe = "4" Then
             Call crear_qr(datos_QR)
             Pedido.consec_dialo1 = doc_a_imp
@@ -509,6 +509,7 @@ Public Class DIALOGO1
                 If hab_Pos_m_fe <> "S" Then
                     Call crear_qr("opa")
                     Pedido.consec_dialo1 = doc_a_imp
+                    Pedido.Print_Pdf()
                 End If
             End If
         End If
@@ -911,7 +912,7 @@ xito: '--------------------------------------------------------> error
         End If
         exists = File.Exists("C:/CalvaTo/" & codempresa & "/LOGO.png")
         If exists = False Then
-            Dim startPath As String = "C:/CalvaTo/" & codempresa & "/LOGO.png"
+            Dim startPath As String = rutahelp & codempresa
             My.Computer.FileSystem.CreateDirectory(startPath)
         End If
         xml.pdf417(dato, rutahelp & codempresa & "\", "LOGO2.png", "2", 200, 200, 1)
