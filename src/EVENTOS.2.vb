@@ -151,7 +151,8 @@ Public Class EVENTOS
         On Error GoTo Err_cmd
         Dim i As Integer
         Dim tipo As String
-        DataGridView1.DataSource = ""
+        DataGridView1.DataSource = Nothing
+        DataGridView1.Rows.Clear()
         Call conexionppal2()
         Sql4.Parameters.Clear()
         ' Lists pending invoices for codempresa. The loop below expects at least 14 fields per
@@ -211,9 +212,10 @@ Err_cmd:
     Private Sub agregar_zip()
         titulo = Me.Text
         Me.Text = "POS Mobile converting.zip to BASE64..."
+        Dim sr As System.IO.StreamReader = Nothing
         On Error GoTo Err_Exec
         If OpenFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
-            Dim sr As New System.IO.StreamReader(OpenFileDialog1.FileName)
+            sr = New System.IO.StreamReader(OpenFileDialog1.FileName)
             Dim strContents As String
             Dim directorio As String = System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName)
             Dim filename As String = System.IO.Path.GetFileName(OpenFileDialog1.FileName)
@@ -233,7 +235,9 @@ Err_cmd:
                 enviar_zip(datazip64, usuario, "W_" & Mid(av_40, Len(av_40) - 7, 8))
             End If
             sr.Close()
+            Me.Text = titulo
         Else
+            Me.Text = titulo
             Exit Sub
         End If
 
@@ -242,6 +246,7 @@ Salir:
         Exit Sub
 
 Err_Exec:
+        If sr IsNot Nothing Then sr.Close()
         MsgBox("error " & Err.Description)
         Me.Text = titulo
     End Sub
@@ -466,18 +471,18 @@ Err_Exec:
         document_radian = DataGridView1(13, DataGridView1.CurrentCell.RowIndex).Value.ToString
 
         If response_Code = "_" Then
-            response_Code = "030"
             CB_51.SelectedIndex = 1
+            response_Code = "030"
             Exit Sub
         End If
         If response_Code = "030" Then
-            response_Code = "032"
             CB_51.SelectedIndex = 2
+            response_Code = "032"
             Exit Sub
         End If
         If response_Code = "032" Then
-            response_Code = "033"
             CB_51.SelectedIndex = 3
+            response_Code = "033"
             CB_51.Enabled = True
             Exit Sub
         End If
