@@ -170,6 +170,7 @@ error_Renamed:
             Dim Archivo As String
             Dim Archivo_Ruta As String
             fileReader = System.IO.File.OpenText(OpenFileDialog1.FileName)
+            fileReader.Close()
             Ruta = System.IO.Path.GetDirectoryName(OpenFileDialog1.FileName)
             Archivo = System.IO.Path.GetFileName(OpenFileDialog1.FileName)
             Archivo_Ruta = System.IO.Path.Combine(Ruta, Archivo)
@@ -180,8 +181,8 @@ error_Renamed:
                 enviar_zip(data, usuario, "W_" & Mid(av_40, Len(av_40) - 7, 8))
             End If
 
-            fileReader.Close()
         End If
+        Me.Text = titulo
         Exit Sub
 error_Renamed:
         MsgBox("error " & Err.Description)
@@ -350,6 +351,7 @@ error_Renamed:
     End Sub
 
     Private Sub DataGridView1_DoubleClick(sender As Object, e As EventArgs) Handles DataGridView1.DoubleClick
+        If DataGridView1.CurrentCell Is Nothing Then Exit Sub
         response_Code = DataGridView1(5, DataGridView1.CurrentCell.RowIndex).Value.ToString
 
         document_radian = DataGridView1(13, DataGridView1.CurrentCell.RowIndex).Value.ToString
