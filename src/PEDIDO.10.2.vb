@@ -95,12 +95,14 @@ Partial Public Class PEDIDO
             If modific = "NO" Then
 
                 Me.Text = ".......INSERTING DATA TABLA19......"
-                Sql.CommandText = "insert into [cr_table19] (DOC_COMP, COMPANY, [OBSERV], FECHAPAGO, BANK, TIP_COMP) values(" & consec & ", '" & codempresa & "', @camp1, '" & CStr(Format(fecha_pago, "yyyy/MM/dd")) & "', @camp3, @camp4)"
+                Sql.CommandText = "insert into [cr_table19] (DOC_COMP, COMPANY, [OBSERV], FECHAPAGO, BANK, TIP_COMP) values(" & consec & ", '" & codempresa & "', @camp1, '" & CStr(Format(fecha_pago, "yyyy/MM/dd")) & "', @camp3, @camp4); Select SCOPE_IDENTITY()"
                 Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = Trim(TB_10.Text)
                 Sql.Parameters.Add("@camp3", SqlDbType.VarChar).Value = codempresa & CB_30.Text
                 Sql.Parameters.Add("@camp4", SqlDbType.VarChar).Value = Lb_15.Text
                 Sql.Connection = datConnection
                 recSet = Sql.ExecuteReader
+                recSet.Read()
+                consec_id = recSet(0)
 
 
                 Sql.Parameters.Clear()
@@ -111,11 +113,13 @@ Partial Public Class PEDIDO
                 ' CONSULTAR CONSECUTIVO
                 '----------------------------------------------------------------------------------
                 Me.Text = ".......CONSULTING CONSEC......"
-                ' The header row just inserted is taken to be the one with the highest DOCUMENT
-                ' for this company, and its key links the detail row written next.
-                Sql.CommandText = "Select IsNull(Max(DOCUMENT),0) from [cr_table19] Where COMPANY = '" & codempresa & "'"
+                ' The key of the header row just inserted, as returned by the insert, links the
+                ' detail row written next.
+                Sql.CommandText = "Select DOCUMENT from [cr_table19] Where DOCUMENT = @docid AND COMPANY = '" & codempresa & "'"
+                Sql.Parameters.Add("@docid", SqlDbType.VarChar).Value = consec_id
                 Sql.Connection = datConnection
                 recSet = Sql.ExecuteReader
+                Sql.Parameters.Clear()
                 recSet.Read()
                 consec_id = recSet(0)
                 recSet.Close()
@@ -226,6 +230,7 @@ mierror:
 
 
         On Error GoTo mierror
+        Dim tr As SqlTransaction = Nothing
 
         ' An adjustment needs at least one row in the list.
         If rLbx_2.Items.Count < 1 Then
@@ -311,7 +316,7 @@ mierror:
 
                     Me.Text = ".......INSERTING DATA TABLA18......"
                     Sql.CommandText = "insert into [cr_table18] (DOC_COMP, COMPANY, COMPRA, PTO, PRECIO, CANT, VR_3, OBSERV, USUARIO, ORDENPTOS, BODEGA)" &
-                                      " values(" & consec & ", '" & codempresa & "', " & val3.ToString & ", @camp4, 0, " & val5.ToString & ", 0, @camp1, '" & usuario & "', " & c.ToString & ", @camp17)"
+                                      " values(" & consec & ", '" & codempresa & "', " & val3.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", @camp4, 0, " & val5.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", 0, @camp1, '" & usuario & "', " & c.ToString & ", @camp17)"
                     Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = Trim(TB_10.Text)
                     Sql.Parameters.Add("@camp17", SqlDbType.VarChar).Value = CB_45.Text
                     Sql.Parameters.Add("@camp4", SqlDbType.VarChar).Value = c1
@@ -341,6 +346,8 @@ mierror:
 
                 ' In update mode every row of the document is deleted first, then the whole list
                 ' is written again, so rows removed from the list disappear from the table.
+                tr = datConnection.BeginTransaction()
+                Sql.Transaction = tr
                 Sql.CommandText = "Delete from [cr_table18] where DOC_COMP = @camp2 AND COMPANY = '" & codempresa & "'"
                 Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = TextBox52.Text
                 Sql.Connection = datConnection
@@ -375,7 +382,7 @@ mierror:
                     ' Rebuilt rows keep the number typed in TextBox52 rather than consec. They
                     ' record the user and the server time in the modification columns.
                     Sql.CommandText = "insert into [cr_table18] (DOC_COMP, COMPANY, COMPRA, PTO, PRECIO, CANT, VR_3, OBSERV, [USER MODIFIC],[NOW MODIFI],ORDENPTOS, BODEGA)" &
-                                      " values(@camp2, '" & codempresa & "', " & val3.ToString & ", @camp4, 0, " & val5.ToString & ", 0, @camp1,'" & usuario & "',getdate(), " & c.ToString & ", @camp17)"
+                                      " values(@camp2, '" & codempresa & "', " & val3.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", @camp4, 0, " & val5.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", 0, @camp1,'" & usuario & "',getdate(), " & c.ToString & ", @camp17)"
                     Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = Trim(TB_10.Text)
                     Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = TextBox52.Text
                     Sql.Parameters.Add("@camp17", SqlDbType.VarChar).Value = CB_45.Text
@@ -391,6 +398,8 @@ mierror:
 
                 End While
 
+                tr.Commit()
+                Sql.Transaction = Nothing
                 datConnection.Close()
                 mensajefin = aviso19 & TextBox52.Text
 
@@ -418,6 +427,8 @@ mierror:
         Me.Cursor = Cursors.Default
         Me.Text = titulo
         If recSet.IsClosed = False Then recSet.Close()
+        If tr IsNot Nothing AndAlso tr.Connection IsNot Nothing Then tr.Rollback()
+        Sql.Transaction = Nothing
         If datConnection.State = ConnectionState.Open Then datConnection.Close()
         MsgBox("error " & Err.Description)
     End Sub
