@@ -87,7 +87,7 @@ Partial Public Class PEDIDO
             If modific = "NO" Then
                 Me.Text = ".......INSERTING DATA TABLA19......"
                 ' The payment date is written as a yyyy/MM/dd text literal, not as a parameter.
-                Sql.CommandText = "insert into [cr_table19] (DOC_COMP, COMPANY, [OBSERV], FECHAPAGO, BANK, TIP_COMP) values(" & consec & ", @emp, @camp1, '" & Format(fecha_pago, "yyyy/MM/dd") & "', @camp3, @tipcomp)"
+                Sql.CommandText = "insert into [cr_table19] (DOC_COMP, COMPANY, [OBSERV], FECHAPAGO, BANK, TIP_COMP) values(" & consec & ", @emp, @camp1, '" & Format(fecha_pago, "yyyy/MM/dd") & "', @camp3, @tipcomp); Select SCOPE_IDENTITY()"
                 Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = Trim(TB_10.Text)
                 ' BANK stores the company code prefixed to the combo text, e.g. "01" and "BCO"
                 ' give "01BCO".
@@ -97,13 +97,16 @@ Partial Public Class PEDIDO
                 Sql.Connection = datConnection
                 recSet = Sql.ExecuteReader
                 Sql.Parameters.Clear()
+                recSet.Read()
+                consec_id = recSet(0)
                 recSet.Close()
 
                 Me.Text = ".......CONSULTING CONSEC......"
-                ' The highest DOCUMENT of the company is taken as the key of the header just
+                ' The DOCUMENT returned by the header insert is taken as the key of the header just
                 ' inserted and becomes the detail's foreign key.
-                Sql.CommandText = "Select IsNull(Max(DOCUMENT),0) from [cr_table19] Where COMPANY = @emp"
+                Sql.CommandText = "Select IsNull(Max(DOCUMENT),0) from [cr_table19] Where COMPANY = @emp AND DOCUMENT = @docid"
                 Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
+                Sql.Parameters.Add("@docid", SqlDbType.VarChar).Value = consec_id
                 Sql.Connection = datConnection
                 recSet = Sql.ExecuteReader
                 Sql.Parameters.Clear()
@@ -113,7 +116,7 @@ Partial Public Class PEDIDO
                 Me.Text = ".......INSERTING DATA TABLA19DET......"
                 ' An advance has a single detail row: only VR_1 carries the amount (val1), the
                 ' other values are 0 and TIPO is empty.
-                Sql.CommandText = "insert into [cr_table19det] (DOCUMENT, COMPANY, COMPRA, VR_1, VR_2, VR_3, VR_4, VR_5,TIPO) values(" & consec_id & ", @emp, " & 0.ToString & ", " & val1.ToString & ", " & 0.ToString & ", " & 0.ToString & ", " & 0.ToString & ", " & 0.ToString & ", '')"
+                Sql.CommandText = "insert into [cr_table19det] (DOCUMENT, COMPANY, COMPRA, VR_1, VR_2, VR_3, VR_4, VR_5,TIPO) values(" & consec_id & ", @emp, " & 0.ToString & ", " & val1.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & 0.ToString & ", " & 0.ToString & ", " & 0.ToString & ", " & 0.ToString & ", '')"
                 Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
                 Sql.Connection = datConnection
                 recSet = Sql.ExecuteReader
@@ -149,7 +152,7 @@ Partial Public Class PEDIDO
                 Me.Text = ".......UPDATING DATA TABLE19DET......"
                 ' consec_id is not read from the database on this path; it must already hold the
                 ' DOCUMENT of the header being edited.
-                Sql.CommandText = "Update [cr_table19det]  Set VR_1 = " & val1.ToString & " WHERE DOCUMENT =  " & consec_id & " And COMPANY = @emp"
+                Sql.CommandText = "Update [cr_table19det]  Set VR_1 = " & val1.ToString(System.Globalization.CultureInfo.InvariantCulture) & " WHERE DOCUMENT =  " & consec_id & " And COMPANY = @emp"
                 Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
                 Sql.Connection = datConnection
                 recSet = Sql.ExecuteReader
@@ -259,7 +262,7 @@ MERR:
                     Me.Text = ".......INSERTING DATA TABLA18......"
                     ' ORDENPTOS records the 1-based position of the item in the list, keeping the
                     ' saved order.
-                    Sql.CommandText = "insert into [cr_table18] (DOC_COMP, COMPANY, COMPRA, PTO, PRECIO, CANT, VR_3, OBSERV, USUARIO, ORDENPTOS, BODEGA) values(" & consec & ", @emp, " & val3.ToString & ", @camp4, 0, " & val5.ToString & ", 0, @camp1, @usu, " & CStr(i) & ", @camp17)"
+                    Sql.CommandText = "insert into [cr_table18] (DOC_COMP, COMPANY, COMPRA, PTO, PRECIO, CANT, VR_3, OBSERV, USUARIO, ORDENPTOS, BODEGA) values(" & consec & ", @emp, " & val3.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", @camp4, 0, " & val5.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", 0, @camp1, @usu, " & CStr(i) & ", @camp17)"
                     Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = Trim(TB_10.Text)
                     Sql.Parameters.Add("@camp4", SqlDbType.VarChar).Value = c1
                     Sql.Parameters.Add("@camp17", SqlDbType.VarChar).Value = CB_45.Text
@@ -281,6 +284,7 @@ MERR:
                 ' Editing deletes every row of the document and re-inserts the list. Items removed
                 ' from the list therefore disappear, and rows record the modifying user and
                 ' getdate() instead of USUARIO.
+                Sql.Transaction = datConnection.BeginTransaction()
                 Sql.CommandText = "Delete from [cr_table18] where DOC_COMP = @camp2 AND COMPANY = @emp"
                 Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = TextBox52.Text
                 Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
@@ -304,7 +308,7 @@ MERR:
                         recSet.Close()
                     End If
                     Me.Text = ".......INSERTING DATA TABLA18......"
-                    Sql.CommandText = "insert into [cr_table18] (DOC_COMP, COMPANY, COMPRA, PTO, PRECIO, CANT, VR_3, OBSERV, [USER MODIFIC],[NOW MODIFI],ORDENPTOS, BODEGA) values(@camp2, @emp, " & val3.ToString & ", @camp4, 0, " & val5.ToString & ", 0, @camp1, @usu, getdate(), " & CStr(i) & ", @camp17)"
+                    Sql.CommandText = "insert into [cr_table18] (DOC_COMP, COMPANY, COMPRA, PTO, PRECIO, CANT, VR_3, OBSERV, [USER MODIFIC],[NOW MODIFI],ORDENPTOS, BODEGA) values(@camp2, @emp, " & val3.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", @camp4, 0, " & val5.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", 0, @camp1, @usu, getdate(), " & CStr(i) & ", @camp17)"
                     Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = Trim(TB_10.Text)
                     Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = TextBox52.Text
                     Sql.Parameters.Add("@camp4", SqlDbType.VarChar).Value = c1
@@ -316,6 +320,8 @@ MERR:
                     Sql.Parameters.Clear()
                     recSet.Close()
                 Next
+                Sql.Transaction.Commit()
+                Sql.Transaction = Nothing
 
                 datConnection.Close()
                 mensajefin = aviso19 & TextBox52.Text
@@ -338,6 +344,10 @@ MERR:
         If (recSet.IsClosed) = False Then
             recSet.Close()
         End If
+        If Sql.Transaction IsNot Nothing AndAlso Sql.Transaction.Connection IsNot Nothing Then
+            Sql.Transaction.Rollback()
+        End If
+        Sql.Transaction = Nothing
         If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
         End If
@@ -401,7 +411,7 @@ MERR:
                     c2 = rLbx_2.Items(i - 1).SubItems(2).Text
                     val1 = rLbx_2.Items(i - 1).SubItems(3).Text
                     c3 = rLbx_2.Items(i - 1).SubItems(4).Text
-                    Sql.CommandText = "insert into [cr_table8det_cr] (DOCUMENT, COMPANY, FACTURA, TIP_CONS, VR_1, USUARIO ) values(@camp6, @emp, @camp4, @camp5," & val1.ToString & ",@usu)"
+                    Sql.CommandText = "insert into [cr_table8det_cr] (DOCUMENT, COMPANY, FACTURA, TIP_CONS, VR_1, USUARIO ) values(@camp6, @emp, @camp4, @camp5," & val1.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",@usu)"
                     Sql.Parameters.Add("@camp4", SqlDbType.VarChar).Value = c1
                     Sql.Parameters.Add("@camp5", SqlDbType.VarChar).Value = c2
                     Sql.Parameters.Add("@camp6", SqlDbType.VarChar).Value = c3
@@ -423,6 +433,7 @@ MERR:
                 ' The delete uses the document from the first row's column 4, not TextBox52, so
                 ' all rows are expected to share that document.
                 c3 = rLbx_2.Items(0).SubItems(4).Text
+                Sql.Transaction = datConnection.BeginTransaction()
                 Sql.CommandText = "Delete from [cr_table8det_cr] where DOCUMENT = @camp6 AND COMPANY = @emp"
                 Sql.Parameters.Add("@camp6", SqlDbType.VarChar).Value = c3
                 Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
@@ -436,7 +447,7 @@ MERR:
                     c2 = rLbx_2.Items(i - 1).SubItems(2).Text
                     val1 = rLbx_2.Items(i - 1).SubItems(3).Text
                     c3 = rLbx_2.Items(i - 1).SubItems(4).Text
-                    Sql.CommandText = "insert into [cr_table8det_cr] (DOCUMENT, COMPANY, FACTURA, TIP_CONS, VR_1, USUARIO ) values(@camp6, @emp, @camp4, @camp5," & val1.ToString & ",@usu)"
+                    Sql.CommandText = "insert into [cr_table8det_cr] (DOCUMENT, COMPANY, FACTURA, TIP_CONS, VR_1, USUARIO ) values(@camp6, @emp, @camp4, @camp5," & val1.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",@usu)"
                     Sql.Parameters.Add("@camp4", SqlDbType.VarChar).Value = c1
                     Sql.Parameters.Add("@camp5", SqlDbType.VarChar).Value = c2
                     Sql.Parameters.Add("@camp6", SqlDbType.VarChar).Value = c3
@@ -447,6 +458,8 @@ MERR:
                     Sql.Parameters.Clear()
                     recSet.Close()
                 Next
+                Sql.Transaction.Commit()
+                Sql.Transaction = Nothing
                 datConnection.Close()
                 mensajefin = aviso19 & TextBox52.Text
             End If
@@ -468,6 +481,10 @@ MERR:
         If (recSet.IsClosed) = False Then
             recSet.Close()
         End If
+        If Sql.Transaction IsNot Nothing AndAlso Sql.Transaction.Connection IsNot Nothing Then
+            Sql.Transaction.Rollback()
+        End If
+        Sql.Transaction = Nothing
         If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
         End If
