@@ -12,6 +12,7 @@ Partial Public Class PEDIDO
     ''' </summary>
     Private Sub sav_cruce_pv()
         On Error GoTo fallo_down
+        Dim tran As SqlTransaction = Nothing
 
         If rLbx_2.Items.Count < 1 Then
             MsgBox(av_105, vbCritical)
@@ -102,6 +103,8 @@ Partial Public Class PEDIDO
                         c3 = rLbx_2.Items(0).SubItems(4).Text
                         c2 = rLbx_2.Items(0).SubItems(5).Text
 
+                        tran = datConnection.BeginTransaction()
+                        Sql.Transaction = tran
                         Sql.CommandText = "Delete from [cr_table19det_cr] where DOCUMENT = @camp3 AND COMPANY = @emp"
                         Sql.Parameters.Add("@camp3", SqlDbType.VarChar).Value = c3
                         Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
@@ -131,6 +134,9 @@ Partial Public Class PEDIDO
                             Sql.Parameters.Clear()
                             recSet.Close()
                         Next
+                        tran.Commit()
+                        Sql.Transaction = Nothing
+                        tran = Nothing
                         datConnection.Close()
                         mensajefin = aviso19 & TextBox52.Text
                     End If
@@ -159,6 +165,13 @@ fallo_down:
         If recSet.IsClosed = 0 Then
             recSet.Close()
         End If
+        If tran IsNot Nothing Then
+            If tran.Connection IsNot Nothing Then
+                tran.Rollback()
+            End If
+            Sql.Transaction = Nothing
+            tran = Nothing
+        End If
         If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
         End If
@@ -171,6 +184,7 @@ fallo_down:
     ''' </summary>
     Private Sub sav_Trasl()
         On Error GoTo fallo_down
+        Dim tran As SqlTransaction = Nothing
 
         If rLbx_2.Items.Count < 1 Then
             MsgBox(av_105, vbCritical)
@@ -178,7 +192,7 @@ fallo_down:
         End If
         If TB_4.Text = "" And TB_4.Visible = True Then
             MsgBox(aviso9 & " " & rLb_4.Text & " " & aviso10, vbCritical)
-            TB_5.Focus()
+            TB_4.Focus()
             Exit Sub
         End If
 
@@ -290,6 +304,8 @@ fallo_down:
                 ElseIf modific = "SI" And modificando = "S" Then
                     ' All lines under this number for the company are removed. The rows below are
                     ' then reinserted under the same TextBox52 number, not under consec.
+                    tran = datConnection.BeginTransaction()
+                    Sql.Transaction = tran
                     Sql.CommandText = "Delete from [cr_table20] where DOC_COMP = @camp2 AND COMPANY = @emp"
                     Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = TextBox52.Text
                     Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
@@ -321,6 +337,9 @@ fallo_down:
                         recSet.Close()
                     Next
 
+                    tran.Commit()
+                    Sql.Transaction = Nothing
+                    tran = Nothing
                     datConnection.Close()
                     mensajefin = aviso19 & TextBox52.Text
                 End If
@@ -345,6 +364,13 @@ fallo_down:
         Me.Text = titulo
         If recSet.IsClosed = 0 Then
             recSet.Close()
+        End If
+        If tran IsNot Nothing Then
+            If tran.Connection IsNot Nothing Then
+                tran.Rollback()
+            End If
+            Sql.Transaction = Nothing
+            tran = Nothing
         End If
         If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
