@@ -198,8 +198,8 @@ Partial Public Class PEDIDO
             Me.Cursor = Cursors.WaitCursor
             Me.Text = ".......RUN QUERY CONSEC......"
             ' IsNull makes the first document of a type get 1. For example, a stored consLocal of
-            ' 41 gives consec 42. This number is for display and printing only, and the INSERT
-            ' works it out again on the server.
+            ' 41 gives consec 42. The INSERT works the number out again on the server, and the
+            ' stored number then replaces this one for display and printing.
             Sql3.CommandText = "select IsNull(Max(consLocal),0) from [Consecutivos] where Company = @camp2 AND T_C = @camp1"
             Sql3.Parameters.Add("@camp1", SqlDbType.VarChar).Value = CB_39.Text
             Sql3.Parameters.Add("@camp2", SqlDbType.VarChar).Value = codempresa
@@ -416,6 +416,7 @@ Partial Public Class PEDIDO
                 Sql3.Parameters.Clear()
 
                 recSet3.Close()
+                consec = consec_id
                 mensajefin = aviso20 + consec.ToString
 
                 Me.Text = titulo
@@ -433,13 +434,13 @@ Partial Public Class PEDIDO
                     MsgBox("PREPARE LA IMPRESORA")
                     ' The text is compared with a number, so non-numeric text in CB_31 throws and
                     ' lands in error1.
-                    If CB_31.Text = 0 And (tipo_ico = "P" Or tipo_ico = "A") Then  ' DIRECTO A IMPRESORA
+                    If Val(CB_31.Text) = 0 And (tipo_ico = "P" Or tipo_ico = "A") Then  ' DIRECTO A IMPRESORA
                         'impresión local
                         consec_dialo1 = consec
                         imp_local()
                         datConnection3.Close()
                     Else
-                        If CB_31.Text = 0 And Mid(nit_puertocom, 1, 3) = "COM" Then
+                        If Val(CB_31.Text) = 0 And Mid(nit_puertocom, 1, 3) = "COM" Then
                             datConnection3.Close()
                             imp_et2()
                             imp_et2()
