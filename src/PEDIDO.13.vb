@@ -5,6 +5,7 @@ Imports System.Data.SqlClient
 Imports System.Drawing.Printing
 Imports System.Runtime.InteropServices
 Imports System.Security
+Imports System.Globalization
 Imports System.Data.Common
 Imports System.Net.Http
 Imports System.Net.Http.Headers
@@ -371,7 +372,7 @@ Partial Public Class PEDIDO
                 ' reset whatever the outcome. A response of "3" also clears the form.
                 If error_al_grabar = "S" Then
 
-                    Sql.CommandText = "exec [spProcedimiento183] @camp1, @camp2, " & valtotal.ToString & "," & rLbx_2.Items.Count.ToString & ", @camp3, @camp4, '2'"
+                    Sql.CommandText = "exec [spProcedimiento183] @camp1, @camp2, " & valtotal.ToString(CultureInfo.InvariantCulture) & "," & rLbx_2.Items.Count.ToString & ", @camp3, @camp4, '2'"
 
                     Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = codempresa
                     Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = usuario
@@ -558,12 +559,12 @@ Partial Public Class PEDIDO
                     MsgBox("PREPARE LA IMPRESORA")
                     ' Both tests compare CB_31 numerically with 0, which is the non-credit case.
                     ' For "COM" installations the label routine runs twice.
-                    If CB_31.Text = 0 And (tipo_ico = "P" Or tipo_ico = "A") Then
+                    If Val(CB_31.Text) = 0 And (tipo_ico = "P" Or tipo_ico = "A") Then
                         consec_dialo1 = consec
                         Call imp()
                         datConnection.Close()
                     Else
-                        If CB_31.Text = 0 And Mid(nit_puertocom, 1, 3) = "COM" Then
+                        If Val(CB_31.Text) = 0 And Mid(nit_puertocom, 1, 3) = "COM" Then
                             datConnection.Close()
                             Call imp_et2()
                             Call imp_et2()
@@ -591,7 +592,7 @@ Partial Public Class PEDIDO
                     Me.fecha_pago = Lb_3.Text
 
                     Me.Text = ".......UPDATING DATA TABLE7......"
-                    Sql.CommandText = "exec [spProcedimiento122_W] @camp2, @camp6, " & pagtotal.ToString & ", " & porc_iva.ToString & "," & val2.ToString & ", @camp7, @camp4, @camp1, @camp3, " & rte_fte.ToString & ", " & rte_iva.ToString & ", @camp8, '" & Format(fecha_pago, "yyyy/MM/dd") & "', " & val10_dcto.ToString & ", @camp14, 'venta', @camp17, @camp18"
+                    Sql.CommandText = "exec [spProcedimiento122_W] @camp2, @camp6, " & pagtotal.ToString(CultureInfo.InvariantCulture) & ", " & porc_iva.ToString(CultureInfo.InvariantCulture) & "," & val2.ToString(CultureInfo.InvariantCulture) & ", @camp7, @camp4, @camp1, @camp3, " & rte_fte.ToString(CultureInfo.InvariantCulture) & ", " & rte_iva.ToString(CultureInfo.InvariantCulture) & ", @camp8, '" & Format(fecha_pago, "yyyy/MM/dd") & "', " & val10_dcto.ToString(CultureInfo.InvariantCulture) & ", @camp14, 'venta', @camp17, @camp18"
                     Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = Trim(TB_10.Text)
                     Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = TextBox52.Text
                     Sql.Parameters.Add("@camp3", SqlDbType.VarChar).Value = CB_30.Text
@@ -666,7 +667,7 @@ Partial Public Class PEDIDO
                             End If
                             Me.Text = ".......INSERTING DATA TABLA7DET......"
 
-                            Sql.CommandText = "insert into [cr_table7det] (DOCUMENT, COMPANY, APTO, PTO, VALOR1, VALOR2, VALOR3, VALOR4, VALOR5, VALOR6, VALOR7, DATO1, DATO2, FECHA_ENTREGA, ORDENPTOS, [IVA_PTO]) values(@camp1, @camp2, @camp3, @camp4, " & val5.ToString & ", " & val1.ToString & ", " & val2.ToString & ", " & val3.ToString & ", " & val6.ToString & ", " & 0 & ", " & val4.ToString & ", ''," & "@camp5, '" & Format(fecha_pago, "yyyy/MM/dd") & "', " & pto.ToString & ", " & val7.ToString & ")"
+                            Sql.CommandText = "insert into [cr_table7det] (DOCUMENT, COMPANY, APTO, PTO, VALOR1, VALOR2, VALOR3, VALOR4, VALOR5, VALOR6, VALOR7, DATO1, DATO2, FECHA_ENTREGA, ORDENPTOS, [IVA_PTO]) values(@camp1, @camp2, @camp3, @camp4, " & Convert.ToString(val5, CultureInfo.InvariantCulture) & ", " & Convert.ToString(val1, CultureInfo.InvariantCulture) & ", " & Convert.ToString(val2, CultureInfo.InvariantCulture) & ", " & Convert.ToString(val3, CultureInfo.InvariantCulture) & ", " & Convert.ToString(val6, CultureInfo.InvariantCulture) & ", " & 0 & ", " & Convert.ToString(val4, CultureInfo.InvariantCulture) & ", ''," & "@camp5, '" & Format(fecha_pago, "yyyy/MM/dd") & "', " & pto.ToString & ", " & Convert.ToString(val7, CultureInfo.InvariantCulture) & ")"
                             Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = consec_id.ToString
                             Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = codempresa
                             Sql.Parameters.Add("@camp3", SqlDbType.VarChar).Value = Lb_12.Text
