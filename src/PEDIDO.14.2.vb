@@ -146,7 +146,7 @@ Partial Public Class PEDIDO
                     val4 = rLbx_2.Items(i - 1).SubItems(3).Text
                     val5 = rLbx_2.Items(i - 1).SubItems(4).Text
                     Text = ".......INSERTING DATA TABLA29DET......"
-                    Sql.CommandText = "insert into [cr_table29det] (DOCUMENT, COMPANY, PTO, DESCR, CANT, PRECIO, VALOR3) values(" & consec_id & ", @emp, @camp3, @camp4, " & val4.ToString & ", " & val5.ToString & ", 0" & ")"
+                    Sql.CommandText = "insert into [cr_table29det] (DOCUMENT, COMPANY, PTO, DESCR, CANT, PRECIO, VALOR3) values(" & consec_id & ", @emp, @camp3, @camp4, " & val4.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & val5.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", 0" & ")"
                     Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
                     Sql.Parameters.Add("@camp3", SqlDbType.VarChar).Value = c1
                     Sql.Parameters.Add("@camp4", SqlDbType.VarChar).Value = c2
