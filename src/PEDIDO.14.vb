@@ -1,6 +1,7 @@
 Option Compare Text
 Imports Microsoft.Office.Interop
 Imports System.Data.SqlClient
+Imports System.Globalization
 Imports System.Drawing.Printing
 Imports Excel = Microsoft.Office.Interop.Excel
 Imports System.Text.Json
@@ -29,12 +30,15 @@ Partial Public Class PEDIDO
                 val4 = rLbx_2.Items(i - 1).SubItems(6).Text
                 val5 = rLbx_2.Items(i - 1).SubItems(8).Text
                 val6 = rLbx_2.Items(i - 1).SubItems(10).Text
+                c2 = ""
                 If Mid(ParametrosAndroid, 2, 1) = "1" Then
                     val7 = rLbx_2.Items(i - 1).SubItems(11).Text
                 Else
                     val7 = 0
                 End If
             Else
+                val1 = 0
+                val2 = 0
                 val3 = 0
                 val4 = rLbx_2.Items(i - 1).SubItems(3).Text
                 val5 = rLbx_2.Items(i - 1).SubItems(4).Text
@@ -217,14 +221,14 @@ Partial Public Class PEDIDO
                         val7 = rLbx_2.Items(i - 1).SubItems(6).Text
                     End If
                     If i = 1 Then
-                        CampFinal = i.ToString & "~" & c1.ToString & "¬" & val5.ToString & "¬" & val1.ToString & "¬" & val2.ToString & "¬" & val3.ToString & "¬" & val6.ToString & "¬" & val4.ToString & "¬" & CB_30.Text & "¬" & Format(fecha_pago, "yyyy/MM/dd") & "¬" & "_" & "¬" & val7.ToString & "¬" & (i + 1).ToString & "~"
+                        CampFinal = i.ToString & "~" & c1.ToString & "¬" & val5.ToString(CultureInfo.InvariantCulture) & "¬" & val1.ToString(CultureInfo.InvariantCulture) & "¬" & val2.ToString(CultureInfo.InvariantCulture) & "¬" & val3.ToString(CultureInfo.InvariantCulture) & "¬" & val6.ToString(CultureInfo.InvariantCulture) & "¬" & val4.ToString(CultureInfo.InvariantCulture) & "¬" & CB_30.Text & "¬" & Format(fecha_pago, "yyyy/MM/dd") & "¬" & "_" & "¬" & val7.ToString(CultureInfo.InvariantCulture) & "¬" & (i + 1).ToString & "~"
                     Else
-                        CampFinal = CampFinal & c1.ToString & "¬" & val5.ToString & "¬" & val1.ToString & "¬" & val2.ToString & "¬" & val3.ToString & "¬" & val6.ToString & "¬" & val4.ToString & "¬" & CB_30.Text & "¬" & Format(fecha_pago, "yyyy/MM/dd") & "¬" & "_" & "¬" & val7.ToString & "¬" & (i + 1).ToString & "~"
+                        CampFinal = CampFinal & c1.ToString & "¬" & val5.ToString(CultureInfo.InvariantCulture) & "¬" & val1.ToString(CultureInfo.InvariantCulture) & "¬" & val2.ToString(CultureInfo.InvariantCulture) & "¬" & val3.ToString(CultureInfo.InvariantCulture) & "¬" & val6.ToString(CultureInfo.InvariantCulture) & "¬" & val4.ToString(CultureInfo.InvariantCulture) & "¬" & CB_30.Text & "¬" & Format(fecha_pago, "yyyy/MM/dd") & "¬" & "_" & "¬" & val7.ToString(CultureInfo.InvariantCulture) & "¬" & (i + 1).ToString & "~"
                     End If
                 Next
                 CampFinal = CampFinal & "¤¤" & rLbx_2.Items.Count.ToString
                 fecha_actual = Date.Now()
-                Sql.CommandText = "exec [spProcedimiento67] '" & codempresa & "'," & pagtotal.ToString & ",@camp1,'S','" & Mid(usuario, 1, 2) & "',@camp3,'',@camp6,@camp5,@camp2,@camp4,@camp7, '" & Format(fecha_actual, "yyyy-MM-dd") & "', " & val10_dcto.ToString & ", " & porc_iva.ToString & ",@camp17"
+                Sql.CommandText = "exec [spProcedimiento67] '" & codempresa & "'," & pagtotal.ToString(CultureInfo.InvariantCulture) & ",@camp1,'S','" & Mid(usuario, 1, 2) & "',@camp3,'',@camp6,@camp5,@camp2,@camp4,@camp7, '" & Format(fecha_actual, "yyyy-MM-dd") & "', " & val10_dcto.ToString(CultureInfo.InvariantCulture) & ", " & porc_iva.ToString(CultureInfo.InvariantCulture) & ",@camp17"
                 Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = Trim(TB_10.Text)
                 Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = TB_23.Text
                 Sql.Parameters.Add("@camp3", SqlDbType.VarChar).Value = CB_31.Text
@@ -253,13 +257,13 @@ Partial Public Class PEDIDO
                 If TB_7.Text <> "" And TB_7.Visible = True Then
                     val3 = CDbl(TB_7.Text)
                 Else
-                    val3 = CDbl(TB_7.Text)
+                    val3 = 0
                 End If
                 val3 = FormatNumber(val3, 2)
                 pagtotal = FormatNumber(pagtotal, 2)
                 val2 = FormatNumber(val2, 2)
                 Me.Text = ".......UPDATING DATA PEDIDOS......"
-                Sql.CommandText = "Update [cr_table22] Set  TOTAL_PED = " & pagtotal.ToString & ", VALT1 = " & porc_iva.ToString & ", VALT2 = " & val2.ToString & ", FORMA_PAGO = @camp3, CLIENTE = @camp6, [OBSERV] = @camp1, CAMPO1 = 'S', O_COMPRA = @camp2, ADRESS = @camp4, [NOW MODIFI] = getdate(), [USER MODIFIC] = '" & usuario & "', DCTO = " & val10_dcto.ToString & " WHERE DOCUMENT = '" & consec_id.ToString & "' AND COMPANY = '" & codempresa & "'"
+                Sql.CommandText = "Update [cr_table22] Set  TOTAL_PED = " & CDbl(pagtotal).ToString(CultureInfo.InvariantCulture) & ", VALT1 = " & CDbl(porc_iva).ToString(CultureInfo.InvariantCulture) & ", VALT2 = " & CDbl(val2).ToString(CultureInfo.InvariantCulture) & ", FORMA_PAGO = @camp3, CLIENTE = @camp6, [OBSERV] = @camp1, CAMPO1 = 'S', O_COMPRA = @camp2, ADRESS = @camp4, [NOW MODIFI] = getdate(), [USER MODIFIC] = '" & usuario & "', DCTO = " & CDbl(val10_dcto).ToString(CultureInfo.InvariantCulture) & " WHERE DOCUMENT = '" & consec_id.ToString & "' AND COMPANY = '" & codempresa & "'"
                 Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = Trim(TB_10.Text)
                 Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = TB_23.Text
                 Sql.Parameters.Add("@camp3", SqlDbType.VarChar).Value = CB_31.Text
