@@ -26,7 +26,7 @@ Partial Public Class PEDIDO
             Exit Sub
         End If
         ' CB_30 is required only when CB_31 is visible and its text reads as zero.
-        If CB_31.Text = 0 And CB_31.Visible = True Then
+        If CB_31.Visible = True AndAlso CB_31.Text = 0 Then
             If CB_30.Text = "" And CB_30.Visible = True Then
                 MsgBox(aviso9 + " " + rLb_30.Text + " " + aviso10, MsgBoxStyle.Critical)
                 CB_30.Focus()
@@ -221,7 +221,7 @@ Partial Public Class PEDIDO
                 End While
                 CampFinal = CampFinal + "¤¤" + rLbx_2.Items.Count.ToString
 
-                Sql.CommandText = "exec [spProcedimiento53] @emp,@camp3, '0',@prov,@camp5,@camp6,@camp1," & valtotal.ToString & ",@camp2, " & porc_iva.ToString & ", @usu, @campfin," & rte_fte.ToString & ", " & rte_iva.ToString & ", '" & Format(fecha_pago, "yyyy/MM/dd") & "', @camp17, @camp18"
+                Sql.CommandText = "exec [spProcedimiento53] @emp,@camp3, '0',@prov,@camp5,@camp6,@camp1," & Convert.ToString(valtotal, System.Globalization.CultureInfo.InvariantCulture) & ",@camp2, " & Convert.ToString(porc_iva, System.Globalization.CultureInfo.InvariantCulture) & ", @usu, @campfin," & Convert.ToString(rte_fte, System.Globalization.CultureInfo.InvariantCulture) & ", " & Convert.ToString(rte_iva, System.Globalization.CultureInfo.InvariantCulture) & ", '" & Format(fecha_pago, "yyyy/MM/dd") & "', @camp17, @camp18"
 
                 Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = Trim(TB_10.Text)
                 Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = TB_40.Text
@@ -326,7 +326,7 @@ Partial Public Class PEDIDO
                         val5 = rLbx_2.Items(i - 1).SubItems(4).Text
                         ' Unlike the insert path, the share is always computed here, with no
                         ' threshold on TB_1, and it is rounded to 2 decimals.
-                        val9 = FormatNumber(CDbl(TB_1.Text) * val5 / CDbl(Lb_15.Text), 2)
+                        val9 = FormatNumber(val3 * val5 / CDbl(Lb_15.Text), 2, , , TriState.False)
                         Me.Text = ".......INSERTING DATA TABLA16DET......"
                         Sql.CommandText = "insert into [cr_table16det] (DOCUMENT, COMPANY, PTO, CANT, PRECIO, VALOR3) values(@doc, @emp, @pto, " & val4.ToString & ", " & val5.ToString & ", " & val9.ToString & ")"
                         Sql.Parameters.Add("@doc", SqlDbType.VarChar).Value = consec_id
