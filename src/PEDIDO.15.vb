@@ -17,6 +17,7 @@ Partial Public Class PEDIDO
         ' Any runtime error, including a quantity or price that cannot convert to Double, jumps to
         ' the handler. It clears parameters, closes the reader and connection, and restores cursor
         ' and title.
+        Dim transDet As SqlTransaction = Nothing
         On Error GoTo findeverifycontrolnumero
 
         ' verduplicado fills duplicado, which is only checked once the item list is known not to
@@ -163,7 +164,7 @@ Partial Public Class PEDIDO
 
                     Me.Text = ".......INSERTING DATA TABLA29DET......"
 
-                    Sql.CommandText = "insert into [cr_table29det] (DOCUMENT, COMPANY, PTO, DESCR, CANT, PRECIO, VALOR3) values(" + consec_id + ", @emp, @camp3, @camp4, " + val4.ToString + ", " + val5.ToString + ", 0)"
+                    Sql.CommandText = "insert into [cr_table29det] (DOCUMENT, COMPANY, PTO, DESCR, CANT, PRECIO, VALOR3) values(" + consec_id + ", @emp, @camp3, @camp4, " + val4.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + val5.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", 0)"
                     Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
                     Sql.Parameters.Add("@camp3", SqlDbType.VarChar).Value = c1
                     Sql.Parameters.Add("@camp4", SqlDbType.VarChar).Value = c2
@@ -198,6 +199,8 @@ Partial Public Class PEDIDO
                     mensajefin = av_335
                 ElseIf modific = "SI" And modificando = "S" Then
                     Me.Text = ".......UPDATING DATA TABLE29......"
+                    transDet = datConnection.BeginTransaction()
+                    Sql.Transaction = transDet
 
                     ' consec_id is not assigned on this path. It must already hold the DOCUMENT of
                     ' the order being edited.
@@ -231,7 +234,7 @@ Partial Public Class PEDIDO
 
                         Me.Text = ".......INSERTING DATA TABLA16DET......"
 
-                        Sql.CommandText = "insert into [cr_table29det] (DOCUMENT, COMPANY, PTO, DESCR, CANT, PRECIO, VALOR3) values(" + consec_id + ", @emp, @camp3, @camp4, " + val4.ToString + ", " + val5.ToString + ", 0)"
+                        Sql.CommandText = "insert into [cr_table29det] (DOCUMENT, COMPANY, PTO, DESCR, CANT, PRECIO, VALOR3) values(" + consec_id + ", @emp, @camp3, @camp4, " + val4.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + val5.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", 0)"
                         Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
                         Sql.Parameters.Add("@camp3", SqlDbType.VarChar).Value = c1
                         Sql.Parameters.Add("@camp4", SqlDbType.VarChar).Value = c2
@@ -243,6 +246,9 @@ Partial Public Class PEDIDO
 
                     Next
 
+                    transDet.Commit()
+                    transDet = Nothing
+                    Sql.Transaction = Nothing
                     datConnection.Close()
 
                     mensajefin = aviso19 + TextBox52.Text
@@ -265,6 +271,8 @@ findeverifycontrolnumero:
         Me.Text = titulo
         Sql.Parameters.Clear()
         If recSet.IsClosed = False Then recSet.Close()
+        If Not transDet Is Nothing AndAlso Not transDet.Connection Is Nothing Then transDet.Rollback()
+        transDet = Nothing : Sql.Transaction = Nothing
         If datConnection.State = ConnectionState.Open Then datConnection.Close()
         MsgBox("error " & Err.Description)
     End Sub
