@@ -22,7 +22,7 @@ Partial Public Class PEDIDO
         End If
         ' Comparing the text with 0 converts it to a number, and non-numeric text raises an error
         ' that goes to p.
-        If CB_31.Text = 0 And CB_31.Visible = True Then
+        If CB_31.Visible = True AndAlso CB_31.Text = 0 Then
             If CB_30.Text = "" And CB_30.Visible = True Then
                 MsgBox(aviso9 + " " + rLb_30.Text + " " + aviso10, MsgBoxStyle.Critical)
                 CB_30.Focus()
@@ -195,9 +195,9 @@ Partial Public Class PEDIDO
                     val4 = rLbx_2.Items(item - 1).SubItems(3).Text
                     val5 = rLbx_2.Items(item - 1).SubItems(4).Text
                     ' c2 is zero when TB_1 is under 1000; otherwise it is TB_1 * price / Lb_15.
-                    ' For example, 2000 * 50 / 400 = 250. TB_1 must be numeric here, or the error
-                    ' goes to handler p.
-                    If CDbl(TB_1.Text) < 1000 Then c2 = 0 Else c2 = CDbl(TB_1.Text) * val5 / CDbl(Lb_15.Text)
+                    ' For example, 2000 * 50 / 400 = 250. TB_1 must be empty or numeric here, or
+                    ' the error goes to handler p.
+                    If TB_1.Text = "" OrElse CDbl(TB_1.Text) < 1000 Then c2 = 0 Else c2 = CDbl(TB_1.Text) * val5 / CDbl(Lb_15.Text)
                     If item = 1 Then
 
                         ' Lines are packed as code¬quantity¬price¬c2¬next index~, with the first
@@ -307,7 +307,7 @@ Partial Public Class PEDIDO
                             val5 = rLbx_2.Items(item - 1).SubItems(4).Text
                             ' The value is rounded to 2 decimals, and unlike the new-purchase path
                             ' there is no 1000 threshold.
-                            val9 = FormatNumber(CDbl(TB_1.Text) * val5 / CDbl(Lb_15.Text), 2)
+                            val9 = FormatNumber(val3 * val5 / CDbl(Lb_15.Text), 2)
                             Me.Text = ".......INSERTING DATA TABLA16DET......"
 
                             Sql.CommandText = "insert into [cr_table16det] (DOCUMENT, COMPANY, PTO, CANT, PRECIO, VALOR3) values(@doc, @emp, @pto, " + val4.ToString + ", " + val5.ToString + ", " + val9.ToString + ")"
