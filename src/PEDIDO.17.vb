@@ -242,16 +242,16 @@ Partial Class PEDIDO
                         ' line number and "~", after a leading "1~". After the loop, "¤¤" and the
                         ' line count are appended. Two lines give "1~A¬…¬2~B¬…¬3~¤¤2".
                         If cont = 1 Then
-                            ' Numbers go through ToString with the current culture, so their
-                            ' decimal separator follows the machine's regional settings.
-                            CampFinal = cont.ToString & "~" & c1.ToString & "¬" & val4.ToString & "¬" & c2.ToString & "¬" & val1.ToString & "¬" & val2.ToString & "¬" & val3.ToString & "¬" & c3.ToString & "¬" & c4.ToString & "¬" & (cont + 1).ToString & "~"
+                            ' Numbers are written with a decimal point whatever the machine's
+                            ' regional settings, as the procedure casts them to FLOAT.
+                            CampFinal = cont.ToString & "~" & c1.ToString & "¬" & val4.ToString(System.Globalization.CultureInfo.InvariantCulture) & "¬" & c2.ToString & "¬" & val1.ToString(System.Globalization.CultureInfo.InvariantCulture) & "¬" & val2.ToString(System.Globalization.CultureInfo.InvariantCulture) & "¬" & val3.ToString(System.Globalization.CultureInfo.InvariantCulture) & "¬" & c3.ToString & "¬" & c4.ToString & "¬" & (cont + 1).ToString & "~"
                         Else
-                            CampFinal = CampFinal & c1.ToString & "¬" & val4.ToString & "¬" & c2.ToString & "¬" & val1.ToString & "¬" & val2.ToString & "¬" & val3.ToString & "¬" & c3.ToString & "¬" & c4.ToString & "¬" & (cont + 1).ToString & "~"
+                            CampFinal = CampFinal & c1.ToString & "¬" & val4.ToString(System.Globalization.CultureInfo.InvariantCulture) & "¬" & c2.ToString & "¬" & val1.ToString(System.Globalization.CultureInfo.InvariantCulture) & "¬" & val2.ToString(System.Globalization.CultureInfo.InvariantCulture) & "¬" & val3.ToString(System.Globalization.CultureInfo.InvariantCulture) & "¬" & c3.ToString & "¬" & c4.ToString & "¬" & (cont + 1).ToString & "~"
                         End If
                     Next
                     CampFinal = CampFinal & "¤¤" & Me.rrLbx_5.Items.Count.ToString
 
-                    Sql.CommandText = "exec [spProcedimiento192] @emp,0, " & rte_fte.ToString & ",@camp7,@camp5,@camp6,@camp1," & pagtotal.ToString & ",@camp2, " & porc_iva.ToString & ", @usr, @campfin,@camp15, '" & Format(fecha_pago, "yyyy/MM/dd") & "', @camp17, @camp18, @camp19"
+                    Sql.CommandText = "exec [spProcedimiento192] @emp,0, " & rte_fte.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",@camp7,@camp5,@camp6,@camp1," & pagtotal.ToString(System.Globalization.CultureInfo.InvariantCulture) & ",@camp2, " & porc_iva.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", @usr, @campfin,@camp15, '" & Format(fecha_pago, "yyyy/MM/dd") & "', @camp17, @camp18, @camp19"
                     Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
                     Sql.Parameters.Add("@usr", SqlDbType.VarChar).Value = usuario
                     Sql.Parameters.Add("@campfin", SqlDbType.VarChar).Value = CampFinal
@@ -324,7 +324,7 @@ Partial Class PEDIDO
                     mensajefin = av_335
                 ElseIf modific = "SI" And modificando = "S" Then
                     Me.Text = ".......UPDATING DATA TABLE17......"
-                    Sql.CommandText = "Update [cr_table17] Set Vr_2 = " & rte_fte.ToString & ", PROVEEDOR = @prov, [OBSERV] = @camp1, IVA = " & porc_iva.ToString & ", TIPO_AJUSTE_NOMINA = @camp15, TOTAL_ND = " & pagtotal.ToString & ", FECHA_FRA = '" & Format(fecha_pago, "yyyy/MM/dd") & "', PAGO = @camp3, [USER MODIFIC] = @usr, P_VERS_MODIF = @camp17, [NOW MODIFI] = getdate() WHERE DOCUMENT = @docid AND COMPANY = @emp"
+                    Sql.CommandText = "Update [cr_table17] Set Vr_2 = " & rte_fte.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", PROVEEDOR = @prov, [OBSERV] = @camp1, IVA = " & porc_iva.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", TIPO_AJUSTE_NOMINA = @camp15, TOTAL_ND = " & pagtotal.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", FECHA_FRA = '" & Format(fecha_pago, "yyyy/MM/dd") & "', PAGO = @camp3, [USER MODIFIC] = @usr, P_VERS_MODIF = @camp17, [NOW MODIFI] = getdate() WHERE DOCUMENT = @docid AND COMPANY = @emp"
                     Sql.Parameters.Add("@prov", SqlDbType.VarChar).Value = Lb_12.Text
                     Sql.Parameters.Add("@usr", SqlDbType.VarChar).Value = usuario
                     ' consec_id is not assigned on this path, so it must already hold the id of
@@ -360,7 +360,7 @@ Partial Class PEDIDO
 
                         Me.Text = ".......INSERTING DATA TABLA17DET......"
 
-                        Sql.CommandText = "insert into [cr_table17det3] (DOCUMENT,COMPANY,FACTURA,CUENTA,VR_1,OBSERV) values(@docid, @emp, @camp2, @cuenta, " & val4.ToString & ", @obs)"
+                        Sql.CommandText = "insert into [cr_table17det3] (DOCUMENT,COMPANY,FACTURA,CUENTA,VR_1,OBSERV) values(@docid, @emp, @camp2, @cuenta, " & val4.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", @obs)"
                         Sql.Parameters.Add("@docid", SqlDbType.VarChar).Value = consec_id
                         Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
                         Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = FraPV
