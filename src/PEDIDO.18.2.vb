@@ -112,6 +112,7 @@ Partial Public Class PEDIDO
                     MsgBox(" MODIFICADO CORRECTAMENTE EL PRESTAMO: " & recSet.Item(0).ToString, MsgBoxStyle.Information, "POS Mobile")
                 Else : MsgBox("PRESTAMO NO SE MODIFICO", MsgBoxStyle.Critical, "POS Mobile")
                 End If
+                recSet.Close()
             End If
             ' The form is cleared after any confirmed path, including one that saved nothing.
             limpiar()
