@@ -226,10 +226,6 @@ erro:
         Dim Subject As String = ""
         ' Any other nameform leaves Subject and Body empty, and the mail is still sent.
         If nameform = "FACTURA" Then
-            Body = Module1.aviso3 + Chr(13) + Chr(10) +
-                     Module1.aviso4 + titulo_mail + " " + CB_39.Text + dctotoprint.ToString + Module1.aviso8 + Chr(13) + Chr(10) +
-                     Module1.aviso5 + Chr(13) + Chr(10) +
-                     Module1.aviso7 + Chr(13) + Chr(10) + Chr(13) + Chr(10) + "CysaRio"
             ' A filled TextBox52 (an existing document) supplies the number, otherwise
             ' consec_dialo1 is used. TextBox52 must hold an integer, because dctotoprint is an
             ' Integer.
@@ -238,28 +234,32 @@ erro:
             Else
                 dctotoprint = TextBox52.Text
             End If
+            Body = Module1.aviso3 + Chr(13) + Chr(10) +
+                     Module1.aviso4 + titulo_mail + " " + CB_39.Text + dctotoprint.ToString + Module1.aviso8 + Chr(13) + Chr(10) +
+                     Module1.aviso5 + Chr(13) + Chr(10) +
+                     Module1.aviso7 + Chr(13) + Chr(10) + Chr(13) + Chr(10) + "CysaRio"
             Subject = titulo_mail + " " + CB_39.Text + dctotoprint.ToString + " " + namefra_mail
         ElseIf nameform = "NC" Then
+            If TextBox52.Text = "" Then
+                dctotoprint = consec_dialo1
+            Else
+                dctotoprint = TextBox52.Text
+            End If
             Body = Module1.aviso3 + Chr(13) + Chr(10) +
                      Module1.aviso4 + " Nota Crédito N° " + dctotoprint.ToString + Module1.aviso8 + Chr(13) + Chr(10) +
                      Module1.aviso5 + Chr(13) + Chr(10) +
                      Module1.aviso7 + Chr(13) + Chr(10) + Chr(13) + Chr(10) + "CysaRio"
+            Subject = "Nota Crédito N° " + dctotoprint.ToString + " " + namefra_mail
+        ElseIf nameform = "NDE" Then
             If TextBox52.Text = "" Then
                 dctotoprint = consec_dialo1
             Else
                 dctotoprint = TextBox52.Text
             End If
-            Subject = "Nota Crédito N° " + dctotoprint.ToString + " " + namefra_mail
-        ElseIf nameform = "NDE" Then
             Body = Module1.aviso3 + Chr(13) + Chr(10) +
                      Module1.aviso4 + " Nota Débito N° " + dctotoprint.ToString + Module1.aviso8 + Chr(13) + Chr(10) +
                      Module1.aviso5 + Chr(13) + Chr(10) +
                      Module1.aviso7 + Chr(13) + Chr(10) + Chr(13) + Chr(10) + "CysaRio"
-            If TextBox52.Text = "" Then
-                dctotoprint = consec_dialo1
-            Else
-                dctotoprint = TextBox52.Text
-            End If
             Subject = "Nota Débito N° " + dctotoprint.ToString + " " + namefra_mail
         ElseIf nameform = "COBRO" Then
             Body = Module1.aviso31 + valtotal.ToString + Chr(13) + Chr(10) + Chr(13) + Chr(10) +
@@ -277,7 +277,7 @@ erro:
             ' Integer.Parse throws on an empty or non-numeric port. This method has no handler, so
             ' the exception reaches the caller.
             Dim Port1 As Integer = Integer.Parse(puerto_mail_1)
-            Dim mail As New MailMessage()
+            Using mail As New MailMessage()
             smtcl.UseDefaultCredentials = False
             mail.From = New MailAddress(Mail_From)
             mail.Priority = MailPriority.High
@@ -309,6 +309,7 @@ erro:
             ' Disposing the attachments releases the file handles, so the attachment files can be
             ' rewritten or deleted afterwards.
             mail.Attachments.Dispose()
+            End Using
         End Using
     End Sub
 
@@ -381,7 +382,7 @@ erro:
         ElseIf nameform = "PEDIDO" And codempresa = "CR020" Then
             For i = 0 To rLbx_2.Items.Count
                 For n = i + 1 To rLbx_2.Items.Count
-                    If rLbx_2.Items(n - 1).SubItems(1).Text + rLbx_2.Items(n - 1).SubItems(6).Text = 0.0 Then
+                    If rLbx_2.Items(n - 1).SubItems(6).Text = 0.0 Then
                         duplicado = "SIN_IVA"
                     End If
                 Next
