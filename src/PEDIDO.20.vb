@@ -218,10 +218,9 @@ FALSO:
             titulo_pdf = "Recibo de Pago N° " + dctotoprint.ToString + " Valor acentado " + valtotal.ToString + " " + empresa
         End If
 
-        Using smtp As New SmtpClient
-            ' Integer.Parse throws on an empty or non-numeric port before any message is built.
+        Using smtp As New SmtpClient, mail As New MailMessage()
+            ' Integer.Parse throws on an empty or non-numeric port before the message is filled.
             Dim smtpPort As Integer = Integer.Parse(puerto_mail_1)
-            Dim mail As New MailMessage()
 
             smtp.UseDefaultCredentials = False
             'crear mensaje
@@ -237,9 +236,9 @@ FALSO:
             ' Both PDFs are required, and each Attachment opens its file, so a missing file throws
             ' here.
             attachment = New System.Net.Mail.Attachment(NombreArchivo)
+            mail.Attachments.Add(attachment)
             Dim attachment2 As System.Net.Mail.Attachment
             attachment2 = New System.Net.Mail.Attachment(NombreArchivo2)
-            mail.Attachments.Add(attachment)
             mail.Attachments.Add(attachment2)
 
             smtp.Host = smtpHost
@@ -324,7 +323,7 @@ FALSO:
         ElseIf nameform = "PEDIDO" And codempresa = "CR020" Then
             For u As Integer = 0 To rLbx_2.Items.Count
                 For i As Integer = u + 1 To rLbx_2.Items.Count
-                    If 0 = CDbl(rLbx_2.Items(i - 1).SubItems(1).Text + rLbx_2.Items(i - 1).SubItems(6).Text) Then
+                    If 0 = CDbl(rLbx_2.Items(i - 1).SubItems(6).Text) Then
                         duplicado = "SIN_IVA"
                     End If
                 Next
