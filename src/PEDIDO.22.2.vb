@@ -111,6 +111,7 @@ Partial Public Class PEDIDO
         If hab_server_local = "S" Then
             datConnection3.ConnectionString = "data source = " & ruta_local & "; initial catalog =master; user id = " & user_local & "; password = " & passw_ser_local
             datConnection3.Open()
+            Try
             Sql3.CommandText = "Select T_C, IVA from Consecutivos where COMPANY = @camp1"
             Sql3.Parameters.Clear()
             Sql3.Parameters.Add("@camp1", SqlDbType.VarChar).Value = codempresa
@@ -128,8 +129,12 @@ Partial Public Class PEDIDO
             ' porc_iva is read back from the formatted text, so it keeps only two decimals, e.g.
             ' 19.005 shows as "19.01" and is stored as that.
             porc_iva = TB_7.Text
-            recSet3.Close()
-            datConnection3.Close()
+            Finally
+                If recSet3 IsNot Nothing AndAlso Not recSet3.IsClosed Then
+                    recSet3.Close()
+                End If
+                datConnection3.Close()
+            End Try
             ' cargados stays False while the lists are being filled and is set True only after
             ' they are complete.
             cargados = True
@@ -177,10 +182,10 @@ Partial Public Class PEDIDO
             If recSet.HasRows Then
                 Me.CB_39.Items.Clear()
                 While recSet.Read
-                    ' Types marked "E" or "D" in column 15 are left out of CB_39 and set porc_iva
-                    ' to 0 without touching TB_7.
+                    ' Types marked "E" or "D" in column 15 are left out of CB_39 and, while no type
+                    ' has been added yet, set porc_iva to 0 without touching TB_7.
                     If recSet(15) = "E" Or recSet(15) = "D" Then
-                        porc_iva = 0
+                        If CB_39.Items.Count = 0 Then porc_iva = 0
                     Else
                         CB_39.Items.Add(recSet(0))
                         CB_39.Text = recSet(0)
