@@ -64,6 +64,7 @@ Partial Public Class PEDIDO
         Sql.Parameters.Clear()
         Sql.Parameters.AddWithValue("@empresa", codempresa & "")
         Sql.Parameters.AddWithValue("@usuario", usuario & "")
+        Try
         recSet = Sql.ExecuteReader
         ' Sql is shared, so its parameters are cleared right after execution and none carry over
         ' to its next use.
@@ -79,8 +80,10 @@ Partial Public Class PEDIDO
         ' The blank entry is added even when no rows came back, so the list always ends with an
         ' empty choice.
         CB_39.Items.Add("")
-        recSet.Close()
-        DatConnection.Close()
+        Finally
+            If recSet IsNot Nothing AndAlso Not recSet.IsClosed Then recSet.Close()
+            If DatConnection.State = ConnectionState.Open Then DatConnection.Close()
+        End Try
         cargados = True
         ' The layout below runs only when CB_39 ends with text, which the loop sets from the last
         ' row. It shows again several controls hidden above, and it moves Lb_15 and rLb_15 away
@@ -369,6 +372,7 @@ Partial Public Class PEDIDO
         Sql.Parameters.Clear()
         Sql.Parameters.AddWithValue("@empresa", codempresa & "")
         Sql.Parameters.AddWithValue("@usuario", usuario & "")
+        Try
         recSet = Sql.ExecuteReader
         Sql.Parameters.Clear()
         If recSet.HasRows Then
@@ -383,8 +387,10 @@ Partial Public Class PEDIDO
             End While
         End If
         CB_39.Items.Add("")
-        recSet.Close()
-        DatConnection.Close()
+        Finally
+            If recSet IsNot Nothing AndAlso Not recSet.IsClosed Then recSet.Close()
+            If DatConnection.State = ConnectionState.Open Then DatConnection.Close()
+        End Try
         cargados = True
         ' Option Compare Text makes "e" match as well. In this mode rrLbx_5 takes the exact bounds
         ' of rLbx_2 and replaces it, and the percent, quantity and date fields are shown.
