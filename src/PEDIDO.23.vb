@@ -129,6 +129,7 @@ Partial Public Class PEDIDO
             datConnection3.ConnectionString = "data source = " & ruta_local & "; initial catalog =master; user id = " & user_local & "; password = " & passw_ser_local
 
             datConnection3.Open()
+            Try
             Sql3.CommandText = "Select T_C, IVA from Consecutivos where COMPANY = @emp"
             Sql3.Parameters.Clear()
             Sql3.Parameters.Add("@emp", SqlDbType.VarChar).Value = If(codempresa, "")
@@ -147,10 +148,12 @@ Partial Public Class PEDIDO
             ' Converts the formatted text back to a number, so porc_iva holds the rate as shown,
             ' e.g. "19.00" gives 19. With no rows it keeps whatever TB_7 held before this load.
             porc_iva = TB_7.Text
-            recSet3.Close()
-
-
-            datConnection3.Close()
+            Finally
+                If recSet3 IsNot Nothing AndAlso Not recSet3.IsClosed Then
+                    recSet3.Close()
+                End If
+                datConnection3.Close()
+            End Try
             cargados = True
 
             ' Comparing a String with Nothing in VB is also true for an empty string, so this
@@ -200,10 +203,10 @@ Partial Public Class PEDIDO
             If recSet.HasRows Then
                 CB_39.Items.Clear()
                 Do While recSet.Read
-                    ' Rows whose column 15 is "E" or "D" are never offered in CB_39, and they
-                    ' reset porc_iva to 0. TB_7 keeps the last rate shown.
+                    ' Rows whose column 15 is "E" or "D" are never offered in CB_39. Until a voucher
+                    ' type has been offered they reset porc_iva to 0. TB_7 keeps the last rate shown.
                     If recSet.Item(15) = "E" Or recSet.Item(15) = "D" Then
-                        porc_iva = 0
+                        If CB_39.Items.Count = 0 Then porc_iva = 0
                     Else
                         CB_39.Items.Add(recSet.Item(0))
                         CB_39.Text = recSet.Item(0)
