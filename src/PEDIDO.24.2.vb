@@ -20,9 +20,10 @@ Partial Public Class PEDIDO
                 ' The shared command is reused with @camp1 later, and adding that name again
                 ' without clearing would leave two parameters with the same name.
                 Sql.Parameters.Clear()
+                rLbx_1.Items.Clear()
+                Lb_19.Text = FormatNumber(0)
                 If recSet.HasRows Then
-                    rLbx_1.Items.Clear()
-                    Dim totsaldo As Integer
+                    Dim totsaldo As Double
                     While recSet.Read = True
                         ' Rows whose balance (column 2 minus columns 3 and 4) lies within -1 to 1
                         ' are hidden and left out of the total. For example, 1000 - 600 - 399.5 =
@@ -86,8 +87,8 @@ Partial Public Class PEDIDO
                     While recSet.Read
                         campos = campos & ", " & recSet(3)
                     End While
-                    recSet.Close()
                 End If
+                recSet.Close()
                 consulta = "Select " & campos & consultaini & orderbyfin
 
                 Sql.CommandText = consulta
@@ -247,8 +248,8 @@ Partial Public Class PEDIDO
                 While recSet.Read
                     campos = campos & ", " & recSet(3)
                 End While
-                recSet.Close()
             End If
+            recSet.Close()
             consulta = "Select " & campos & consultaini & orderbyfin
 
             Sql.CommandText = consulta
