@@ -151,7 +151,7 @@ vacio:
     Private Sub call_cuentxpag()
         On Error GoTo vacio
 
-        ' This path leaves the lists, cursor and title untouched and appends to rLbx_1.
+        ' This path leaves the cursor and title untouched and lists the supplier's rows anew.
         If t_cxp = "A" Then
             Dim saldaux1 As Double
             conexionppal()
@@ -160,6 +160,7 @@ vacio:
             Sql.Connection = datConnection
             recSet = Sql.ExecuteReader
             Sql.Parameters.Clear()
+            rLbx_1.Items.Clear()
             If recSet.HasRows Then
                 While recSet.Read
                     Dim insp As ListViewItem
@@ -183,10 +184,8 @@ vacio:
 
                     End If
                 End While
-                ' Lb_19 changes only when the procedure returns rows; otherwise it keeps its
-                ' previous value.
-                Lb_19.Text = FormatNumber(saldaux1, 2)
             End If
+            Lb_19.Text = FormatNumber(saldaux1, 2)
             recSet.Close()
             datConnection.Close()
             Exit Sub
@@ -223,8 +222,8 @@ vacio:
             End While
             ' This closing marker gives the last column an end position for its format.
             format_livt_v = format_livt_v & "*" + i.ToString
-            recSet.Close()
         End If
+        recSet.Close()
 
         ' If no parameter rows exist, campos, consultaini and orderbyfin keep the values from an
         ' earlier call.
@@ -316,6 +315,10 @@ vacio:
         Sql.Parameters.Clear()
         If recSet.IsClosed = False Then recSet.Close()
         If datConnection.State = 1 Then datConnection.Close()
+        If Me.Cursor = Cursors.WaitCursor Then
+            Me.Cursor = Cursors.Default
+            Me.Text = titulo
+        End If
         MsgBox("error " & Err.Description)
         Exit Sub
     End Sub
