@@ -92,8 +92,8 @@ fin:
             While recSet.Read()
                 campos = campos & ", " & recSet.Item(3)
             End While
-            recSet.Close()
         End If
+        recSet.Close()
         ' If no parameter rows were found, the query is built from whatever campos, consultaini
         ' and orderbyfin still hold from an earlier call.
         consulta = "Select " & campos & consultaini & orderbyfin
@@ -234,9 +234,9 @@ fin:
                     Lb_3.Text = Format(CDate(Lb_3.Text), "dd/MM/yyyy")
                 End If
             End If
-            ' This message is shown whether or not the user had permission; on the permitted path
+            ' This message is shown only when the user lacks permission; on the permitted path
             ' mensajefin is not set here.
-            MessageBox.Show(mensajefin, "CysaRio", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            If InStr(1, permisos, "11S") = 0 Then MessageBox.Show(mensajefin, "CysaRio", MessageBoxButtons.OK, MessageBoxIcon.Information)
         ElseIf nameform = "TRASLADO_C_B" Or nameform = "GASTO" Then
             If InStr(1, permisos, "47S") = 0 Then
                 mensajefin = av_100
