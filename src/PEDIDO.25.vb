@@ -20,9 +20,9 @@ Partial Public Class PEDIDO
             ' again without a duplicate name.
             Sql.Parameters.Clear()
             Dim Item1 As System.Windows.Forms.ListViewItem
-            Dim campT As Integer
+            Dim campT As Double
+            rLbx_1.Items.Clear()
             If recSet.HasRows Then
-                rLbx_1.Items.Clear()
                 While recSet.Read()
                     ' Only rows whose balance (column 2 minus columns 3 and 4) falls outside -1..1
                     ' are listed, so differences of a unit or less count as settled. For example,
@@ -42,8 +42,8 @@ Partial Public Class PEDIDO
                         campT = campT + recSet.Item(2) - recSet.Item(3) - recSet.Item(4)
                     End If
                 End While
-                Lb_19.Text = FormatNumber(campT, 2)
             End If
+            Lb_19.Text = FormatNumber(campT, 2)
             recSet.Close()
             datConnection.Close()
             Exit Sub
@@ -76,6 +76,7 @@ Partial Public Class PEDIDO
                 Loop
                 recSet.Close()
             End If
+            recSet.Close()
             ' If no definition rows exist, campos, consultaini and orderbyfin keep whatever a
             ' previous call left in them.
             consulta = "Select " & campos & consultaini & orderbyfin
@@ -226,6 +227,7 @@ error_handler:
             Loop
             recSet.Close()
         End If
+        recSet.Close()
         consulta = "Select " & campos & consultaini & orderbyfin
         Sql.CommandText = consulta
         Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = Lb_15.Text
