@@ -235,7 +235,6 @@ Partial Public Class PEDIDO
 
                         ElseIf tipo_ico = "A" And nameform = "FACTURA" And TB_8.Enabled = True Then
                             lvitems.SubItems.Add(FormatNumber(val4, 2))
-                            lvitems.SubItems.Add(FormatNumber(val5, 2))
                         ElseIf tipo_ico = "A" And nameform = "COMPRA" Then
                             val8 = val4
                             lvitems.SubItems.Add(FormatNumber(val4, 2))
@@ -275,7 +274,11 @@ Partial Public Class PEDIDO
                             If tipo_ico = "A" And nameform = "FACTURA" Then
                                 ' val8 holds the percentage saved when a row was added, not the
                                 ' current val4.
-                                rLbx_2.SelectedItems.Item(0).SubItems(3).Text = FormatNumber(val5 * (1 + val8 / 100), 2)
+                                If val8 < 0 Then
+                                    rLbx_2.SelectedItems.Item(0).SubItems(3).Text = FormatNumber(val5 / (1 + val8 / 100), 2)
+                                Else
+                                    rLbx_2.SelectedItems.Item(0).SubItems(3).Text = FormatNumber(val5 * (1 + val8 / 100), 2)
+                                End If
                             ElseIf tipo_ico = "A" And nameform = "COMPRA" Then
                                 rLbx_2.SelectedItems.Item(0).SubItems(3).Text = FormatNumber(val4, 2)
                             Else
