@@ -17,7 +17,7 @@ Partial Public Class PEDIDO
     Inherits System.Windows.Forms.Form
 
     Private Sub call_PrestamoXpagar()
-        Dim dsolow As Integer
+        Dim dsolow As Double
         On Error GoTo sal
         conexionppal()
         Sql.CommandText = "exec spProcedimiento97 @camp0, @camp1"
@@ -51,7 +51,7 @@ Partial Public Class PEDIDO
                     ' decimals, unlike the fixed 2 used in the other columns.
                     lbi.SubItems.Add(FormatNumber(Convert.ToInt32(recSet.Item(1)) - Convert.ToInt32(recSet.Item(2)), -1))
                     rLbx_1.Items.Add(lbi)
-                    ' This sum uses the unrounded amounts and is stored in an Integer, so Lb_19
+                    ' This sum uses the unrounded amounts and is stored in a Double, so Lb_19
                     ' can differ from the sum of the rounded differences shown per row.
                     dsolow = dsolow + recSet.Item(1) - recSet.Item(2)
 
@@ -106,6 +106,12 @@ sal:
                 campos = campos & ", " & recSet.Item(3)
             End While
             recSet.Close()
+        Else
+            recSet.Close()
+            datConnection.Close()
+            Me.Cursor = Cursors.Default
+            Me.Text = titulo
+            Exit Sub
         End If
         consulta = "Select " & campos & consultaini & orderbyfin
         Sql.CommandText = consulta
@@ -228,6 +234,8 @@ sal:
             ' Permission codes are matched as substrings of permisos. NC and NDE share "25S".
             If InStr(1, permisos, "11S") = 0 Then
                 mensajefin = av_100
+                ' The message shows whatever mensajefin holds. Only the denied path sets it here.
+                MessageBox.Show(mensajefin, "CysaRio", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Else
                 mynum = Lb_3.Text
                 ' CDate parses the current label with the regional settings, so the label must
@@ -244,11 +252,10 @@ sal:
                     End If
                 End If
             End If
-            ' The message shows whatever mensajefin holds. Only the denied path sets it here.
-            MessageBox.Show(mensajefin, "CysaRio", MessageBoxButtons.OK, MessageBoxIcon.Information)
         ElseIf nameform = "TRASLADO_C_B" Or nameform = "GASTO" Then
             If InStr(1, permisos, "47S") = 0 Then
                 mensajefin = av_100
+                MessageBox.Show(mensajefin, "CysaRio", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Else
                 mynum = Lb_3.Text
                 mynum = InputBox("NUEVA FECHA DEl AJUSTE O TRASLADO DE CAJA Y BANCOS", "CysaRio", Format(CDate(Lb_3.Text), "dd/MM/yyyy"))
@@ -261,10 +268,10 @@ sal:
                     End If
                 End If
             End If
-            MessageBox.Show(mensajefin, "CysaRio", MessageBoxButtons.OK, MessageBoxIcon.Information)
         ElseIf nameform = "NC" Then
             If InStr(1, permisos, "25S") = 0 Then
                 mensajefin = av_100
+                MessageBox.Show(mensajefin, "CysaRio", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Else
                 mynum = Lb_3.Text
                 mynum = InputBox("NUEVA FECHA DE NOTA CRÉDITO", "CysaRio", Format(CDate(Lb_3.Text), "dd/MM/yyyy"))
@@ -277,10 +284,10 @@ sal:
                     End If
                 End If
             End If
-            MessageBox.Show(mensajefin, "CysaRio", MessageBoxButtons.OK, MessageBoxIcon.Information)
         ElseIf nameform = "NDE" Then
             If InStr(1, permisos, "25S") = 0 Then
                 mensajefin = av_100
+                MessageBox.Show(mensajefin, "CysaRio", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Else
                 mynum = Lb_3.Text
                 mynum = InputBox("NUEVA FECHA DE NOTA DÉBITO", "CysaRio", Format(CDate(Lb_3.Text), "dd/MM/yyyy"))
@@ -293,7 +300,6 @@ sal:
                     End If
                 End If
             End If
-            MessageBox.Show(mensajefin, "CysaRio", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
 
     End Sub
