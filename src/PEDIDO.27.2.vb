@@ -218,7 +218,7 @@ Partial Public Class PEDIDO
                         rLbx_2.SelectedItems.Item(0).SubItems(4).Text = FormatNumber(val4, 2) 'VALOR SIN IVA
                         rLbx_2.SelectedItems.Item(0).SubItems(5).Text = FormatNumber(val5, 2) 'VALOR + IVA
                         If CB_39.Visible = True Then
-                            rLbx_2.SelectedItems.Item(0).SubItems(7).Text = CB_39.Text '% IVA
+                            rLbx_2.SelectedItems.Item(0).SubItems(6).Text = CB_39.Text '% IVA
                         End If
                         Lb_15.Text = ""
                         TB_1.Text = ""
@@ -325,7 +325,6 @@ Partial Public Class PEDIDO
                             End If
                         ElseIf tipo_ico = "A" And nameform = "FACTURA" And TB_8.Enabled = True Then 'si no se edita la cant y es autoconsumo no sumo iva
                             lisview.SubItems.Add(FormatNumber(val4, 2))
-                            lisview.SubItems.Add(FormatNumber(val5, 2))
                         ElseIf tipo_ico = "A" And nameform = "COMPRA" Then 'si no se edita la cant y es autoconsumo no sumo iva
                             val8 = val4
                             lisview.SubItems.Add(FormatNumber(val4, 2))
@@ -388,7 +387,11 @@ Partial Public Class PEDIDO
                         End If
                     ElseIf rLbx_2.SelectedItems.Count > 0 Then
                         If tipo_ico = "A" And nameform = "FACTURA" Then
-                            rLbx_2.SelectedItems.Item(0).SubItems(3).Text = FormatNumber(val5 * (1 + val8 / 100), 2)
+                            If val8 < 0 Then
+                                rLbx_2.SelectedItems.Item(0).SubItems(3).Text = FormatNumber(val5 / (1 + val8 / 100), 2)
+                            Else
+                                rLbx_2.SelectedItems.Item(0).SubItems(3).Text = FormatNumber(val5 * (1 + val8 / 100), 2)
+                            End If
                         ElseIf tipo_ico = "A" And nameform = "COMPRA" Then
                             rLbx_2.SelectedItems.Item(0).SubItems(3).Text = FormatNumber(val4, 2)
                         Else
