@@ -175,8 +175,8 @@ Partial Public Class PEDIDO
             End If
         End If
         Exit Sub
-' The handler clears parameters, closes the main reader and connection if still open, and restores
-' the cursor and the title before showing the error.
+' The handler clears parameters, closes the main and local readers and connections if still open,
+' and restores the cursor and the title before showing the error.
 ErrManejador:
         Sql.Parameters.Clear()
         If recSet.IsClosed = False Then
@@ -184,6 +184,13 @@ ErrManejador:
         End If
         If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
+        End If
+        Sql3.Parameters.Clear()
+        If recSet3 IsNot Nothing AndAlso recSet3.IsClosed = False Then
+            recSet3.Close()
+        End If
+        If datConnection3.State <> ConnectionState.Closed Then
+            datConnection3.Close()
         End If
         Cursor = Cursors.Default
         Me.Text = titulo
