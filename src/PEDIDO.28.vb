@@ -124,7 +124,6 @@ Partial Public Class PEDIDO
                             End If
                         ElseIf tipo_ico = "A" And nameform = "FACTURA" And TB_8.Enabled = True Then
                             itm.SubItems.Add(FormatNumber(val4, 2))
-                            itm.SubItems.Add(FormatNumber(val5, 2))
                         ElseIf tipo_ico = "A" And nameform = "COMPRA" Then
                             val8 = val4
                             itm.SubItems.Add(FormatNumber(val4, 2))
@@ -157,7 +156,7 @@ Partial Public Class PEDIDO
                             If tipo_ico = "A" And nameform = "FACTURA" Then
                                 ' Edits take the percentage from val8, saved when a row was last
                                 ' added in this mode, not from the field just left.
-                                rLbx_2.SelectedItems(0).SubItems(3).Text = FormatNumber(val5 * (1 + val8 / 100), 2)
+                                rLbx_2.SelectedItems(0).SubItems(3).Text = FormatNumber(If(val8 < 0, val5 / (1 + val8 / 100), val5 * (1 + val8 / 100)), 2)
                             ElseIf tipo_ico = "A" And nameform = "COMPRA" Then
                                 rLbx_2.SelectedItems(0).SubItems(3).Text = FormatNumber(val4, 2)
                             Else
