@@ -113,6 +113,9 @@ ControlError:
                 fromcontrl = "TB_52"
                 tabla = "cr_table2"
                 Sql.CommandText = "Select SUBSTRING([MAIL], 1, 2), [NAME] from " & tabla & " WHERE MAIL <> 'soporte@proveedor.example' AND COMPANY = @camp2 AND [NAME] LIKE @camp1 AND (TIPO = 'V' OR TIPO = 'A') ORDER BY [NAME] ASC"
+            Else
+                datConnection.Close()
+                Exit Sub
             End If
             ' The name is matched anywhere. Typed % or _ still act as LIKE wildcards.
             Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = "%" & Me.TB_52.Text & "%"
