@@ -326,11 +326,7 @@ Partial Public Class PEDIDO
                                 NewLi.SubItems.Add(FormatNumber(val5 * (1 + (val4 / 100)), 2))
                             End If
                         ElseIf tipo_ico = "A" And nameform = "FACTURA" And TB_8.Enabled = True Then
-                            ' This branch adds two sub-items here, so every later column of rows
-                            ' built through it sits one index further right than in the other
-                            ' branches.
                             NewLi.SubItems.Add(FormatNumber(val4, 2))
-                            NewLi.SubItems.Add(FormatNumber(val5, 2))
                         ElseIf tipo_ico = "A" And nameform = "COMPRA" Then
                             val8 = val4
                             NewLi.SubItems.Add(FormatNumber(val4, 2))
@@ -397,8 +393,9 @@ Partial Public Class PEDIDO
                     ElseIf rLbx_2.SelectedItems.Count > 0 Then
                         If tipo_ico = "A" And nameform = "FACTURA" Then
                             ' This uses the val8 saved when the row was added, not the current
-                            ' val4, so an edited row is built from the same figure.
-                            rLbx_2.SelectedItems(0).SubItems(3).Text = FormatNumber(val5 * (1 + (val8 / 100)), 2)
+                            ' val4, and the add path's rule, so an edited row is built from the
+                            ' same figure.
+                            rLbx_2.SelectedItems(0).SubItems(3).Text = FormatNumber(If(val8 < 0, val5 / (1 + (val8 / 100)), val5 * (1 + (val8 / 100))), 2)
                         ElseIf tipo_ico = "A" And nameform = "COMPRA" Then
                             rLbx_2.SelectedItems(0).SubItems(3).Text = FormatNumber(val4, 2)
                         Else
