@@ -174,9 +174,16 @@ Partial Public Class PEDIDO
             End If
         End If
         Exit Sub
-' Parameters are cleared and the main reader and connection are closed so the next lookup starts
-' from an empty state. The cursor and title are restored before the error is shown.
+' Parameters are cleared and the local and main readers and connections are closed so the next
+' lookup starts from an empty state. The cursor and title are restored before the error is shown.
 err:    Sql.Parameters.Clear()
+        Sql3.Parameters.Clear()
+        If Not recSet3 Is Nothing AndAlso recSet3.IsClosed = False Then
+            recSet3.Close()
+        End If
+        If datConnection3.State <> ConnectionState.Closed Then
+            datConnection3.Close()
+        End If
         If recSet.IsClosed = False Then
             recSet.Close()
         End If
