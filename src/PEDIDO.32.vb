@@ -152,7 +152,7 @@ Partial Public Class PEDIDO
                                 rrLbx_3.Columns.Add(av_163, 100)
                                 rrLbx_3.Columns.Add(av_213, 70)
                                 rrLbx_3.Columns.Add("Last_Cost", 70)
-                            ElseIf nameform <> "PAGO2" Then
+                            ElseIf nameform <> "PAGO2" And nameform <> "NUEVO_GASTO" And nameform <> "AJUSTE_ANE" Then
                                 rrLbx_3.Columns.Add(av_163, 100)
                             End If
                         End If
@@ -211,6 +211,10 @@ fiveyearerror:
 
         If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
+        End If
+
+        If datConnection3.State = ConnectionState.Open Then
+            datConnection3.Close()
         End If
         MsgBox("error " & Err.Description)
     End Sub
