@@ -4,6 +4,8 @@ Partial Public Class PEDIDO
     Inherits System.Windows.Forms.Form
 
     Private Sub nexttop_local()
+        If datConnection3.State <> ConnectionState.Closed Then datConnection3.Close()
+        Sql3.Parameters.Clear()
         datConnection3.ConnectionString = "data source = " & ruta_local & "; initial catalog =master; user id = " & user_local & "; password = " & passw_ser_local
         datConnection3.Open()
         ' Option Compare Text makes these string comparisons case-insensitive, here and for
