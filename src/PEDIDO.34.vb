@@ -256,7 +256,7 @@ Partial Public Class PEDIDO
                             If Mid(ParametrosAndroid, 3, 1) = "1" Then
                                 total_IVA = total_IVA + vtotal * (1 - val10_dcto / 100) / (1 + valiva / 100) * (valiva / 100)
                             Else
-                                total_IVA = total_IVA + (vtotal * valiva / 100)
+                                total_IVA = total_IVA + vtotal * (1 - val10_dcto / 100) * (valiva / 100)
                             End If
                         End If
                         valtotal = valtotal + rLbx_2.Items(i - 1).SubItems(9).Text
