@@ -303,6 +303,7 @@ errores:
                         TB_36.Text = FormatNumber(rte_fte, 2)
                     Else
                         rte_fte = 0
+                        TB_36.Text = FormatNumber(rte_fte, 2)
                     End If
                     If Not IsDBNull(recSet.Item(11)) Then
                         rte_iva = recSet.Item(11)
