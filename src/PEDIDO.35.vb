@@ -335,6 +335,7 @@ Partial Public Class PEDIDO
         Else
             ' A missing header exits without a message, unlike a missing detail.
             recSet.Close()
+            datConnection.Close()
             Exit Sub
         End If
         recSet.Close()
