@@ -252,7 +252,7 @@ NumeroError:
                         ITEM_1.SubItems.Add(FormatNumber(val2, 2))
                         val3 = recSet(5)
                         ITEM_1.SubItems.Add(FormatNumber(val3, 2))
-                        ITEM_1.SubItems.Add(FormatNumber(val3, 2))
+                        ITEM_1.SubItems.Add(FormatNumber(val2 * val3, 2))
                         ' These dates are read without a null check, so a null value raises a
                         ' conversion error that sends control to NumeroError.
                         fecha_ini_nom = recSet(7)
