@@ -148,10 +148,13 @@ ERR001:
                 CB_45.Text = recSet(6) 'Estado doc
             End If
 
-            ' No null check here. A null payment date raises an error and lands in ERR001, leaving
-            ' the fields above already filled.
-            fecha_pago = recSet(8)
-            TB_4.Text = Format(fecha_pago, "yyyy-MM-dd")  'FECHA PAGO
+            ' With no stored payment date, the payment date box is left empty.
+            If IsDBNull(recSet(8)) = False Then
+                fecha_pago = recSet(8)
+                TB_4.Text = Format(fecha_pago, "yyyy-MM-dd")  'FECHA PAGO
+            Else
+                TB_4.Text = ""
+            End If
 
             TB_10.Text = recSet(12) 'NOTAS
 
@@ -261,13 +264,15 @@ ERR001:
                 TB_36.Text = FormatNumber(rte_fte, 2, GroupDigits:=TriState.UseDefault, Includeleadingdigit:=TriState.UseDefault, UseParensfornegativenumbers:=TriState.UseDefault) 'RETEFUENTE
             Else
                 rte_fte = 0
+                TB_36.Text = FormatNumber(rte_fte, 2)
             End If
 
             If IsDBNull(recSet(14)) = False Then
                 fecha_pago = recSet(14) 'FECHA PAGO
                 TB_4.Text = Format(fecha_pago, "yyyy/MM/dd")
             Else
-                ' With no stored payment date, the header date is shown in its place.
+                ' With no stored payment date, the header date is used in its place.
+                fecha_pago = recSet(2)
                 TB_4.Text = Format(recSet(2), "yyyy/MM/dd") 'FECHA SERVRIDOR
             End If
 
@@ -412,6 +417,7 @@ ERR001:
                 TB_36.Text = FormatNumber(rte_fte, 2, GroupDigits:=TriState.UseDefault, Includeleadingdigit:=TriState.UseDefault, UseParensfornegativenumbers:=TriState.UseDefault) 'RETEFUENTE
             Else
                 rte_fte = 0
+                TB_36.Text = FormatNumber(rte_fte, 2)
             End If
 
 
@@ -419,6 +425,7 @@ ERR001:
                 fecha_pago = recSet(17) 'FECHA PAGO
                 TB_4.Text = Format(fecha_pago, "yyyy/MM/dd")
             Else
+                fecha_pago = recSet(2)
                 TB_4.Text = Format(recSet(2), "yyyy/MM/dd") 'FECHA SERVRIDOR
             End If
 
@@ -446,7 +453,7 @@ ERR001:
             rLbx_1.Items.Clear()
             rLbx_2.Items.Clear()
 
-            Sql.CommandText = "Select B16.PTO, B16.CANT, B16.PRECIO, A5.DESCR from [cr_table16] A16, [cr_table16det] B16, [cr_table5] A5 WHERE SUBSTRING(A5.DOCUMENT,6,15) = B16.PTO AND A16.DOCUMENT = B16.DOCUMENT AND A16.DOC_COMP = @camp1 AND A16.COMPANY =  @camp2 AND A16.COMPANY = A5.COMPANY"
+            Sql.CommandText = "Select B16.PTO, B16.CANT, B16.PRECIO, A5.DESCR from [cr_table16] A16, [cr_table16det] B16, [cr_table5] A5 WHERE SUBSTRING(A5.DOCUMENT,6,15) = B16.PTO AND A16.DOCUMENT = B16.DOCUMENT AND A16.DOC_COMP = @camp1 AND A16.COMPANY =  @camp2 AND A16.TIPO = 'C' AND A16.COMPANY = A5.COMPANY"
             Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = TextBox52.Text
             Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = codempresa
             Sql.Connection = datConnection
