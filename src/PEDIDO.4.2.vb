@@ -232,6 +232,7 @@ Partial Public Class PEDIDO
             contador2 = 1
             'carga datos locales a la nube
             datConnection3.ConnectionString = "data source = " & ruta_local & "; initial catalog =master; user id = " & user_local & "; password = " & passw_ser_local
+            Try
             datConnection3.Open()
             ' The count is read first so it can size the progress bar. contador2 stays at 1 when
             ' the count query returns no row.
@@ -319,10 +320,15 @@ Partial Public Class PEDIDO
                 End If
                 recSet3.Close()
             End If
-            datConnection3.Close()
-            Cursor = Cursors.Default
-            ' This restores the title that was overwritten by the progress text.
-            Me.Text = titulo
+            Finally
+                Sql3.Parameters.Clear()
+                Sql4.Parameters.Clear()
+                datConnection4.Close()
+                datConnection3.Close()
+                Cursor = Cursors.Default
+                ' This restores the title that was overwritten by the progress text.
+                Me.Text = titulo
+            End Try
         End If
     End Sub
 End Class
