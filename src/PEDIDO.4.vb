@@ -244,6 +244,7 @@ Partial Public Class PEDIDO
             Dim i As Integer = 1, n As Integer = 1
             datConnection3.ConnectionString = "data source = " & ruta_local & "; initial catalog =master; user id = " & user_local & "; password = " & passw_ser_local
             datConnection3.Open()
+            Try
             ' The count sets the progress bar maximum and the divisor for the percentage. If it is
             ' zero, the whole upload is skipped.
             Sql3.CommandText = "Select count(DOCUMENT) FROM cr_table7 where Company = @company"
@@ -266,12 +267,14 @@ Partial Public Class PEDIDO
                 If recSet3.HasRows Then
                     ProgressBar1.Visible = True
                     ProgressBar1.Maximum = n
+                    ProgressBar1.Value = 0
                     MessageBox.Show("Se cargaran los datos a la nube")
                     Do While (recSet3.Read())
                         ' i starts at 1 and is raised before display, so row k shows (k+1)/n. With
                         ' n = 20, the first row shows 10% and the last row reaches a ratio above
                         ' 1. No branch handles that, so the title keeps its previous text.
                         i = i + 1
+                        ProgressBar1.Value = Math.Min(i - 1, n)
                         ' Each tenth of progress adds five bars to the title.
                         If (i / n) < 0.1 Then
                             Me.Text = av_273 & FormatNumber(((i / n) * 100), 0).ToString & "% |||||-----------------------------------"
@@ -330,7 +333,12 @@ Partial Public Class PEDIDO
                 End If
                 recSet3.Close()
             End If
-            datConnection3.Close()
+            Finally
+                If recSet3 IsNot Nothing Then recSet3.Close()
+                If recSet4 IsNot Nothing Then recSet4.Close()
+                datConnection4.Close()
+                datConnection3.Close()
+            End Try
             Cursor = Cursors.Default
             ' This restores the caption that the progress text replaced.
             Me.Text = titulo
