@@ -58,10 +58,12 @@ Partial Public Class PEDIDO
                 base_salud_pension = slary_campf / 30 * periodo_w
             End If
 
+        Else
+            camp_Final_w = "_"
         End If
         recSet.Close()
 
-        ' "_" comes from a NULL NOMINA column, meaning the employee has no payroll codes. This
+        ' "_" comes from a NULL NOMINA column or a missing employee row, meaning the employee has no payroll codes. This
         ' jumps past the loop and shows av_353 after closing the connection.
         If camp_Final_w = "_" Then
             GoTo ControlError
@@ -144,7 +146,7 @@ Partial Public Class PEDIDO
             End If 'recSet.HasRows Then
 
             recSet.Close()
-            rrLbx_5.Items(rrLbx_5.Items.Count - 1).EnsureVisible()
+            If rrLbx_5.Items.Count > 0 Then rrLbx_5.Items(rrLbx_5.Items.Count - 1).EnsureVisible()
             m += 1
         Loop
         ' Runs only after every code has been added to rrLbx_5.
@@ -472,6 +474,8 @@ cError:
 cError:
         If recSet.IsClosed = False Then recSet.Close()
         If datConnection.State = ConnectionState.Open Then datConnection.Close()
+        If recSet3 IsNot Nothing AndAlso recSet3.IsClosed = False Then recSet3.Close()
+        If datConnection3.State = ConnectionState.Open Then datConnection3.Close()
         MsgBox("error " & Err.Description)
     End Sub
     ''' <summary>
