@@ -52,6 +52,8 @@ Partial Public Class PEDIDO
                 End If
 
 
+            Else
+                camp_Final_w = "_"
             End If
             recSet.Close()
 
@@ -152,7 +154,7 @@ Partial Public Class PEDIDO
 
                     ' The period covers contdias days and ends on the payment day: paying on the
                     ' 30th with 15 days starts on the 16th. fecha_pago is set only by
-                    ' call_Nuevo_Gasto, and only when the document has a payment date.
+                    ' call_Nuevo_Gasto, from the payment date or else the document date.
                     fecha_ini_nom = DateAdd("d", (contdias - 1) * -1, fecha_pago)
 
                     as1.SubItems.Add(Format(fecha_ini_nom, "yyyy-MM-dd HH:mm"))
@@ -167,7 +169,9 @@ Partial Public Class PEDIDO
                 ' closed first.
                 recSet.Close()
 
-                rrLbx_5.Items(rrLbx_5.Items.Count - 1).EnsureVisible()
+                If rrLbx_5.Items.Count > 0 Then
+                    rrLbx_5.Items(rrLbx_5.Items.Count - 1).EnsureVisible()
+                End If
 
             Next
 
@@ -237,17 +241,19 @@ err_Renamed:
             TB_7.Text = FormatNumber(porc_iva, 2)
 
             If recSet(14) Is DBNull.Value = False Then
-                ' When column 14 is null, TB_36 keeps its earlier text and only rte_fte is reset.
+                ' When column 14 is null, rte_fte and TB_36 are reset to 0.
                 rte_fte = recSet(14)
                 TB_36.Text = FormatNumber(rte_fte, 2)
             Else
                 rte_fte = 0
+                TB_36.Text = FormatNumber(rte_fte, 2)
             End If
 
             If recSet(17) Is DBNull.Value = False Then
                 fecha_pago = CDate(recSet(17))
                 TB_4.Text = Format(fecha_pago, "yyyy/MM/dd")
             Else
+                fecha_pago = CDate(recSet(2))
                 TB_4.Text = Format(recSet(2), "yyyy/MM/dd")
             End If
 
