@@ -283,6 +283,7 @@ errores_pedido:
 
         Exit Sub
 errores_pedido:
+        Sql.Parameters.Clear()
         If recSet.IsClosed = False Then
             recSet.Close()
         End If
