@@ -6,7 +6,8 @@ Partial Public Class PEDIDO
 
     Private Sub call_Detalles()
         On Error GoTo L0
-        If hab_server_local <> "S" Then conexionppal()
+        ' In local-server mode only the FACTURA lookup does without the main connection.
+        If hab_server_local <> "S" Or nameform <> "FACTURA" Then conexionppal()
         If nameform = "COMPRA" Or nameform = "NUEVO_GASTO" Then
             ' code_Empleado is set even when the lookup below finds no match.
             code_Empleado = Lb_12.Text
@@ -265,7 +266,7 @@ Partial Public Class PEDIDO
             End If
             recSet.Close()
         End If
-        If hab_server_local = "S" Then
+        If hab_server_local = "S" And nameform = "FACTURA" Then
         Else
             datConnection.Close()
         End If
@@ -274,6 +275,11 @@ L0:
         ' Parameters are cleared so the shared command does not carry stale values into its next
         ' use.
         Sql.Parameters.Clear()
+        Sql3.Parameters.Clear()
+        If recSet3 IsNot Nothing AndAlso Not recSet3.IsClosed() Then
+            recSet3.Close()
+        End If
+        If datConnection3.State = ConnectionState.Open Then datConnection3.Close()
         If Not recSet.IsClosed() Then
             recSet.Close()
         End If
@@ -445,7 +451,7 @@ L0:
         recSet.Close()
 
         ' The connection is closed first because call_Detalles opens it again through
-        ' conexionppal, except in local-server mode.
+        ' conexionppal.
         datConnection.Close()
 
         ' This runs only after the line items are loaded, because call_Detalles reads Lb_12, CB_30
