@@ -53,8 +53,8 @@ Partial Public Class PEDIDO
             While recSet.Read()
                 campos = campos + ", " + recSet.Item(3)
             End While
-            recSet.Close()
         End If
+        recSet.Close()
         consulta = "Select " & campos & consultaini & orderbyfin
         Sql.CommandText = consulta
         Sql.Parameters.Clear()
@@ -69,10 +69,12 @@ Partial Public Class PEDIDO
             While recSet.Read
 
                 ' This only holds on the first row, because after each row sw1 equals FieldCount.
-                ' If the order in column 6 differs from the one shown, the old lines are cleared.
-                ' Otherwise the new lines are appended.
+                ' If the order in column 6 (column 10 in the wide layout) differs from the one
+                ' shown, the old lines are cleared. Otherwise the new lines are appended.
                 If sw1 = 0 And TotReg = 0 Then
-                    If Lb_12.Text <> recSet.Item(6) Then
+                    Dim colPed As Integer = 6
+                    If rLbx_2.Columns.Count > 8 Then colPed = 10
+                    If Lb_12.Text <> recSet.Item(colPed) Then
                         Lb_12.Text = ""
                         rLbx_2.Items.Clear()
                     End If
