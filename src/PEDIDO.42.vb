@@ -109,6 +109,7 @@ Partial Public Class PEDIDO
         End If
         Exit Sub
 errSql0:
+        Sql.Parameters.Clear()
         If recSet.IsClosed = False Then
             recSet.Close()
         End If
@@ -153,6 +154,7 @@ errSql0:
         Lb_47.Text = FormatNumber(val_tot_anticipo, 2)
         Exit Sub
 errSql0:
+        Sql.Parameters.Clear()
         If recSet.IsClosed = False Then
             recSet.Close()
         End If
@@ -184,8 +186,8 @@ errSql0:
             Do While recSet.Read()
                 campos = campos & ", " & recSet(3)
             Loop
-            recSet.Close()
         End If
+        recSet.Close()
         ' With no configuration rows, campos, consultaini and orderbyfin keep what the previous
         ' load left in them.
         consulta = "Select " & campos & consultaini & orderbyfin
@@ -291,8 +293,8 @@ errSql0:
             Do While recSet.Read()
                 campos = campos & ", " & recSet(3)
             Loop
-            recSet.Close()
         End If
+        recSet.Close()
         consulta = "Select " & campos & consultaini & orderbyfin
         Sql.CommandText = consulta
         Sql.Connection = datConnection
@@ -306,7 +308,7 @@ errSql0:
                 ' per load. A different customer clears Lb_12 and the detail lines already in
                 ' rLbx_2.
                 If FilaSel = 0 And x = 0 Then
-                    If Lb_12.Text <> recSet(6) Then
+                    If Lb_12.Text <> recSet(If(rLbx_2.Columns.Count > 8, 10, 6)) Then
                         Lb_12.Text = ""
                         rLbx_2.Items.Clear()
                     End If
