@@ -26,7 +26,11 @@ Partial Public Class PEDIDO
             Sql3.Parameters.Clear()
             If recSet3.HasRows Then
                 recSet3.Read()
-                TextBox52.Text = recSet3(0)
+                If IsDBNull(recSet3(0)) Then
+                    TextBox52.Text = ""
+                Else
+                    TextBox52.Text = recSet3(0)
+                End If
             End If
             recSet3.Close()
             Sql3.CommandText = "Select A.DOCUMENT, A.[NOW], A.[CAUSE_ANNUL], A.[ANNUL], A.[OBSERV], A.[FORMA_PAGO], A.[CAMPO1], A.[VALT1], A.[VALT2], A.[VALT4]," &
@@ -366,6 +370,7 @@ Partial Public Class PEDIDO
             MsgBox(av_97, MsgBoxStyle.OkOnly)
 
             TextBox52.Text = ""
+            consec_id = 0
         End If
         datConnection3.Close()
         ' consec_id is compared as a number, so the details load only for a positive DOCUMENT
