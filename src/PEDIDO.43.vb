@@ -25,7 +25,11 @@ Partial Public Class PEDIDO
             Sql3.Parameters.Clear()
             If recSet3.HasRows Then
                 recSet3.Read()
-                TextBox52.Text = recSet3(0)
+                If Not IsDBNull(recSet3(0)) Then
+                    TextBox52.Text = recSet3(0)
+                Else
+                    TextBox52.Text = ""
+                End If
             End If
             ' The reader must be closed before the next ExecuteReader on the same connection.
             recSet3.Close()
@@ -67,8 +71,8 @@ Partial Public Class PEDIDO
                 MsgBox("El Banco: " & NumBanco & " Fue Eliminado de la base de datos, tenga en cuenta que al banco nuevo que lo asigne, se le modificará el saldo")
             End If
 
-            ' NULL numeric columns become 0. Only TB_37 is reset to "0" in that case; the other
-            ' boxes keep their previous text.
+            ' NULL numeric columns become 0, and the withholding and discount boxes are reset
+            ' to "0" in that case.
             If Not IsDBNull(recSet3(7)) Then
                 porc_iva = recSet3(7)
             Else
@@ -86,6 +90,7 @@ Partial Public Class PEDIDO
                 TB_36.Text = FormatNumber(rte_fte, 2)
             Else
                 rte_fte = 0
+                TB_36.Text = "0"
             End If
             If Not IsDBNull(recSet3(10)) Then
                 rte_iva = recSet3(10)
@@ -99,6 +104,7 @@ Partial Public Class PEDIDO
                 TB_42.Text = FormatNumber(val10_dcto, 2)
             Else
                 val10_dcto = 0
+                TB_42.Text = "0"
             End If
             TB_6.Text = FormatNumber(val2, 2)
 
@@ -117,6 +123,7 @@ Partial Public Class PEDIDO
                 TB_38.Text = FormatNumber(rte_ica, 2)
             Else
                 rte_ica = 0
+                TB_38.Text = "0"
             End If
             camp_Final_w = recSet3(18)    'el campo final con los datos de la cadena enviada para esta factura
             Lb_12.Text = recSet3(19)    'id obtenido del 
@@ -330,6 +337,7 @@ Partial Public Class PEDIDO
         Else
             MsgBox(av_97)
             TextBox52.Text = ""
+            consec_id = 0
         End If
         datConnection3.Close()
         ' consec_id holds the document number, and details load only when it is positive. The
