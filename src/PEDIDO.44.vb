@@ -79,13 +79,13 @@ Partial Public Class PEDIDO
                 val2 = 0
             End If
 
-            ' When the value is null, TB_36 keeps its earlier text, unlike TB_37 below, which is
-            ' reset to "0".
+            ' When the value is null, TB_36 is reset to "0", like TB_37 below.
             If Not IsDBNull(recSet.Item(9)) Then
                 rte_fte = recSet.Item(9)
                 TB_36.Text = FormatNumber(rte_fte, 2)
             Else
                 rte_fte = 0
+                TB_36.Text = "0"
             End If
 
             If Not IsDBNull(recSet.Item(10)) Then
