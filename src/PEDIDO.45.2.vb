@@ -144,7 +144,7 @@ Partial Public Class PEDIDO
         Título = aviso22
         Respuesta = MsgBox(Mensaje, Estilo, Título)
         If Respuesta = vbYes Then
-            If ing_solo_local = "S" Then
+            If ing_solo_local = "S" And nameform = "FACTURA" Then
                 datConnection3.ConnectionString = "data source = " & ruta_local & "; initial catalog =master; user id = " & user_local & "; password = " & passw_ser_local
                 datConnection3.Open()
             Else
@@ -265,8 +265,8 @@ e:
         Dim j As Integer
         If e.KeyCode = Keys.Enter Then
             If rLbx_1.SelectedItems.Count > 0 Then
-                ' Refuses new lines once rLbx_2 holds more than 25 rows.
-                If rLbx_2.Items.Count > 25 Then
+                ' Refuses new lines once rLbx_2 holds 25 rows.
+                If rLbx_2.Items.Count >= 25 Then
                     MsgBox("JUST CAN USE: ITEMS = " & 25, MsgBoxStyle.Critical, "CalvaTo")
                     Exit Sub
                 End If
