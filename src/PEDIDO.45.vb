@@ -375,12 +375,14 @@ Partial Public Class PEDIDO
 
         Exit Sub
 
-' The handler clears parameters and closes the reader and the main connection if they are still
-' open, then shows the error text.
+' The handler clears parameters and closes the reader and the main and local connections if they
+' are still open, then shows the error text.
 MyError:
         Sql.Parameters.Clear()
+        Sql3.Parameters.Clear()
         If recSet.IsClosed = False Then recSet.Close()
         If datConnection.State = ConnectionState.Open Then datConnection.Close()
+        If datConnection3.State = ConnectionState.Open Then datConnection3.Close()
         MsgBox("error " & Err.Description)
     End Sub
 
