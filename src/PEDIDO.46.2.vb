@@ -159,7 +159,7 @@ Partial Public Class PEDIDO
 
     Private Sub rLbx_2_DoubleClick(sender As Object, e As EventArgs) Handles rLbx_2.DoubleClick
         Dim cod_prod As String
-        Dim ss As Integer
+        Dim ss As Double
 
         If nameform = "FACTURA" And rLbx_2.SelectedItems.Count > 0 And TB_9.Enabled = True Then
 
@@ -179,10 +179,9 @@ Partial Public Class PEDIDO
                         For Each item As ListViewItem In rLbx_2.Items
                             If cod_prod = item.SubItems(1).Text Then
                                 item.SubItems(4).Text = FormatNumber(mynum, 2)
-                                ' ss is an Integer, so the line total is rounded to a whole number
-                                ' before formatting, e.g. 3 × 2.50 = 7.5 becomes 8 and 5 × 1.30 =
-                                ' 6.5 becomes 6, since CInt rounds halves to even.
-                                ss = CInt(item.SubItems(3).Text * item.SubItems(4).Text)
+                                ' ss is a Double, so the line total keeps its cents before
+                                ' formatting, e.g. 3 × 2.50 = 7.50.
+                                ss = CDbl(item.SubItems(3).Text * item.SubItems(4).Text)
                                 item.SubItems(5).Text = FormatNumber(ss, 2)
                             End If
                         Next
@@ -260,6 +259,7 @@ Partial Public Class PEDIDO
 
                 If Respuesta = vbYes Then
 
+                    Try
                     conexionppal()
 
                     val4 = CDbl(rLbx_2.SelectedItems(0).SubItems(3).Text)
@@ -281,6 +281,17 @@ Partial Public Class PEDIDO
 
                     recSet.Close()
                     datConnection.Close()
+                    Catch
+                        Sql.Parameters.Clear()
+                        If recSet IsNot Nothing AndAlso recSet.IsClosed = False Then
+                            recSet.Close()
+                        End If
+                        If datConnection.State = ConnectionState.Open Then
+                            datConnection.Close()
+                        End If
+                        MsgBox("error " & Err.Description)
+                        Exit Sub
+                    End Try
 
                     MsgBox(aviso19 & TextBox52.Text, MsgBoxStyle.Information, "CalvaTo")
 
