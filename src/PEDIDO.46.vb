@@ -134,9 +134,9 @@ Partial Public Class PEDIDO
         Título = aviso22
         Respuesta = MsgBox(Mensaje, Estilo, Título)
         If Respuesta = vbYes Then
-            ' When ing_solo_local is "S", the local server is opened on datConnection3 with the
-            ' master catalog.
-            If ing_solo_local = "S" Then
+            ' When ing_solo_local is "S" and the form is an invoice, the local server is opened
+            ' on datConnection3 with the master catalog.
+            If ing_solo_local = "S" And nameform = "FACTURA" Then
                 datConnection3.ConnectionString = "data source = " & ruta_local & "; initial catalog =master; user id = " & user_local & "; password = " & passw_ser_local
                 datConnection3.Open()
             Else
@@ -200,6 +200,9 @@ falla:
         If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
         End If
+        If datConnection3.State = ConnectionState.Open Then
+            datConnection3.Close()
+        End If
         MsgBox("error " & Err.Description)
     End Sub
     ''' <summary>
@@ -251,7 +254,7 @@ falla:
             If rLbx_1.SelectedItems.Count > 0 Then
                 ' The count is checked before adding, so a pick is still allowed while the list
                 ' holds exactly 25 items.
-                If rLbx_2.Items.Count > 25 Then
+                If rLbx_2.Items.Count >= 25 Then
                     MsgBox("JUST CAN USE: ITEMS = " & 25, MsgBoxStyle.Critical, "CalvaTo")
                     Exit Sub
                 End If
