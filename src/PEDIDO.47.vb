@@ -105,7 +105,7 @@ L0:
             mynum = InputBox(av_93.Substring(0, 16), "CalvaTo")
             If mynum <> "" Then
                 If IsNumeric(mynum) Then
-                    Dim mysub As Integer = 0
+                    Dim mysub As Decimal = 0
                     Dim co As ListView.SelectedListViewItemCollection = rLbx_2.SelectedItems
                     Dim c As String = rLbx_2.SelectedItems.Item(0).SubItems(1).Text
                     ' The new price goes on every line with the same product code, not only the
@@ -171,6 +171,7 @@ L0:
                 Título = av_83
                 Respuesta = MsgBox(Mensaje, Estilo, Título)
                 If Respuesta = vbYes Then
+                    On Error GoTo L0
                     conexionppal()
                     ' The quantity and price come from columns 3 and 4 of the first selected line.
                     ' They are converted from the displayed text.
@@ -191,6 +192,16 @@ L0:
                 End If
             End If
         End If
+        Exit Sub
+L0:
+        Sql.Parameters.Clear()
+        If recSet.IsClosed = False Then
+            recSet.Close()
+        End If
+        If datConnection.State = ConnectionState.Open Then
+            datConnection.Close()
+        End If
+        MsgBox("error " + Err.Description)
     End Sub
 
     Private Sub rrLbx_5_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rrLbx_5.SelectedIndexChanged
