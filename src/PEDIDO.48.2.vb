@@ -50,6 +50,8 @@ Partial Public Class PEDIDO
                 cellstitle.BorderColor = BaseColor.BLACK
                 cellstitle.BackgroundColor = BaseColor.LIGHT_GRAY
                 pdftable.AddCell(cellstitle)
+                pdftable.WriteSelectedRows(0, 10, GetDotsFromPixels(50), 800 - GetDotsFromPixels(50), cb)
+                consultaini = ""
             End If
             recSet2.Close()
             Sql2.Parameters.Clear()
@@ -158,6 +160,8 @@ Partial Public Class PEDIDO
 
                 recSet2.Close()
                 Sql2.Parameters.Clear()
+                datConnection2.Close()
+            Else
                 datConnection2.Close()
             End If
 
@@ -403,6 +407,11 @@ Err_:
             Else
                 MessageBox.Show(av_111)
                 TB_36.Text = ""
+            End If
+        Else
+            rte_fte = 0
+            If nameform = "FACTURA" Or nameform = "NC" Or nameform = "NDE" Or nameform = "COMPRA" Or nameform = "ND" Or nameform = "NUEVO_GASTO" Then
+                calcpaque()
             End If
         End If
 
