@@ -53,7 +53,7 @@ Partial Public Class PEDIDO
 
         If TB_4.Text = "" And TB_4.Visible = True Then
             MsgBox(aviso9 + " " + rLb_4.Text + " " + aviso10, MsgBoxStyle.Critical)
-            CB_31.Focus()
+            TB_4.Focus()
             Exit Sub
         End If
 
@@ -275,10 +275,10 @@ errores:
             DIALOGO1.Show()
             Exit Sub
         ElseIf Me.nameform = "FACTURA" And Me.TextBox52.Text <> "" Then
-            ' CB_31.Text is converted to a number for this comparison, and empty or non-numeric
-            ' text raises an exception. Option Compare Text makes the "COM" prefix test
+            ' CB_31.Text is converted to a number with Val for this comparison, so empty text
+            ' counts as 0. Option Compare Text makes the "COM" prefix test
             ' case-insensitive.
-            If CB_31.Text = 0 And Mid(nit_puertocom, 1, 3) <> "COM" Then
+            If Val(CB_31.Text) = 0 And Mid(nit_puertocom, 1, 3) <> "COM" Then
                 If ing_solo_local = "S" Then
                     imp_local()
                 Else
@@ -289,7 +289,7 @@ errores:
             End If
             ' Only invoices with a printer setting that starts with COM reach this point, so
             ' imp_et2 prints to the serial port.
-            If CB_31.Text = 0 And Me.nameform = "FACTURA" Then
+            If Val(CB_31.Text) = 0 And Me.nameform = "FACTURA" Then
                 imp_et2()
             Else
                 mensajefin = ""
@@ -434,6 +434,15 @@ errores:
         Catch ex As Exception
             ' The parameters are cleared so the shared command can be reused after a failed query.
             Sql.Parameters.Clear()
+            If recSet IsNot Nothing AndAlso recSet.IsClosed = False Then
+                recSet.Close()
+            End If
+            If datConnection.State = ConnectionState.Open Then
+                datConnection.Close()
+            End If
+            If PrinterManager.PrinterPort IsNot Nothing AndAlso PrinterManager.PrinterPort.IsOpen Then
+                PrinterManager.PrinterPort.Close()
+            End If
             MsgBox("Printing error: " & ex.Message)
         End Try
     End Sub
