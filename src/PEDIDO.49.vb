@@ -63,6 +63,8 @@ Partial Public Class PEDIDO
         Catch ex As Exception
             If recSet.IsClosed = False Then
                 recSet.Close()
+            End If
+            If datConnection.State = 1 Then
                 datConnection.Close()
             End If
             MsgBox("Printing Operation Failed" & vbCrLf & ex.Message)
