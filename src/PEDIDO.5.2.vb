@@ -160,8 +160,8 @@ Partial Public Class PEDIDO
             Sql.Parameters.Clear()
             If recSet.HasRows Then
                 recSet.Read()
-                ' facturado keeps the result of the last row that returned one.
-                facturado = recSet(0)
+                ' facturado keeps the first blocking result returned.
+                If facturado = "N" Then facturado = recSet(0)
             End If
             recSet.Close()
         Next
@@ -310,7 +310,7 @@ Partial Public Class PEDIDO
                     Sql.CommandText =
                         "insert into [cr_table34det] (DOCUMENT, COMPANY, FACTURA, PTO," &
                         " VR_1, VR_2, VR_3, VR_4, VR_5, TIP_CONS) values(" _
-                        & consec_id & ", @camp1, @camp2, @camp3, " & val1.ToString & ", " & rte_fte.ToString & ", " & rte_iva.ToString & "," & val4.ToString & ", " & val5.ToString & ", @camp4)"
+                        & consec_id & ", @camp1, @camp2, @camp3, " & val1.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & rte_fte.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & rte_iva.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & val4.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & val5.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", @camp4)"
                     Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = codempresa
                     Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = c1
                     Sql.Parameters.Add("@camp3", SqlDbType.VarChar).Value = c2
@@ -398,7 +398,7 @@ Partial Public Class PEDIDO
                     Sql.CommandText =
                         "insert into [cr_table34det] (DOCUMENT, COMPANY, FACTURA, PTO," &
                         " VR_1, VR_2, VR_3, VR_4, VR_5, TIP_CONS) values(" _
-                        & consec_id & ", @camp1, @camp2, @camp3, " & val1.ToString & ", " & rte_fte.ToString & ", " & rte_iva.ToString & "," & val4.ToString & ", " & val5.ToString & ", @camp4)"
+                        & consec_id & ", @camp1, @camp2, @camp3, " & val1.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & rte_fte.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & rte_iva.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & val4.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & val5.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", @camp4)"
                     Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = codempresa
                     Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = c1
                     Sql.Parameters.Add("@camp3", SqlDbType.VarChar).Value = c2
