@@ -68,6 +68,7 @@ Partial Public Class PEDIDO
         Dim cadena As String = "N"
         Dim cadena1 As String = "N"
         Dim cadena2 As String = "N"
+        Dim trans As System.Data.SqlClient.SqlTransaction = Nothing
 
         ' Any runtime error jumps to error_. That handler restores the cursor and title, clears
         ' the shared parameters, closes an open reader and connection, and shows the error text.
@@ -116,11 +117,15 @@ Partial Public Class PEDIDO
         Me.Cursor = Cursors.WaitCursor
         Me.Text = ".......Verificando que las facturas existan......"
         conexionppal()
-        ' For each listed invoice, a check that returns a row overwrites cadena. The value left
-        ' after the loop is from the last invoice that returned a row.
+        ' For each listed invoice, a check that returns a row sets cadena while it is still "N".
+        ' The first blocking value, from here or from the earlier check, is kept.
         For nn As Integer = 1 To rLbx_2.Items.Count
             c1 = rLbx_2.Items.Item(nn - 1).SubItems(1).Text
-            c2 = rLbx_2.Items.Item(nn - 1).SubItems(7).Text
+            If rLbx_2.Columns.Count > 7 Then
+                c2 = rLbx_2.Items.Item(nn - 1).SubItems(7).Text
+            Else
+                c2 = ""
+            End If
             Sql.CommandText = "EXEC [spProcedimiento132] @camp1, @camp2, @camp3, @camp4"
             Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = codempresa
             Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = c2
@@ -131,7 +136,7 @@ Partial Public Class PEDIDO
             Sql.Parameters.Clear()
             If recSet.HasRows Then
                 recSet.Read()
-                cadena = recSet.Item(0)
+                If cadena = "N" Then cadena = recSet.Item(0)
             End If
             recSet.Close()
         Next
@@ -216,11 +221,13 @@ Partial Public Class PEDIDO
 
             If modific = "NO" Then
                 Me.Text = ".......INSERTING DATA NOTA DÉBITO ELECTRÓNICA......"
+                trans = datConnection.BeginTransaction()
+                Sql.Transaction = trans
                 ' PLATAFORMA_VERSION is "W_" plus the last 8 characters of av_40. For a
                 ' 20-character value, Mid starts at 13 and takes characters 13 to 20. If av_40 is
                 ' shorter than 8 characters, the start falls below 1, Mid raises an error and
                 ' nothing is inserted. RTE_ICA is always written as '0'.
-                Sql.CommandText = "insert into [cr_table34] (DOC_COMP, COMPANY, [OBSERV], BANK, TOTAL_ND, IVA,FORMA_PAGO,CLIENTE, [USER], PLATAFORMA_VERSION, RESPONSECODE, RTE_ICA, CustomizationID) values(" & consec & ", @camp2, @camp1, @camp3, " & pagtotal.ToString & ", " & porc_iva.ToString & ", @camp4, @camp5, @camp6, 'W_" & Mid(av_40, Len(av_40) - 7, 8) & "', " &
+                Sql.CommandText = "insert into [cr_table34] (DOC_COMP, COMPANY, [OBSERV], BANK, TOTAL_ND, IVA,FORMA_PAGO,CLIENTE, [USER], PLATAFORMA_VERSION, RESPONSECODE, RTE_ICA, CustomizationID) values(" & consec & ", @camp2, @camp1, @camp3, " & pagtotal.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & porc_iva.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", @camp4, @camp5, @camp6, 'W_" & Mid(av_40, Len(av_40) - 7, 8) & "', " &
                     "@camp7, '" &
                     0.ToString & "', " &
                     "@camp8)"
@@ -238,10 +245,12 @@ Partial Public Class PEDIDO
                 recSet.Close()
 
                 Me.Text = ".......CONSULTING CONSEC......"
-                ' Detail lines are linked by DOCUMENT, which is read back as the company's highest
-                ' value right after the header insert.
-                Sql.CommandText = "Select IsNull(Max(DOCUMENT),0) from [cr_table34] Where COMPANY = @camp1"
+                ' Detail lines are linked by DOCUMENT, which is read back as the highest value of
+                ' the company with this DOC_COMP and user right after the header insert.
+                Sql.CommandText = "Select IsNull(Max(DOCUMENT),0) from [cr_table34] Where COMPANY = @camp1 AND DOC_COMP = @consec AND [USER] = @usuario"
                 Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = codempresa
+                Sql.Parameters.Add("@consec", SqlDbType.Int).Value = CInt(consec)
+                Sql.Parameters.Add("@usuario", SqlDbType.VarChar).Value = usuario
                 Sql.Connection = datConnection
                 recSet = Sql.ExecuteReader
                 Sql.Parameters.Clear()
@@ -280,7 +289,7 @@ Partial Public Class PEDIDO
                         recSet.Close()
                     End If
                     Me.Text = ".......INSERTING DATA DETALLE EN NOTA DÉBITO ELECTRÓNICA......"
-                    Sql.CommandText = "insert into [cr_table34det] (DOCUMENT, COMPANY, FACTURA, PTO, VR_1, VR_2, VR_3, VR_4, VR_5, TIP_CONS) values(" & consec_id & ", @camp1, @camp2, @camp3, " & val1.ToString & ", " & rte_fte.ToString & ", " & rte_iva.ToString & "," & val4.ToString & ", " & val5.ToString & ", @camp4)"
+                    Sql.CommandText = "insert into [cr_table34det] (DOCUMENT, COMPANY, FACTURA, PTO, VR_1, VR_2, VR_3, VR_4, VR_5, TIP_CONS) values(" & consec_id & ", @camp1, @camp2, @camp3, " & val1.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & rte_fte.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & rte_iva.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & val4.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & val5.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", @camp4)"
                     Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = codempresa
                     Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = c1
                     Sql.Parameters.Add("@camp3", SqlDbType.VarChar).Value = c2
@@ -290,6 +299,9 @@ Partial Public Class PEDIDO
                     Sql.Parameters.Clear()
                     recSet.Close()
                 Next
+                trans.Commit()
+                Sql.Transaction = Nothing
+                trans = Nothing
 
                 mensajefin = aviso20 & consec.ToString
                 ' The electronic submission runs before the connection is closed and before the
@@ -313,12 +325,14 @@ Partial Public Class PEDIDO
                 mensajefin = av_335
             ElseIf modific = "SI" And modificando = "S" Then
                 Me.Text = ".......UPDATING DATA Nota Débito Electrónica......"
+                trans = datConnection.BeginTransaction()
+                Sql.Transaction = trans
                 Sql.CommandText = "Update [cr_table34] Set " &
                     "[OBSERV] = @camp1" &
-                    ", TOTAL_ND = " & pagtotal.ToString & "" &
+                    ", TOTAL_ND = " & pagtotal.ToString(System.Globalization.CultureInfo.InvariantCulture) & "" &
                     ", BANK = @camp3 " &
                     ", FORMA_PAGO = @camp4" &
-                    ", IVA = " & porc_iva.ToString &
+                    ", IVA = " & porc_iva.ToString(System.Globalization.CultureInfo.InvariantCulture) &
                     ", CLIENTE = @camp5" &
                     ", RESPONSECODE = @camp6" &
                     ", CustomizationID = @camp7 " &
@@ -377,7 +391,7 @@ Partial Public Class PEDIDO
                     End If
 
                     Me.Text = ".......INSERTING DATA DETALLES De La Nota Débito Electrónica......"
-                    Sql.CommandText = "insert into [cr_table34det] (DOCUMENT, COMPANY, FACTURA, PTO, VR_1, VR_2, VR_3, VR_4, VR_5, TIP_CONS) values(" & consec_id & ", @camp1, @camp2, @camp3, " & val1.ToString & ", " & rte_fte.ToString & ", " & rte_iva.ToString & "," & val4.ToString & ", " & val5.ToString & ", @camp4)"
+                    Sql.CommandText = "insert into [cr_table34det] (DOCUMENT, COMPANY, FACTURA, PTO, VR_1, VR_2, VR_3, VR_4, VR_5, TIP_CONS) values(" & consec_id & ", @camp1, @camp2, @camp3, " & val1.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & rte_fte.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & rte_iva.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & val4.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & val5.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", @camp4)"
                     Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = codempresa
                     Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = c1
                     Sql.Parameters.Add("@camp3", SqlDbType.VarChar).Value = c2
@@ -387,6 +401,9 @@ Partial Public Class PEDIDO
                     Sql.Parameters.Clear()
                     recSet.Close()
                 Next
+                trans.Commit()
+                Sql.Transaction = Nothing
+                trans = Nothing
                 datConnection.Close()
                 mensajefin = aviso19 & TextBox52.Text
             End If
@@ -415,6 +432,8 @@ error_:
         If recSet.IsClosed = False Then
             recSet.Close()
         End If
+        If trans IsNot Nothing Then trans.Rollback()
+        Sql.Transaction = Nothing
         If datConnection.State = ConnectionState.Open Then datConnection.Close()
         MsgBox("error " & Err.Description)
 
