@@ -274,6 +274,7 @@ finmarca1:
                                 tipoletra = Mid(recSet.Item(j + 1), 17, 3)
                                 let1 = Mid(recSet.Item(j + 1), 21, 2)
                                 conCuadro = Mid(recSet.Item(j + 1), 24, 2)
+                                If pFont2 IsNot Nothing Then pFont2.Dispose()
                                 If tipoletra = "NEG" Then
                                     pFont2 = New Font("Arial", let1, FontStyle.Bold)
                                 Else
@@ -597,12 +598,12 @@ finmarca3:
         End If
 
         If pag = 0 Then
-            pagtotal = (item + pasdat) / (fin_pag + 2)
+            pagtotal = Math.Max(1, Math.Ceiling((item + pasdat) / (fin_pag + 1))) - 0.5
         Else
             pagtotal = pagtotal
         End If
 
-        If tipo_ico <> "P" Or tipo_ico <> "A" Then
+        If tipo_ico <> "P" And tipo_ico <> "A" Then
             If items_factura < 50 Then
                 pFont2 = New Font("Arial", 8)
                 e.Graphics.DrawString("Pag " & (pag + 1) & " de " & FormatNumber(pagtotal + 0.5, 0), pFont2, Brushes.Black, 0, 0)
