@@ -79,12 +79,16 @@ Partial Public Class PEDIDO
                     ' A missing logo file is skipped without error.
                     If File.Exists(rutahelp & codempresa & "\" & "LOGO.JPG") Then
                         R = New Rectangle(recSet3(3), recSet3(4), recSet3(5), recSet3(2))
-                        e.Graphics.DrawImage(Image.FromFile(rutahelp & codempresa & "\" & "LOGO.JPG"), R)
+                        Using imgLogo As Image = Image.FromFile(rutahelp & codempresa & "\" & "LOGO.JPG")
+                            e.Graphics.DrawImage(imgLogo, R)
+                        End Using
                     End If
                 ElseIf Mid(Trim(Mid(recSet3(0), 6 + Len(recSet3(10)), 10)), 1, 2) = "D2" Then 'Logo parte derecha
                     If File.Exists(rutahelp & codempresa & "\" & "LOGO2.png") Then
                         R = New Rectangle(recSet3(3), recSet3(4), recSet3(5), recSet3(2))
-                        e.Graphics.DrawImage(Image.FromFile(rutahelp & codempresa & "\" & "LOGO2.png"), R)
+                        Using imgLogo2 As Image = Image.FromFile(rutahelp & codempresa & "\" & "LOGO2.png")
+                            e.Graphics.DrawImage(imgLogo2, R)
+                        End Using
                     End If
                 End If
             Loop
@@ -646,16 +650,16 @@ Partial Public Class PEDIDO
 
         'identificamos si todos los registros caben en el renglon de impreso y sino pasamos los demas a la siguiente hoja.
         If PagCount = 0 Then
-            ' Pages are counted once, on the first sheet, as rows / (items_factura + 1). For
-            ' example, 25 rows with items_factura = 10 give 2.27, shown as 3. Later sheets
-            ' keep that value.
-            pagtotal = (No_ItemArtic + contador1) / (items_iniF + 2)
+            ' Pages are counted once, on the first sheet, as rows / items_factura rounded up
+            ' and kept 0.5 below that whole count. For example, 25 rows with items_factura =
+            ' 10 give 2.5, shown as 3. Later sheets keep that value.
+            pagtotal = Math.Max(1, Math.Ceiling((No_ItemArtic + contador1) / (items_iniF + 1))) - 0.5
         Else
             pagtotal = pagtotal
         End If
 
         'logica para poder cambiar las paginas.
-        If (tipo_ico <> "P" Or tipo_ico <> "A") AndAlso items_factura < 50 Then
+        If (tipo_ico <> "P" AndAlso tipo_ico <> "A") AndAlso items_factura < 50 Then
             e.Graphics.DrawString("Pag " & PagCount + 1 & " de " & FormatNumber(pagtotal + 0.5, 0), pFont2, Brushes.Black, 0, 0)
         End If
 
