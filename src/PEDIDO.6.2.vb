@@ -76,8 +76,8 @@ Inherits System.Windows.Forms.Form
 
         conexionppal()
 
-        ' Each invoice row overwrites e_fe, so only the last row that returns data decides the
-        ' block at the e_fe check below. Rows with no result leave the previous value.
+        ' An invoice row sets e_fe only while it is still "N", so the first value other than "N"
+        ' is kept and decides the block at the e_fe check below. Rows with no result leave the previous value.
         For i As Integer = 1 To rLbx_2.Items.Count
             c1 = rLbx_2.Items(i - 1).SubItems(1).Text
             c2 = rLbx_2.Items(i - 1).SubItems(7).Text
@@ -93,7 +93,7 @@ Inherits System.Windows.Forms.Form
 
             If recSet.HasRows Then
                 recSet.Read()
-                e_fe = recSet(0)
+                If e_fe = "N" Then e_fe = recSet(0)
             End If
             recSet.Close()
         Next i
@@ -202,9 +202,9 @@ Inherits System.Windows.Forms.Form
                 ' Mid raise an error, which goes to manejaerror.
                 Sql.CommandText = "insert into [cr_table9] (DOC_COMP, COMPANY, [OBSERV], BANK, TOTAL_NC, IVA," &
                                   "FORMA_PAGO,CLIENTE, RESPONSECODE, USUARIO, PLATAFORMA_VERSION, DCTO, CustomizationID) " &
-                                  "values(" & consec & ", '" & codempresa & "', @camp1, @camp3, " & pagtotal.ToString & ", " & porc_iva.ToString &
+                                  "values(" & consec & ", '" & codempresa & "', @camp1, @camp3, " & pagtotal.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & porc_iva.ToString(System.Globalization.CultureInfo.InvariantCulture) &
                                   ", @camp4, @camp5, '" & response_code_nc & "', '" &
-                                  usuario & "', '" & "W_" & Mid(av_40, Len(av_40) - 7, 8) & "', " & val10_dcto.ToString & ", @camp6)"
+                                  usuario & "', '" & "W_" & Mid(av_40, Len(av_40) - 7, 8) & "', " & val10_dcto.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", @camp6)"
 
                 Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = Trim(TB_10.Text)
                 Sql.Parameters.Add("@camp3", SqlDbType.VarChar).Value = NumBanco
