@@ -1,6 +1,7 @@
 Option Compare Text
 Imports System.Data.Sql
 Imports System.Data.SqlClient
+Imports System.Globalization
 Imports Microsoft.VisualBasic.FileIO
 Imports Microsoft.VisualBasic.Logging
 Imports textboxAutoExplicativoVB.Class1
@@ -56,12 +57,12 @@ Partial Public Class PEDIDO
         Me.Text = ".......Verificando que las facturas existan......"
         'verificamos que las facturas a las que se hace nc existan
         conexionppal()
-        ' Each invoice row is checked separately. myantipre keeps the value from the last row
-        ' whose call returned a result, and any value other than "N" stops the save further down.
+        ' Each invoice row is checked separately. myantipre keeps the first value other than "N",
+        ' and any such value stops the save further down.
         For wq As Integer = 1 To rLbx_2.Items.Count
 
             c1 = rLbx_2.Items.Item(wq - 1).SubItems(1).Text
-            c2 = rLbx_2.Items.Item(wq - 1).SubItems(7).Text
+            If rLbx_2.Columns.Count > 7 Then c2 = rLbx_2.Items.Item(wq - 1).SubItems(7).Text Else c2 = ""
             Sql.CommandText = "EXEC [spProcedimiento132] @emp, @c2, @lb12, @c1"
             Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
             Sql.Parameters.Add("@c2", SqlDbType.VarChar).Value = c2
@@ -72,7 +73,7 @@ Partial Public Class PEDIDO
             Sql.Parameters.Clear()
             If recSet.HasRows = True Then
                 recSet.Read()
-                myantipre = recSet.Item(0)
+                If myantipre = "N" Then myantipre = recSet.Item(0)
             End If
             recSet.Close()
         Next wq
@@ -148,7 +149,7 @@ Partial Public Class PEDIDO
                     ' consec, pagtotal, porc_iva and val10_dcto are written into the statement as
                     ' text, so each ToString result must be valid SQL numeric literal syntax.
                     Sql.CommandText = "insert into [cr_table9] (DOC_COMP, COMPANY, [OBSERV], BANK, TOTAL_NC, IVA,FORMA_PAGO,CLIENTE, RESPONSECODE, USUARIO, PLATAFORMA_VERSION, DCTO, CustomizationID) values(" & consec & ", @emp, " &
-                                                               "@camp1, @camp3, " & pagtotal.ToString & ", " & porc_iva.ToString & ", @forma, @cliente, @respcode, @usuario, @plataforma, " & val10_dcto.ToString & ", @custo)"
+                                                               "@camp1, @camp3, " & pagtotal.ToString(CultureInfo.InvariantCulture) & ", " & porc_iva.ToString(CultureInfo.InvariantCulture) & ", @forma, @cliente, @respcode, @usuario, @plataforma, " & val10_dcto.ToString(CultureInfo.InvariantCulture) & ", @custo)"
                     Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = Trim(tB_10.Text)
                     Sql.Parameters.Add("@camp3", SqlDbType.VarChar).Value = NumBanco
                     Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
@@ -166,11 +167,13 @@ Partial Public Class PEDIDO
                     Sql.Parameters.Clear()
                     recSet.Close()
                     Me.Text = ".......CONSULTING CONSEC......"
-                    ' The highest DOCUMENT for the company, read right after the insert, is taken
-                    ' as the new header's id. Every line inserted below is linked to the header
-                    ' through this value.
-                    Sql.CommandText = "Select IsNull(Max(DOCUMENT),0) from [cr_table9] Where COMPANY = @emp"
+                    ' The highest DOCUMENT for the company with this DOC_COMP and user, read right
+                    ' after the insert, is taken as the new header's id. Every line inserted below
+                    ' is linked to the header through this value.
+                    Sql.CommandText = "Select IsNull(Max(DOCUMENT),0) from [cr_table9] Where COMPANY = @emp AND DOC_COMP = @consec AND USUARIO = @usuario"
                     Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
+                    Sql.Parameters.Add("@consec", SqlDbType.Int).Value = CInt(consec)
+                    Sql.Parameters.Add("@usuario", SqlDbType.VarChar).Value = usuario
                     Sql.Connection = datConnection
                     recSet = Sql.ExecuteReader
                     Sql.Parameters.Clear()
@@ -221,7 +224,7 @@ Partial Public Class PEDIDO
                         Me.Text = ".......INSERTING DATA TABLA9DET......"
                         ' ORDENPTOS stores the row's 1-based position in the list. rte_fte and
                         ' rte_iva are repeated on every line.
-                        Sql.CommandText = "insert into [cr_table9det] (DOCUMENT, COMPANY, FACTURA, PTO, VR_1, VR_2, VR_3, VR_4, VR_5, TIP_CONS, ORDENPTOS, IVA_PTO) values(" & consec_id & ", @emp, @c1, @c2, " & val1.ToString & ", " & rte_fte.ToString & ", " & rte_iva.ToString & "," & val4.ToString & ", " & val5.ToString & ", @c4, " & wq.ToString & ", " & val6.ToString & ")"
+                        Sql.CommandText = "insert into [cr_table9det] (DOCUMENT, COMPANY, FACTURA, PTO, VR_1, VR_2, VR_3, VR_4, VR_5, TIP_CONS, ORDENPTOS, IVA_PTO) values(" & consec_id & ", @emp, @c1, @c2, " & val1.ToString(CultureInfo.InvariantCulture) & ", " & rte_fte.ToString(CultureInfo.InvariantCulture) & ", " & rte_iva.ToString(CultureInfo.InvariantCulture) & "," & val4.ToString(CultureInfo.InvariantCulture) & ", " & val5.ToString(CultureInfo.InvariantCulture) & ", @c4, " & wq.ToString & ", " & val6.ToString(CultureInfo.InvariantCulture) & ")"
                         Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
                         Sql.Parameters.Add("@c1", SqlDbType.VarChar).Value = c1
                         Sql.Parameters.Add("@c2", SqlDbType.VarChar).Value = c2
@@ -252,7 +255,7 @@ Partial Public Class PEDIDO
                 ElseIf modific = "SI" And modificando = "S" Then
                     Me.Text = ".......UPDATING DATA TABLE9......"
                     ' ESTADO_CUFE is set back to '1' on every edit.
-                    Sql.CommandText = "Update [cr_table9] Set [OBSERV] = @camp1, TOTAL_NC = " & pagtotal.ToString & ", BANK = @banco , FORMA_PAGO = @forma, IVA = " & porc_iva.ToString & ", CLIENTE = @cliente, RESPONSECODE = @respcode, ESTADO_CUFE = '1', USER_MODIF = @usuario, P_VERS_MODIF = @plataforma, NOW_MODIFI = getdate(), DCTO = " & val10_dcto.ToString & ", CustomizationID = @custo WHERE DOC_COMP = @camp2 AND COMPANY = @emp"
+                    Sql.CommandText = "Update [cr_table9] Set [OBSERV] = @camp1, TOTAL_NC = " & pagtotal.ToString(CultureInfo.InvariantCulture) & ", BANK = @banco , FORMA_PAGO = @forma, IVA = " & porc_iva.ToString(CultureInfo.InvariantCulture) & ", CLIENTE = @cliente, RESPONSECODE = @respcode, ESTADO_CUFE = '1', USER_MODIF = @usuario, P_VERS_MODIF = @plataforma, NOW_MODIFI = getdate(), DCTO = " & val10_dcto.ToString(CultureInfo.InvariantCulture) & ", CustomizationID = @custo WHERE DOC_COMP = @camp2 AND COMPANY = @emp"
                     Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = Trim(tB_10.Text)
                     Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = TextBox52.Text
                     Sql.Parameters.Add("@banco", SqlDbType.VarChar).Value = NumBanco
@@ -313,7 +316,7 @@ Partial Public Class PEDIDO
                             c1 = rLbx_2.Items.Item(0).SubItems(1).Text
                         End If
                         Me.Text = ".......INSERTING DATA TABLA9DET......"
-                        Sql.CommandText = "insert into [cr_table9det] (DOCUMENT, COMPANY, FACTURA, PTO, VR_1, VR_2, VR_3, VR_4, VR_5, TIP_CONS, ORDENPTOS, IVA_PTO) values(" & consec_id & ", @emp, @c1, @c2, " & val1.ToString & ", " & rte_fte.ToString & ", " & rte_iva.ToString & "," & val4.ToString & ", " & val5.ToString & ", @c4, " & wq.ToString & ", " & val6.ToString & ")"
+                        Sql.CommandText = "insert into [cr_table9det] (DOCUMENT, COMPANY, FACTURA, PTO, VR_1, VR_2, VR_3, VR_4, VR_5, TIP_CONS, ORDENPTOS, IVA_PTO) values(" & consec_id & ", @emp, @c1, @c2, " & val1.ToString(CultureInfo.InvariantCulture) & ", " & rte_fte.ToString(CultureInfo.InvariantCulture) & ", " & rte_iva.ToString(CultureInfo.InvariantCulture) & "," & val4.ToString(CultureInfo.InvariantCulture) & ", " & val5.ToString(CultureInfo.InvariantCulture) & ", @c4, " & wq.ToString & ", " & val6.ToString(CultureInfo.InvariantCulture) & ")"
                         Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
                         Sql.Parameters.Add("@c1", SqlDbType.VarChar).Value = c1
                         Sql.Parameters.Add("@c2", SqlDbType.VarChar).Value = c2
