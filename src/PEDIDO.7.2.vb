@@ -163,7 +163,7 @@ Partial Public Class PEDIDO
                 If Respuesta = MsgBoxResult.No Then
 
                 Else
-                    datConnection.Close()
+                    imp()
                 End If
                 datConnection.Close()
                 ' consec ends one past the number just issued.
