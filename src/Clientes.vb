@@ -20,11 +20,11 @@ Partial Public Class CLIENTE
         End If
         If nameform = "CONSECUTIVO" Then
             If tipoConse <> TB_5.Text Then
-                MsgBox(av_177, MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.YesNo + MsgBoxStyle.Information, "CalvaTo")
+                MsgBox(av_177, MsgBoxStyle.Information, "CalvaTo")
                 Exit Sub
             End If
             If defecto = True Then
-                MsgBox(av_178, MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.YesNo + MsgBoxStyle.Information, "CalvaTo")
+                MsgBox(av_178, MsgBoxStyle.Information, "CalvaTo")
                 Exit Sub
             End If
             Mensaje = av_81
