@@ -148,6 +148,7 @@ Partial Public Class PEDIDO
                 Else
                     MsgBox("PRESTAMO NO SE MODIFICO", MsgBoxStyle.Critical, "POS Mobile")
                 End If
+                recSet.Close()
             End If
 
             ' The form is cleared whether or not the procedure reported success.
