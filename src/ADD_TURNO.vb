@@ -294,7 +294,7 @@ L0:
         If fromcontrl = "TB_14" Then
             ' This shows a page of five rows by ROW_NUMBER. With filaini = 5 it returns rows 6
             ' through 10.
-            Sql.CommandText = "Select DOCUMENT, NAME, TIPO FROM (Select SUBSTRING(DOCUMENT,7,10) DOCUMENT, NAME, TIPO, ROW_NUMBER() OVER (ORDER BY NAME) as row FROM cr_table2 Where COMPANY = @company AND TIPO <> 'V' AND TIPO <> 'A' AND NAME LIKE '%' + @nombre + '%') as alias Where row > " & filaini.ToString & " and row <= " & (filaini + 5).ToString
+            Sql.CommandText = "Select DOCUMENT, NAME, TIPO FROM (Select SUBSTRING(DOCUMENT,7,10) DOCUMENT, NAME, TIPO, ROW_NUMBER() OVER (ORDER BY NAME) as row FROM cr_table2 Where COMPANY = @company AND TIPO <> 'V' AND APTO <> '0000' AND NAME LIKE '%' + @nombre + '%') as alias Where row > " & filaini.ToString & " and row <= " & (filaini + 5).ToString
             agregarParametro("@company", codempresa)
             agregarParametro("@nombre", TB_14.Text)
         ElseIf fromcontrl = "TB_16" Then
