@@ -70,6 +70,7 @@ Partial Public Class PEDIDO
             detalle_4.BackgroundColor = BaseColor.LightGray
             tabla4.AddCell(detalle_4)
             tabla4.WriteSelectedRows(0, 10, GetDotsFromPixels(20), 800 - GetDotsFromPixels(30), cb)
+            consultaini = ""
         End If
         recSet2.Close()
 
@@ -335,7 +336,6 @@ L0:
     ''' Leaving TB_54 or TB_55 also re-reads and reformats TB_36.
     ''' </summary>
     Private Sub TB_36_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TB_36.Leave, TB_54.Leave, TB_55.Leave
-        ' An empty box leaves rte_fte unchanged, unlike TB_37 and TB_38, which reset to 0.
         If TB_36.Text <> "" Then
 
             If IsNumeric(TB_36.Text) Then
@@ -349,6 +349,12 @@ L0:
             Else
                 MessageBox.Show(av_111)
                 TB_36.Text = ""
+            End If
+        Else
+            ' Clearing the box zeroes this withholding and recalculates totals, as TB_37 does.
+            rte_fte = 0
+            If nameform = "FACTURA" Or nameform = "NC" Or nameform = "NDE" Or nameform = "COMPRA" Or nameform = "ND" Or nameform = "NUEVO_GASTO" Then
+                calcpaque()
             End If
         End If
     End Sub
