@@ -352,9 +352,8 @@ Partial Public Class PEDIDO
                         Me.rte_fte = recSet.Item(10)
                         Me.TB_36.Text = FormatNumber(Me.rte_fte, 2)
                     Else
-                        ' When VR_1 is null, TB_36 is not cleared and keeps whatever it showed
-                        ' before.
                         Me.rte_fte = 0
+                        Me.TB_36.Text = FormatNumber(Me.rte_fte, 2)
                     End If
 
                     If Not IsDBNull(recSet.Item(11)) Then
@@ -514,6 +513,7 @@ Partial Public Class PEDIDO
                         Me.TB_36.Text = FormatNumber(Me.rte_fte, 2)
                     Else
                         Me.rte_fte = 0
+                        Me.TB_36.Text = FormatNumber(Me.rte_fte, 2)
                     End If
 
                     If Not IsDBNull(recSet.Item(6)) Then
