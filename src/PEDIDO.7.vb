@@ -153,7 +153,7 @@ Partial Public Class PEDIDO
                 Título = "PRINT"
                 Respuesta = MsgBox(Mensaje, Estilo, Título)
                 If Respuesta = MsgBoxResult.Yes Then
-                    datConnection.Close()
+                    imp()
                 End If
                 datConnection.Close()
                 consec = consec + 1
