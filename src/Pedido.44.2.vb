@@ -205,6 +205,7 @@ Partial Public Class PEDIDO
             MsgBox(av_97, MsgBoxStyle.OkOnly)
             ' Clearing the number leaves the screen ready for a new search.
             TextBox52.Text = ""
+            consec_id = 0
         End If
         recSet.Close()
         datConnection.Close()
