@@ -149,6 +149,9 @@ mierror:
         ' Only FACTURA with hab_server_local = "S" searches the local server; every other case
         ' uses the central stored procedure.
         If hab_server_local = "S" And nameform = "FACTURA" Then  'factura
+            ' A connection left open by an earlier failed search is closed first.
+            If datConnection3.State <> ConnectionState.Closed Then datConnection3.Close()
+            Sql3.Parameters.Clear()
             datConnection3.ConnectionString = "data source = " & ruta_local & "; initial catalog =master; user id = " & user_local & "; password = " & passw_ser_local
             datConnection3.Open()
 
