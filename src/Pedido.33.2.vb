@@ -276,9 +276,7 @@ Partial Class PEDIDO
                             If Mid(ParametrosAndroid, 3, 1) = "1" Then
                                 total_IVA = total_IVA + val_iva * (1 - val10_dcto / 100) / (1 + val10_i / 100) * (val10_i / 100)
                             Else
-                                ' Without character 3, the line amount is taxed as it stands, with
-                                ' no discount applied here.
-                                total_IVA = total_IVA + val_iva * val10_i / 100
+                                total_IVA = total_IVA + val_iva * (1 - val10_dcto / 100) * (val10_i / 100)
                             End If
                         End If
 
