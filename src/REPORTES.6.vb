@@ -582,10 +582,9 @@ L0:
             Else
                 lTotal = lTotal + 0
             End If
-
-            ' When nothing is selected the loop never runs, and the label keeps the previous sum.
-            Lb_9.Text = "SUMA: " & FormatNumber(lTotal, 2).ToString
         Next
+        ' When nothing is selected the loop never runs, and the label shows zero.
+        Lb_9.Text = "SUMA: " & FormatNumber(lTotal, 2).ToString
 
     End Sub
 
