@@ -6,6 +6,7 @@ Partial Public Class REPORTES
     Inherits System.Windows.Forms.Form
 
 	Private Sub DataGridView1_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles DataGridView1.DoubleClick
+		If DataGridView1.CurrentCell Is Nothing Then Exit Sub
 		If CB_2.Text = av_334 Then
             DETALLE.Close()
             DETALLE.nameKardex = av_334
