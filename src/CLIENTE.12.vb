@@ -70,8 +70,8 @@ Partial Public Class CLIENTE
 
     Private Sub TB_9_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TB_9.KeyPress, TB_43.KeyPress, TB_34.KeyPress, TB_35.KeyPress, TB_36.KeyPress, TB_38.KeyPress, TB_39.KeyPress, TB_40.KeyPress, TB_41.KeyPress, TB_44.KeyPress, TB_45.KeyPress
         ' In CONSECUTIVO mode, Enter is left to the control instead of moving focus to the next
-        ' field.
-        If e.KeyChar = Convert.ToChar(13) And nameform <> "CONSECUTIVO" Then
+        ' field. TB_45 tabs only through TB_7_KeyPress.
+        If e.KeyChar = Convert.ToChar(13) And nameform <> "CONSECUTIVO" And sender IsNot TB_45 Then
             e.Handled = True
             SendKeys.Send("{TAB}")
         End If
@@ -204,16 +204,13 @@ Partial Public Class CLIENTE
                 Dim openFileDialog As OpenFileDialog = OpenFileDialog1
 
                 If openFileDialog.ShowDialog() = DialogResult.OK Then
-                    ' CopyFile does not overwrite by default, so the old logo is removed first.
-                    ' This runs only after a new file was chosen.
-                    My.Computer.FileSystem.DeleteFile(rutaLogoDestino)
-                    ' Abrir el archivo seleccionado y copiarlo en la carpeta
+                    ' Abrir el archivo seleccionado y copiarlo sobre el logo existente
                     Dim lector As New IO.StreamReader(openFileDialog.FileName)
+                    lector.Close()
                     Dim origen As String = IO.Path.GetDirectoryName(openFileDialog.FileName)
                     Dim archivo As String = IO.Path.GetFileName(openFileDialog.FileName)
                     Dim UBICACION As String = IO.Path.Combine(origen, archivo)
-                    My.Computer.FileSystem.CopyFile(UBICACION, rutaLogoDestino)
-                    lector.Close()
+                    My.Computer.FileSystem.CopyFile(UBICACION, rutaLogoDestino, True)
 
                     ' Mostrar mensaje de éxito
                     MessageBox.Show("El logo ha sido reemplazado correctamente.", "CysaRio", MessageBoxButtons.OK)
@@ -236,11 +233,11 @@ Partial Public Class CLIENTE
 
                 ' Abrir el archivo seleccionado y copiarlo en la carpeta
                 Dim lector As New IO.StreamReader(openFileDialog.FileName)
+                lector.Close()
                 Dim origen As String = IO.Path.GetDirectoryName(openFileDialog.FileName)
                 Dim archivo As String = IO.Path.GetFileName(openFileDialog.FileName)
                 Dim UBICACION As String = IO.Path.Combine(origen, archivo)
                 My.Computer.FileSystem.CopyFile(UBICACION, rutaLogoDestino)
-                lector.Close()
 
                 ' Mostrar mensaje de éxito
                 MessageBox.Show("El logo ha sido agregado correctamente.", "CysaRio", MessageBoxButtons.OK)
@@ -276,12 +273,11 @@ ErrorHandler:
             WIDTH = recSet(2)
             HEIGHT = recSet(3)
 
-            ' The stored values are offered as defaults. Each answer must be a whole number, since
-            ' it is converted to Integer.
-            LEFT = InputBox(av_306, "CysaRio", recSet(0))
-            TOP = InputBox(av_307, "CysaRio", recSet(1))
-            WIDTH = InputBox(av_308, "CysaRio", recSet(2))
-            HEIGHT = InputBox(av_309, "CysaRio", recSet(3))
+            ' The stored values are offered as defaults. A cancelled, empty or non-numeric answer
+            ' leaves the width at 0, so nothing is written.
+            If Not (leer_medida(av_306, recSet(0), LEFT) AndAlso leer_medida(av_307, recSet(1), TOP) AndAlso leer_medida(av_308, recSet(2), WIDTH) AndAlso leer_medida(av_309, recSet(3), HEIGHT)) Then
+                WIDTH = 0
+            End If
         End If
 
         recSet.Close()
@@ -303,6 +299,13 @@ ErrorHandler:
         datConnection.Close()
         MessageBox.Show(av_310, "CysaRio", MessageBoxButtons.OK)
     End Sub
+
+    Private Function leer_medida(ByVal prompt As String, ByVal actual As Object, ByRef valor As Integer) As Boolean
+        Dim v As String = InputBox(prompt, "CysaRio", actual)
+        If Not IsNumeric(v) Then Return False
+        valor = v
+        Return True
+    End Function
 
     Private Sub Button9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button9.Click
         If TB_1.Text <> "" Then
