@@ -77,7 +77,8 @@ Partial Public Class CLIENTE
                     ' Clears the year's rows before writing twelve new ones, so saving a year
                     ' twice leaves no duplicates. The nine-character prefix equals the company
                     ' code plus four period characters only when the company code is five
-                    ' characters long.
+                    ' characters long. The delete and the twelve inserts stand or fall together.
+                    Sql.Transaction = datConnection.BeginTransaction()
                     Sql.CommandText = "delete from cr_table13  where CUENTA = @camp2 AND SUBSTRING(PERIODO,1,9) = @camp3"
                     Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = (codempresa & Lb_21.Text)
                     Sql.Parameters.Add("@camp3", SqlDbType.VarChar).Value = (codempresa & Mid(Trim(TB_2.Text), 1, 4))
@@ -103,6 +104,8 @@ Partial Public Class CLIENTE
                         recSet.Close()
                         meses = meses + 1
                     Loop While meses < 13
+                    Sql.Transaction.Commit()
+                    Sql.Transaction = Nothing
                 Else
                     Sql.CommandText = "insert into cr_table13 (DOCUMENT, CUENTA, PERIODO, COMPANY, VALOR1, OBSERV) values(@camp1, @camp2, @camp3, @camp4, @camp5, @camp6)"
                     Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = (codempresa & Lb_21.Text & Trim(TB_2.Text))
@@ -142,7 +145,9 @@ Partial Public Class CLIENTE
         Exit Sub
 L0:
         ' Empties the shared parameter list so the next save starts without leftover parameters.
+        ' Closing the connection rolls back any pending month writes.
         Sql.Parameters.Clear()
+        Sql.Transaction = Nothing
         If recSet.IsClosed = False Then
             recSet.Close()
         End If
