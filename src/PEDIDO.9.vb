@@ -132,13 +132,15 @@ Partial Public Class PEDIDO
                 recSet.Close()
 
                 Me.Text = ".......CONSULTING CONSEC......"
-                Sql.CommandText = "Select IsNull(Max(DOCUMENT),0) from [cr_table8] Where COMPANY = @camp5"
+                Sql.CommandText = "Select IsNull(Max(DOCUMENT),0) from [cr_table8] Where COMPANY = @camp5 AND DOC_COMP = @consec AND USUARIO = @camp7"
                 Sql.Parameters.Add("@camp5", SqlDbType.VarChar).Value = codempresa
+                Sql.Parameters.Add("@consec", SqlDbType.Int).Value = CInt(consec)
+                Sql.Parameters.Add("@camp7", SqlDbType.VarChar).Value = usuario
                 Sql.Connection = datConnection
                 recSet = Sql.ExecuteReader
                 recSet.Read()
-                ' The highest DOCUMENT for the company after the insert is taken as the key of the
-                ' header just written. Every detail row below links to it.
+                ' The highest DOCUMENT for the company, number and user after the insert is taken as
+                ' the key of the header just written. Every detail row below links to it.
                 consec_id = recSet(0)
                 recSet.Close()
                 Sql.Parameters.Clear()
@@ -417,8 +419,10 @@ ERR:
 
 
                 Me.Text = ".......CONSULTING CONSEC......"
-                Sql.CommandText = "Select IsNull(Max(DOCUMENT),0) from [cr_table8] Where COMPANY = @camp5"
+                Sql.CommandText = "Select IsNull(Max(DOCUMENT),0) from [cr_table8] Where COMPANY = @camp5 AND DOC_COMP = @consec AND USUARIO = @camp7"
                 Sql.Parameters.Add("@camp5", SqlDbType.VarChar).Value = codempresa
+                Sql.Parameters.Add("@consec", SqlDbType.Int).Value = CInt(consec)
+                Sql.Parameters.Add("@camp7", SqlDbType.VarChar).Value = usuario
                 Sql.Connection = datConnection
                 recSet = Sql.ExecuteReader
 
@@ -432,7 +436,7 @@ ERR:
                 ' amount 0. This method never assigns val1, so it takes whatever the field holds
                 ' when the method runs.
                 Sql.CommandText = "insert into [cr_table8det] (DOCUMENT, COMPANY, FACTURA, VR_1, VR_2, VR_3, VR_4, VR_5, VR_6, TIP_CONS) " &
-                                    "values(" & consec_id & ", @camp5, " & 0.ToString & ", " & val1.ToString & ", " & 0.ToString & ", " & 0.ToString & ", " & 0.ToString & ", " & 0.ToString & ", " & 0.ToString & ",  '' )"
+                                    "values(" & consec_id & ", @camp5, " & 0.ToString & ", " & val1.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & 0.ToString & ", " & 0.ToString & ", " & 0.ToString & ", " & 0.ToString & ", " & 0.ToString & ",  '' )"
                 Sql.Parameters.Add("@camp5", SqlDbType.VarChar).Value = codempresa
 
                 Sql.Connection = datConnection
