@@ -109,4 +109,27 @@ Public Class LocalTests
                    End Sub)
     End Sub
 
+    <Fact>
+    Public Sub AnOrderIsLoadedByNumberWithALocalServer()
+        EnPrograma(Sub()
+                       ConServidorLocal()
+                       Entrar(Catalogo)
+                       Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf3"))
+                       Clic(Ctl(Of Button)(Abierto("SubMenu_2"), "CBTf21"))
+                       Dim f = Abierto("PEDIDO")
+                       Buscar(f, "TB_14", "PRUEBA")
+                       Buscar(f, "TB_16", "GRAVADO")
+                       Escribir(Ctl(Of TextBox)(f, "TB_8"), "2")
+                       Escribir(Ctl(Of TextBox)(f, "TB_9"), "10000")
+                       Responder("Yes")
+                       Tecla(f, Keys.A Or Keys.Alt)
+                       Dim numero = Ctl(Of TextBox)(f, "TextBox52")
+                       numero.Text = CStr(Consultar(Catalogo, "SELECT MAX(DOC_COMP) FROM cr_table22 WHERE COMPANY = 'CR001'"))
+                       Tecla(numero, Keys.Enter)
+                       Assert.Equal("CLIENTE DE PRUEBA", Ctl(Of TextBox)(f, "TB_14").Text)
+                       Assert.Equal(1, Ctl(Of ListView)(f, "rLbx_2").Items.Count)
+                       Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error"))
+                   End Sub)
+    End Sub
+
 End Class

@@ -258,9 +258,14 @@ Public Class MaestrosTests
                        Enter(Ctl(Of TextBox)(d, "TB_7"), "MEDEL")
                        Elegir(Ctl(Of ListView)(d, "rrLbx_3"), "MEDELLIN")
                        Escribir(Ctl(Of TextBox)(d, "TB_6"), "PORTERIA")
+                       ' A second address whose city is typed, not picked, does not take the first one's city.
+                       Escribir(Ctl(Of TextBox)(d, "TB_1"), "CARRERA 7 # 1-2")
+                       Escribir(Ctl(Of TextBox)(d, "TB_7"), "BOGOTA")
+                       Escribir(Ctl(Of TextBox)(d, "TB_6"), "OFICINA")
                        Responder("Yes")
                        Clic(Ctl(Of Button)(d, "Button4"))
                        Assert.Equal("05001", Leer("SELECT CODE_CITY FROM cr_table2pd WHERE DOCUMENT = 'CR001_2' AND ADRESS = 'CALLE 80 # 10-20'"))
+                       Assert.Equal(0, CInt(Leer("SELECT COUNT(*) FROM cr_table2pd WHERE DOCUMENT = 'CR001_2' AND ADRESS = 'CARRERA 7 # 1-2'")))
                        SinErrores()
                    End Sub)
     End Sub

@@ -159,6 +159,21 @@ Public Class Ventas2Tests
                        Tecla(grilla, Keys.Control Or Keys.V)
                        Assert.Equal(av_120, Mensajes.Last())
                        Assert.Equal({"01", "02"}, Filas("ventas2_agenda2", Citas).Select(Function(f) CStr(f(1))).OrderBy(Function(x) x))
+
+                       ' A block of two slots, selected bottom-up, pasted on the last row would run past the day's slots.
+                       Celda(grilla, 1, 1, doble:=True)
+                       Dim turno = Abierto("ADD_TURNO")
+                       Buscar(turno, "TB_14", "CONSUMIDOR")
+                       Buscar(turno, "TB_16", "SERVICIO")
+                       Responder("Yes")
+                       Tecla(turno, Keys.A Or Keys.Alt)
+                       Celda(grilla, 1, 1)
+                       grilla(1, 0).Selected = True
+                       Tecla(grilla, Keys.Control Or Keys.X)
+                       Celda(grilla, grilla.Rows.Count - 1, 1)
+                       Tecla(grilla, Keys.Control Or Keys.V)
+                       Assert.Equal(av_120, Mensajes.Last())
+                       Assert.Equal({"CR0021 01", "CR0021 02", "CR0022 01"}, Filas("ventas2_agenda2", Citas).Select(Function(f) CStr(f(0)) & " " & CStr(f(1))).OrderBy(Function(x) x))
                        SinErrores()
                    End Sub)
     End Sub

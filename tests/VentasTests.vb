@@ -168,6 +168,17 @@ Public Class VentasTests
                        Ctl(Of ComboBox)(f, "CB_39").SelectedItem = "FE"
                        Tecla(f, Keys.T Or Keys.Alt)
                        Assert.Contains(av_225, Mensajes)
+                       Tecla(f, Keys.L Or Keys.Alt)
+                       ' A number that is not found leaves no invoice loaded, so Alt+T moves nothing.
+                       Ctl(Of ComboBox)(f, "CB_39").SelectedItem = "POS"
+                       Cargar(f, b)
+                       Assert.Equal(1, Ctl(Of ListView)(f, "rLbx_2").Items.Count)
+                       Cargar(f, 99999)
+                       Assert.Contains(av_97, Mensajes)
+                       Ctl(Of ComboBox)(f, "CB_39").SelectedItem = "FE"
+                       Responder("Yes")
+                       Tecla(f, Keys.T Or Keys.Alt)
+                       Assert.Equal(1, Leer("SELECT COUNT(*) FROM cr_table7 WHERE COMPANY = 'CR001' AND TIP_CONS = 'POS' AND DOC_COMP = @p0", b).Rows(0)(0))
                        Assert.True(SinErrores(), String.Join(" | ", Mensajes))
                    End Sub)
     End Sub
@@ -224,6 +235,9 @@ Public Class VentasTests
                        Assert.Equal(FormatNumber(22500, 2), Ctl(Of Label)(f, "Lb_43").Text)
                        Assert.Equal(FormatNumber(3420, 2), Ctl(Of Label)(f, "Lb_18").Text)
                        Assert.Equal(FormatNumber(25357.5, 2), Ctl(Of Label)(f, "Lb_15").Text)
+                       ' Clearing the withholding box takes the withholding off the total again.
+                       Escribir(Ctl(Of TextBox)(f, "TB_36"), "")
+                       Assert.Equal(FormatNumber(25920, 2), Ctl(Of Label)(f, "Lb_15").Text)
                        Tecla(f, Keys.L Or Keys.Alt)
                        Responder("Yes")
                        Buscar(f, "TB_14", "NADIE")
