@@ -97,19 +97,8 @@ Partial Public Class PEDIDO
                 Sql.Connection = datConnection
                 recSet = Sql.ExecuteReader
                 Sql.Parameters.Clear()
-                recSet.Read()
-                consec_id = recSet(0)
-                recSet.Close()
-
-                Me.Text = ".......CONSULTING CONSEC......"
                 ' The DOCUMENT returned by the header insert is taken as the key of the header just
                 ' inserted and becomes the detail's foreign key.
-                Sql.CommandText = "Select IsNull(Max(DOCUMENT),0) from [cr_table19] Where COMPANY = @emp AND DOCUMENT = @docid"
-                Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
-                Sql.Parameters.Add("@docid", SqlDbType.VarChar).Value = consec_id
-                Sql.Connection = datConnection
-                recSet = Sql.ExecuteReader
-                Sql.Parameters.Clear()
                 recSet.Read()
                 consec_id = recSet(0)
                 recSet.Close()
