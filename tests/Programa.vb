@@ -47,6 +47,10 @@ Public Module Programa
 
     Private Sub Bucle()
         Environment.CurrentDirectory = Carpeta
+        ' Mono's file dialog shows the folder it last showed, and its thread that makes thumbnails
+        ' of the images there (the program writes LOGO2.png here) deadlocks with a click on Open.
+        ' The tests type whole paths, so it shows an empty folder.
+        GetType(Form).Assembly.GetType("System.Windows.Forms.MWFConfig").GetMethod("SetValue").Invoke(Nothing, {"FileDialog", "LastFolder", Directory.CreateDirectory(Path.Combine(Carpeta, "vacia")).FullName})
         Dim reloj As New Windows.Forms.Timer With {.Interval = 40}
         AddHandler reloj.Tick, AddressOf Responder
         reloj.Start()
