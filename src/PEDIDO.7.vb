@@ -1,5 +1,7 @@
 Option Compare Text
 
+Imports System.Globalization
+
 Partial Public Class PEDIDO
     Inherits System.Windows.Forms.Form
 
@@ -77,11 +79,11 @@ Partial Public Class PEDIDO
                 CB_30.Text = NumBanco
                 '18/11/2019
                 Me.Text = ".......INSERTING DATA TABLA17......"
-                ' Numbers go into the text through ToString, which follows the current culture, so
-                ' the statement only parses where the decimal separator is a period.
+                ' Numbers go into the text through ToString with the invariant culture, so the
+                ' decimal separator is always a period.
                 Sql.CommandText = "insert into [cr_table17] (DOC_COMP, COMPANY, [OBSERV], BANK, TOTAL_ND," &
                 "PROVEEDOR, IVA,[VR_1],[VR_2], FORMA_PAGO) values(" &
-                consec & ", '" & codempresa & "', @camp1, @camp3, " & pagtotal.ToString & ",@camp4, " & porc_iva.ToString & "," & rte_fte.ToString & ", " & rte_iva.ToString & ", @camp5)"
+                consec & ", '" & codempresa & "', @camp1, @camp3, " & pagtotal.ToString(CultureInfo.InvariantCulture) & ",@camp4, " & porc_iva.ToString(CultureInfo.InvariantCulture) & "," & rte_fte.ToString(CultureInfo.InvariantCulture) & ", " & rte_iva.ToString(CultureInfo.InvariantCulture) & ", @camp5); Select SCOPE_IDENTITY()"
 
                 Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = Trim(TB_10.Text)
                 Sql.Parameters.Add("@camp3", SqlDbType.VarChar).Value = NumBanco
@@ -90,15 +92,9 @@ Partial Public Class PEDIDO
                 Sql.Connection = datConnection
                 recSet = Sql.ExecuteReader
                 Sql.Parameters.Clear()
-                recSet.Close()
-
-                Me.Text = ".......CONSULTING CONSEC......"
-                ' DOCUMENT is not in the insert column list, so the database fills it. The highest
-                ' DOCUMENT read right after the insert is taken as the new header's key for its
-                ' detail rows.
-                Sql.CommandText = "Select IsNull(Max(DOCUMENT),0) from [cr_table17] Where COMPANY = '" & codempresa & "'"
-                Sql.Connection = datConnection
-                recSet = Sql.ExecuteReader
+                ' DOCUMENT is not in the insert column list, so the database fills it. The insert
+                ' returns the DOCUMENT it generated, which is the new header's key for its detail
+                ' rows.
                 recSet.Read()
                 consec_id = recSet(0)
                 recSet.Close()
@@ -135,7 +131,7 @@ Partial Public Class PEDIDO
                     Me.Text = ".......INSERTING DATA TABLA17DET......"
                     Sql.CommandText = "insert into [cr_table17det] ([DOCUMENT],[COMPANY]," &
                     "[COMPRA],[PTO],[PRECIO],[CANT],[VR_3]) values(" & consec_id &
-                        ", '" & codempresa & "', @camp1, @camp2, " & val1.ToString & "," & val4.ToString & ", " & 0.ToString & ")"
+                        ", '" & codempresa & "', @camp1, @camp2, " & val1.ToString(CultureInfo.InvariantCulture) & "," & val4.ToString(CultureInfo.InvariantCulture) & ", " & 0.ToString & ")"
                     Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = c1
                     Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = c2
                     Sql.Connection = datConnection
@@ -171,7 +167,7 @@ Partial Public Class PEDIDO
                     '18/11/2019
                     Me.Text = ".......UPDATING DATA TABLE17......"
                     Sql.CommandText = "Update [cr_table17] Set [OBSERV] = @camp1, " &
-                        "TOTAL_ND = " & pagtotal.ToString & ", IVA = " & porc_iva.ToString & ",[VR_1] = " & rte_fte.ToString & ",[VR_2] = " & rte_iva.ToString & ", " &
+                        "TOTAL_ND = " & pagtotal.ToString(CultureInfo.InvariantCulture) & ", IVA = " & porc_iva.ToString(CultureInfo.InvariantCulture) & ",[VR_1] = " & rte_fte.ToString(CultureInfo.InvariantCulture) & ",[VR_2] = " & rte_iva.ToString(CultureInfo.InvariantCulture) & ", " &
                         "BANK =  @camp3,FORMA_PAGO = @camp4 WHERE DOC_COMP = @camp2 And COMPANY = '" & codempresa & "'"
                     Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = Trim(TB_10.Text)
                     Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = TextBox52.Text
@@ -218,7 +214,7 @@ Partial Public Class PEDIDO
                         Me.Text = ".......INSERTING DATA TABLA17DET......"
                         Sql.CommandText = "insert into [cr_table17det] ([DOCUMENT],[COMPANY]," &
                             "[COMPRA],[PTO],[PRECIO],[CANT],[VR_3]) values(" & consec_id &
-                            ", '" & codempresa & "', @camp1, @camp2, " & val1.ToString & ", " & val4.ToString & ", " & 0.ToString & ")"
+                            ", '" & codempresa & "', @camp1, @camp2, " & val1.ToString(CultureInfo.InvariantCulture) & ", " & val4.ToString(CultureInfo.InvariantCulture) & ", " & 0.ToString & ")"
                         Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = c1
                         Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = c2
                         Sql.Connection = datConnection
