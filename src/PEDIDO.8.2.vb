@@ -127,7 +127,7 @@ Partial Public Class PEDIDO
                 If modific = "NO" Then
 
                     Text = ".......INSERTING DATA TABLA19......"
-                    Sql.CommandText = "insert into [cr_table19] (DOC_COMP, COMPANY, [OBSERV], FECHAPAGO, BANK, TIP_COMP, USUARIO, PLATAFORMA_VERSION) values(@cons, @emp, @camp1, '" & Format(fecha_pago, "yyyy/MM/dd") & "', @camp3, @tip, @usu, @camp4)"
+                    Sql.CommandText = "insert into [cr_table19] (DOC_COMP, COMPANY, [OBSERV], FECHAPAGO, BANK, TIP_COMP, USUARIO, PLATAFORMA_VERSION) OUTPUT INSERTED.DOCUMENT values(@cons, @emp, @camp1, '" & Format(fecha_pago, "yyyy/MM/dd") & "', @camp3, @tip, @usu, @camp4)"
                     Sql.Parameters.Add("@cons", SqlDbType.VarChar).Value = consec
                     Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa & ""
                     Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = Trim(TB_10.Text)
@@ -142,13 +142,16 @@ Partial Public Class PEDIDO
                     Sql.Connection = datConnection
                     recSet = Sql.ExecuteReader
                     Sql.Parameters.Clear()
+                    recSet.Read()
+                    consec_id = recSet.Item(0)
                     recSet.Close()
 
                     Text = ".......CONSULTING CONSEC......"
-                    ' The header's DOCUMENT is read back as the highest for the company, and the
+                    ' The header's DOCUMENT is the one returned by its own insert, and the
                     ' detail lines below are keyed to it.
-                    Sql.CommandText = "Select IsNull(Max(DOCUMENT),0) from [cr_table19] Where COMPANY = @emp"
+                    Sql.CommandText = "Select IsNull(Max(DOCUMENT),0) from [cr_table19] Where COMPANY = @emp AND DOCUMENT = @doc"
                     Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa & ""
+                    Sql.Parameters.Add("@doc", SqlDbType.VarChar).Value = consec_id.ToString
                     Sql.Connection = datConnection
                     recSet = Sql.ExecuteReader
                     Sql.Parameters.Clear()
