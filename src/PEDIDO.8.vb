@@ -6,6 +6,7 @@ Partial Public Class PEDIDO
     Private Sub sav_Pago()
         On Error GoTo Err
         Dim j As Integer
+        Dim tran As System.Data.SqlClient.SqlTransaction = Nothing
 
         ' Sets duplicado, which is checked below.
         verduplicado()
@@ -212,6 +213,8 @@ Partial Public Class PEDIDO
 
                 ' Detail lines are replaced as a whole: all existing rows for the document are
                 ' deleted, then every row of the list is inserted again.
+                tran = datConnection.BeginTransaction()
+                Sql.Transaction = tran
                 Sql.CommandText = "Delete from [cr_table19det] where DOCUMENT = @doc AND COMPANY = @emp"
                 ' consec_id is not assigned in this branch, so the delete and the re-insert below
                 ' use the value it already holds.
@@ -249,6 +252,10 @@ Partial Public Class PEDIDO
                     recSet.Close()
                 Next
 
+                tran.Commit()
+                Sql.Transaction = Nothing
+                tran = Nothing
+
                 datConnection.Close()
 
                 mensajefin = aviso19 & TextBox52.Text
@@ -271,7 +278,7 @@ Partial Public Class PEDIDO
         Exit Sub
 Err:
         ' Resets the command, cursor, title, reader and connection. Statements that already ran
-        ' are not undone here.
+        ' are not undone here, except the detail replacement, which is rolled back.
         Sql.Parameters.Clear()
         Me.Cursor = Cursors.Default
 
@@ -279,6 +286,8 @@ Err:
 
         Sql.Parameters.Clear()
         If recSet.IsClosed = False Then recSet.Close()
+        Sql.Transaction = Nothing
+        If Not tran Is Nothing Then tran.Rollback()
 
         If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
