@@ -253,7 +253,7 @@ Partial Public Class PEDIDO
                 If TB_7.Text <> "" And TB_7.Visible = True Then
                     val3 = TB_7.Text
                 Else
-                    val3 = TB_7.Text
+                    val3 = 0
                 End If
                 val3 = FormatNumber(val3, 2)
                 pagtotal = FormatNumber(pagtotal, 2)
