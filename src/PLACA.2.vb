@@ -86,7 +86,7 @@ Public Class PLACA
     Private Sub TB_1_Leave(sender As Object, e As EventArgs) Handles TB_1.Leave
         On Error GoTo control
         se_factura_O_ped = ""
-        If TB_1.Text <> "" And TB_1.MaxLength > 2 Then
+        If TB_1.Text <> "" And TB_1.Text.Length > 2 Then
             Call conexionppal()
             Sql.CommandText = "EXEC [spProcedimiento119] @camp1, @camp2"
 
@@ -364,6 +364,10 @@ prinnet:
         Lb_18.Text = ""
         TB_1.Focus()
     End Sub
+    Private Function nuevaFuente(anterior As Font, familia As String, tamano As Single, estilo As FontStyle) As Font
+        If anterior IsNot Nothing Then anterior.Dispose()
+        Return New Font(familia, tamano, estilo)
+    End Function
     ''' <summary>
     ''' Every copy re-reads the ticket from the database by plate, so each printed copy shows the
     ''' data as it is at that moment.
@@ -389,7 +393,7 @@ prinnet:
             If recSet.HasRows Then
                 recSet.Read()
                 orillas.Alignment = StringAlignment.Center
-                pFont2 = New Font("Arial", 14, FontStyle.Bold)
+                pFont2 = nuevaFuente(pFont2, "Arial", 14, FontStyle.Bold)
                 izq = 0
                 arr = 10
                 ancho = 287
@@ -404,7 +408,7 @@ prinnet:
                 arr = 130
                 ancho = 287
                 alto = 50
-                pFont2 = New Font("Arial", 22, FontStyle.Bold)
+                pFont2 = nuevaFuente(pFont2, "Arial", 22, FontStyle.Bold)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
                 e.Graphics.DrawString(TB_1.Text, pFont2, Brushes.Black, R, orillas)
@@ -413,7 +417,7 @@ prinnet:
                 arr = 40
                 ancho = 287
                 alto = 60
-                pFont = New Font("Arial", 10, FontStyle.Regular)
+                pFont = nuevaFuente(pFont, "Arial", 10, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
                 e.Graphics.DrawString(recSet(1), pFont, Brushes.Black, R, orillas)
@@ -422,7 +426,7 @@ prinnet:
                 arr = 110
                 ancho = 287
                 alto = 20
-                pFont = New Font("Arial", 10, FontStyle.Regular)
+                pFont = nuevaFuente(pFont, "Arial", 10, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
                 e.Graphics.DrawString(recSet(6) + recSet(0).ToString, pFont, Brushes.Black, R)
@@ -431,7 +435,7 @@ prinnet:
                 arr = 170
                 ancho = 287
                 alto = 20
-                pFont = New Font("Arial", 10, FontStyle.Regular)
+                pFont = nuevaFuente(pFont, "Arial", 10, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
                 e.Graphics.DrawString("Hora Ingreso " + recSet(11).ToString, pFont, Brushes.Black, R)
@@ -440,7 +444,7 @@ prinnet:
                 arr = 190
                 ancho = 287
                 alto = 20
-                pFont = New Font("Arial", 10, FontStyle.Regular)
+                pFont = nuevaFuente(pFont, "Arial", 10, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
                 e.Graphics.DrawString("Hora Salida   " + recSet(8).ToString, pFont, Brushes.Black, R)
@@ -449,7 +453,7 @@ prinnet:
                 arr = 210
                 ancho = 287
                 alto = 20
-                pFont = New Font("Arial", 10, FontStyle.Regular)
+                pFont = nuevaFuente(pFont, "Arial", 10, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
                 ' Keeps the first eight characters, e.g. "01:25:40.0000000" prints as "01:25:40".
@@ -462,7 +466,7 @@ prinnet:
                 ' orillas is shared, so this alignment carries over to later draws that pass it.
                 ' The footer sets it back to Center.
                 orillas.Alignment = StringAlignment.Far
-                pFont = New Font("Arial", 10, FontStyle.Bold)
+                pFont = nuevaFuente(pFont, "Arial", 10, FontStyle.Bold)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
                 e.Graphics.DrawString(FormatNumber(val_total, 2), pFont, Brushes.Black, R, orillas)
@@ -471,7 +475,7 @@ prinnet:
                 arr = 260
                 ancho = 287
                 alto = 30
-                pFont = New Font("Arial", 7, FontStyle.Regular)
+                pFont = nuevaFuente(pFont, "Arial", 7, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
                 e.Graphics.DrawString(recSet(2).ToString, pFont, Brushes.Black, R)
@@ -480,7 +484,7 @@ prinnet:
                 arr = 290
                 ancho = 287
                 alto = 20
-                pFont = New Font("Arial", 8, FontStyle.Regular)
+                pFont = nuevaFuente(pFont, "Arial", 8, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
                 e.Graphics.DrawString("Cajero: " + recSet(16).ToString, pFont, Brushes.Black, R)
@@ -490,7 +494,7 @@ prinnet:
                 ancho = 287
                 alto = 20
                 orillas.Alignment = StringAlignment.Center
-                pFont = New Font("Arial", 8, FontStyle.Regular)
+                pFont = nuevaFuente(pFont, "Arial", 8, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
                 e.Graphics.DrawString("www.puntodeventa.example", pFont, Brushes.Black, R, orillas)
@@ -506,7 +510,7 @@ prinnet:
             If recSet.HasRows Then
                 recSet.Read()
                 orillas.Alignment = StringAlignment.Center
-                pFont2 = New Font("Arial", 14, FontStyle.Bold)
+                pFont2 = nuevaFuente(pFont2, "Arial", 14, FontStyle.Bold)
                 izq = 0
                 arr = 70
                 ancho = 287
@@ -519,7 +523,7 @@ prinnet:
                 arr = 220
                 ancho = 287
                 alto = 50
-                pFont2 = New Font("Arial", 22, FontStyle.Bold)
+                pFont2 = nuevaFuente(pFont2, "Arial", 22, FontStyle.Bold)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
                 e.Graphics.DrawString(TB_1.Text, pFont2, Brushes.Black, R, orillas)
@@ -528,7 +532,7 @@ prinnet:
                 arr = 100
                 ancho = 287
                 alto = 50
-                pFont = New Font("Arial", 9, FontStyle.Regular)
+                pFont = nuevaFuente(pFont, "Arial", 9, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
                 e.Graphics.DrawString(recSet(5), pFont, Brushes.Black, R, orillas)
@@ -537,7 +541,7 @@ prinnet:
                 arr = 150
                 ancho = 287
                 alto = 60
-                pFont = New Font("Arial", 10, FontStyle.Regular)
+                pFont = nuevaFuente(pFont, "Arial", 10, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
                 e.Graphics.DrawString(recSet(1), pFont, Brushes.Black, R, orillas)
@@ -547,7 +551,7 @@ prinnet:
                 arr = 270
                 ancho = 287
                 alto = 20
-                pFont = New Font("Arial", 10, FontStyle.Regular)
+                pFont = nuevaFuente(pFont, "Arial", 10, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
                 e.Graphics.DrawString("Hora Ingreso " + recSet(8).ToString, pFont, Brushes.Black, R)
@@ -568,12 +572,14 @@ prinnet:
                     ' The asterisks are the Code 39 start and stop characters that a scanner needs
                     ' around the plate.
                     e.Graphics.DrawString("*" + TB_1.Text + "*", convertedFont, Brushes.Black, R, orillas)
+                    convertedFont.Dispose()
                 End If
+                pfc.Dispose()
                 izq = 0
                 arr = 290
                 ancho = 287
                 alto = 20
-                pFont = New Font("Arial", 10, FontStyle.Regular)
+                pFont = nuevaFuente(pFont, "Arial", 10, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
                 e.Graphics.DrawString("Ubicación " + recSet(11).ToString, pFont, Brushes.Black, R)
@@ -582,7 +588,7 @@ prinnet:
                 arr = 310
                 ancho = 287
                 alto = 140
-                pFont = New Font("Arial", 7, FontStyle.Regular)
+                pFont = nuevaFuente(pFont, "Arial", 7, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
                 e.Graphics.DrawString(recSet(3).ToString, pFont, Brushes.Black, R)
@@ -591,7 +597,7 @@ prinnet:
                 arr = 450
                 ancho = 287
                 alto = 20
-                pFont = New Font("Arial", 8, FontStyle.Regular)
+                pFont = nuevaFuente(pFont, "Arial", 8, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
                 e.Graphics.DrawString("Cajero: " + recSet(12).ToString, pFont, Brushes.Black, R)
@@ -600,7 +606,7 @@ prinnet:
                 arr = 470
                 ancho = 287
                 alto = 20
-                pFont = New Font("Arial", 8, FontStyle.Regular)
+                pFont = nuevaFuente(pFont, "Arial", 8, FontStyle.Regular)
                 R = New Rectangle(izq, arr, ancho, alto)
                 e.Graphics.DrawRectangle(Pens.White, R)
                 e.Graphics.DrawString("www.puntodeventa.example", pFont, Brushes.Black, R, orillas)
