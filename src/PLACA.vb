@@ -82,7 +82,7 @@ Public Class PLACA
     Private Sub TB_1_Leave(sender As Object, e As EventArgs) Handles TB_1.Leave
         On Error GoTo ssql50
         se_factura_O_ped = ""
-        If TB_1.Text <> "" And TB_1.MaxLength > 2 Then
+        If TB_1.Text <> "" And Len(TB_1.Text) > 2 Then
             conexionppal()
             Sql.CommandText = "EXEC [spProcedimiento119] @camp1, @camp2"
             Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = codempresa
@@ -266,7 +266,7 @@ ssql40:
                 ' Worked example: pto_cod "010", precio_ind 2500, pedido_nume 37 and plate
                 ' "ABC123" give "1S010,2500,1,37,,,ABC123,0,2SFT1". Only these four values vary;
                 ' every other field position is fixed.
-                Sql.Parameters.Add("@campFinal", SqlDbType.VarChar).Value = "1S" & pto_cod & "," & precio_ind.ToString & ",1," & pedido_nume.ToString & ",,," & TB_1.Text & ",0,2SFT1"
+                Sql.Parameters.Add("@campFinal", SqlDbType.VarChar).Value = "1S" & pto_cod & "," & precio_ind.ToString(Globalization.CultureInfo.InvariantCulture) & ",1," & pedido_nume.ToString & ",,," & TB_1.Text & ",0,2SFT1"
                 Sql.Connection = datConnection
                 recSet = Sql.ExecuteReader
                 Sql.Parameters.Clear()
@@ -543,8 +543,10 @@ ssql40:
                     format.Alignment = StringAlignment.Center
                     R = New Rectangle(izq, arr, ancho, alto)
                     e.Graphics.DrawString("*" & TB_1.Text & "*", objFuente, Brushes.Black, R, format)
+                    objFuente.Dispose()
 
                 End If
+                cllFuentes.Dispose()
                 izq = 0
                 arr = 290
                 ancho = 287
