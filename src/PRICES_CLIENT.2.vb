@@ -44,7 +44,7 @@ Public Class PRICES_CLIENT
 
         ' The code is read back from character 6 onward, and saving stores it as codempresa + c1,
         ' so the round trip only matches when codempresa is five characters long.
-        Sql.CommandText = "Select SUBSTRING(C5.DOCUMENT, 6,12), A5.DESCR, C5.VALOR1, IsNull(C5.OBSERV,'') " + _
+        Sql.CommandText = "Select SUBSTRING(C5.DOCUMENT, 6,15), A5.DESCR, C5.VALOR1, IsNull(C5.OBSERV,'') " + _
                           "From cr_table5 A5, cr_table5det2 C5 Where C5.COMPANY = A5.COMPANY AND A5.DOCUMENT = C5.DOCUMENT " + _
                           "AND C5.CODE_CLIENTE = @cliente AND C5.COMPANY = @company ORDER BY A5.DESCR ASC"
         Sql.Parameters.Clear()
@@ -180,7 +180,7 @@ Err_:
         conexionppal()
         ' Rows are numbered by DESCR. For example, filaini = 5 returns rows 6 to 10. filaini is an
         ' Integer, so concatenating it adds no text from the user.
-        Sql.CommandText = "Select DOCUMENT, DESCR, VALOR1, VALOR2 FROM (Select SUBSTRING(DOCUMENT,6,10) DOCUMENT, DESCR, VALOR1, VALOR2, " + _
+        Sql.CommandText = "Select DOCUMENT, DESCR, VALOR1, VALOR2 FROM (Select SUBSTRING(DOCUMENT,6,15) DOCUMENT, DESCR, VALOR1, VALOR2, " + _
                           "ROW_NUMBER() OVER (ORDER BY DESCR) as row FROM cr_table5 Where COMPANY = @company " + _
                           "AND DESCR LIKE '%' + @descr + '%') as alias Where row > " + filaini.ToString + " and row <= " + (filaini + 5).ToString
         Sql.Parameters.Clear()
