@@ -31,7 +31,7 @@ Public Class PRICES_CLIENT
     Private Sub PRICES_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         On Error GoTo L0
         Call conexionppal()
-        Sql.CommandText = "Select SUBSTRING(C5.DOCUMENT, 6,12), A5.DESCR, C5.VALOR1, IsNull(C5.OBSERV,'') From cr_table5 A5, cr_table5det2 C5 Where C5.COMPANY = A5.COMPANY AND A5.DOCUMENT = C5.DOCUMENT AND C5.CODE_CLIENTE = @cliente AND C5.COMPANY = @empresa ORDER BY A5.DESCR ASC"
+        Sql.CommandText = "Select SUBSTRING(C5.DOCUMENT, 6, LEN(C5.DOCUMENT)), A5.DESCR, C5.VALOR1, IsNull(C5.OBSERV,'') From cr_table5 A5, cr_table5det2 C5 Where C5.COMPANY = A5.COMPANY AND A5.DOCUMENT = C5.DOCUMENT AND C5.CODE_CLIENTE = @cliente AND C5.COMPANY = @empresa ORDER BY A5.DESCR ASC"
         Sql.Parameters.Clear()
         Sql.Parameters.AddWithValue("@cliente", codempresa & "_" & code_client)
         Sql.Parameters.AddWithValue("@empresa", codempresa)
@@ -76,6 +76,7 @@ L0:     If recSet.IsClosed = False Then recSet.Close()
                     rLbx_2.Items.Add(lv)
                     rLbx_2.Items(rLbx_2.Items.Count - 1).EnsureVisible()
                     TB_9.Text = ""
+                    TB_10.Text = ""
                     TB_16.Text = ""
                     TB_16.Focus()
                 Else
@@ -161,7 +162,7 @@ L0:     If recSet.IsClosed = False Then recSet.Close()
         Call conexionppal()
         ' This fetches rows filaini+1 to filaini+5 of the same LIKE search in name order. For
         ' example, filaini = 5 returns rows 6 to 10.
-        Sql.CommandText = "Select DOCUMENT, DESCR, VALOR1, VALOR2 FROM (Select SUBSTRING(DOCUMENT,6,10) DOCUMENT, DESCR, VALOR1, VALOR2, ROW_NUMBER() OVER (ORDER BY DESCR) as row FROM cr_table5 Where COMPANY = @empresa AND DESCR LIKE @buscar) as alias Where row > " & filaini.ToString & " and row <= " & (filaini + 5).ToString
+        Sql.CommandText = "Select DOCUMENT, DESCR, VALOR1, VALOR2 FROM (Select SUBSTRING(DOCUMENT,6,15) DOCUMENT, DESCR, VALOR1, VALOR2, ROW_NUMBER() OVER (ORDER BY DESCR) as row FROM cr_table5 Where COMPANY = @empresa AND DESCR LIKE @buscar) as alias Where row > " & filaini.ToString & " and row <= " & (filaini + 5).ToString
         Sql.Parameters.Clear()
         Sql.Parameters.AddWithValue("@empresa", codempresa)
         Sql.Parameters.AddWithValue("@buscar", "%" & TB_16.Text & "%")
@@ -192,8 +193,10 @@ L0:     If recSet.IsClosed = False Then recSet.Close()
             filaini = filaini + 5
             Call nexttop()
         ElseIf e.KeyCode = Keys.OemMinus Or e.KeyCode = Keys.Subtract Then
-            filaini = filaini - 5
-            Call nexttop()
+            If filaini >= 5 Then
+                filaini = filaini - 5
+                Call nexttop()
+            End If
         End If
     End Sub
     Private Sub rrLbx_3_KeyDown(sender As Object, e As KeyEventArgs) Handles rrLbx_3.KeyDown
@@ -236,6 +239,7 @@ L0:     If recSet.IsClosed = False Then recSet.Close()
         End If
     End Sub
     Private Sub sav_Price_Client()
+        Dim trans As System.Data.Common.DbTransaction = Nothing
         On Error GoTo L0
         verduplicado()
         ' Saving is refused when the grid is empty or holds a product twice.
@@ -255,6 +259,8 @@ L0:     If recSet.IsClosed = False Then recSet.Close()
         Respuesta = MsgBox(Mensaje, Estilo, Título)
         If Respuesta = vbYes Then
             Cursor = Cursors.WaitCursor
+            trans = datConnection.BeginTransaction()
+            Sql.Transaction = trans
             ' Saving replaces the customer's whole stored list: every row for this customer key is
             ' deleted first and each line in the grid is then inserted. A product removed from the
             ' grid is therefore removed from the database.
@@ -288,6 +294,9 @@ L0:     If recSet.IsClosed = False Then recSet.Close()
                 Sql.Parameters.Clear()
                 recSet.Close()
             Next
+            trans.Commit()
+            Sql.Transaction = Nothing
+            trans = Nothing
             datConnection.Close()
             mensajefin = av_112
             MessageBox.Show(mensajefin, "CalvaTo", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -299,6 +308,10 @@ L0:     If recSet.IsClosed = False Then recSet.Close()
         Exit Sub
 L0:     Cursor = Cursors.Default
         If recSet.IsClosed = False Then recSet.Close()
+        If trans IsNot Nothing Then
+            trans.Rollback()
+            Sql.Transaction = Nothing
+        End If
         If datConnection.State = ConnectionState.Open Then datConnection.Close()
         MsgBox("error " & Err.Description)
     End Sub
