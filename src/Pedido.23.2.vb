@@ -222,6 +222,12 @@ hayerror:
                 Loop
                 format_livt_v = format_livt_v + "*" & cont.ToString
                 recSet.Close()
+            Else
+                recSet.Close()
+                datConnection.Close()
+                Cursor = Cursors.Default
+                Me.Text = titulo
+                Exit Sub
             End If
 
             consulta = "Select " + campos + consultaini + orderbyfin
@@ -246,7 +252,7 @@ hayerror:
                         pos2 = InStr(1, format_livt_v, "*" & (col + 2).ToString)
                         ' The text between "*k" and "*k+1" is taken. With "*1N2*2*3" and column 1,
                         ' pos1 = 1 and pos2 = 4, so Mid(…, 3, 1)… gives "N2".
-                        format_livt = Mid(format_livt_v, (pos1 + 2), (pos2 - 2) - pos1)
+                        format_livt = Mid(format_livt_v, (pos1 + 1 + Len((col + 1).ToString)), pos2 - pos1 - 1 - Len((col + 1).ToString))
                         item.SubItems.Add(Format(recSet.Item(col), format_livt))
                         col = col + 1
                     Loop
@@ -326,6 +332,10 @@ hayerror:
         End If
         If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
+        End If
+        Cursor = Cursors.Default
+        If Me.Text = ".......RUN QUERY......" Then
+            Me.Text = titulo
         End If
         MsgBox("error " & Err.Description)
     End Sub
