@@ -53,7 +53,7 @@ Partial Public Class PEDIDO
                         TB_6.Text = ""
                         TB_7.Text = ""
 
-                    ElseIf indexlistv = "" And rLbx_1.SelectedItems.Count = 0 And Lb_15.Text <> "" And nameform <> "PAGOPRESTAMO" Then
+                    ElseIf indexlistv = "" And rLbx_1.SelectedItems.Count = 0 And Lb_15.Text <> "" Then
                         Mensaje = av_141
                         Estilo = MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2
                         Título = av_142
