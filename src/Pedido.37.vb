@@ -123,6 +123,7 @@ Partial Public Class PEDIDO
                         TB_36.Text = FormatNumber(rte_fte, 2)
                     Else
                         rte_fte = 0
+                        TB_36.Text = FormatNumber(rte_fte, 2)
                     End If
 
                     If Not IsDBNull(recSet(6)) Then
