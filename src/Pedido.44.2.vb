@@ -220,7 +220,7 @@ Error_:
         ' Clears the parameters and closes the reader and connection so the shared objects can be
         ' used on the next call.
         Sql.Parameters.Clear()
-        If recSet.IsClosed = False Then recSet.Close()
+        If recSet IsNot Nothing AndAlso recSet.IsClosed = False Then recSet.Close()
         If datConnection.State = ConnectionState.Open Then datConnection.Close()
         MsgBox("error " & Err.Description)
         Exit Sub
