@@ -95,7 +95,8 @@ Public Class REENVIO_RADIAN
 
         On Error GoTo errk
 
-        DataGridView1.DataSource = ""
+        DataGridView1.DataSource = Nothing
+        DataGridView1.Rows.Clear()
 
         conexionppal2()
 
