@@ -61,7 +61,7 @@ Partial Public Class REPORTES
                         ' matching none of them leaves the column's current alignment.
                         If alignconsul = "xlRight" Then
                             DataGridView1.Columns(columnaconsul).DefaultCellStyle.Alignment = DataGridViewContentAlignment.BottomRight
-                        ElseIf alignconsul = "lLeft" Then
+                        ElseIf alignconsul = "xlLeft" Then
                             DataGridView1.Columns(columnaconsul).DefaultCellStyle.Alignment = DataGridViewContentAlignment.BottomLeft
                         ElseIf alignconsul = "xlJustify" Then
                             DataGridView1.Columns(columnaconsul).DefaultCellStyle.Alignment = DataGridViewContentAlignment.TopLeft
