@@ -61,7 +61,7 @@ Partial Public Class REPORTES
                         ' that is not listed leaves the column's alignment unchanged.
                         If alignconsul = "xlRight" Then
                             DataGridView1.Columns.Item(columnaconsul).DefaultCellStyle.Alignment = DataGridViewContentAlignment.BottomRight
-                        ElseIf alignconsul = "lLeft" Then
+                        ElseIf alignconsul = "xlLeft" Then
                             DataGridView1.Columns.Item(columnaconsul).DefaultCellStyle.Alignment = DataGridViewContentAlignment.BottomLeft
                         ElseIf alignconsul = "xlJustify" Then
                             DataGridView1.Columns.Item(columnaconsul).DefaultCellStyle.Alignment = DataGridViewContentAlignment.TopLeft
