@@ -223,10 +223,10 @@ Partial Public Class REPORTES
                         cfechaini = ""
                         cfechafin = ""
                     ElseIf recSet2(7) = "A1.FECHA_NAC" Then
-                        ' Birth dates are compared by month and by day as separate conditions,
+                        ' Birth dates are compared by month and day together (month * 100 + day),
                         ' ignoring the year.
-                        cfechaini = " AND Month(" & recSet2(7) & ") >= Month('" & fechaini.Year.ToString & "-" & fechaini.Month.ToString & "-" & fechaini.Day.ToString & "') " & " AND Day(" & recSet2(7) & ") >= Day('" & fechaini.Year.ToString & "-" & fechaini.Month.ToString & "-" & fechaini.Day.ToString & "') "
-                        cfechafin = " AND Month(" & recSet2(7) & ") <= Month('" & fechafin.Year.ToString & "-" & fechafin.Month.ToString & "-" & fechafin.Day.ToString & " 23:59:59.000')" & " AND Day(" & recSet2(7) & ") <= Day('" & fechafin.Year.ToString & "-" & fechafin.Month.ToString & "-" & fechafin.Day.ToString & " 23:59:59.000')"
+                        cfechaini = " AND ((Month(" & recSet2(7) & ") * 100 + Day(" & recSet2(7) & ")) >= " & (fechaini.Month * 100 + fechaini.Day).ToString & " "
+                        cfechafin = If(fechaini.Month * 100 + fechaini.Day > fechafin.Month * 100 + fechafin.Day, " OR ", " AND ") & "(Month(" & recSet2(7) & ") * 100 + Day(" & recSet2(7) & ")) <= " & (fechafin.Month * 100 + fechafin.Day).ToString & ")"
                     End If
                     Dim yr As String = Year(fechaini)
 
@@ -393,7 +393,7 @@ Partial Public Class REPORTES
                         da.SelectCommand.Parameters.Add(New SqlClient.SqlParameter("@camp3", fecFi))
                         da.SelectCommand.Parameters.Add(New SqlClient.SqlParameter("@camp4", usuario))
 
-                    ElseIf name_ofthe_report = "CUENTAS X COBRAR" Or name_ofthe_report = "CUENTAS X PAGAR" Or name_ofthe_report = "ACCOUNTS TO PAY" Then
+                    ElseIf name_ofthe_report = "CUENTAS X COBRAR" Or name_ofthe_report = "ACCOUNTS TO COVER" Or name_ofthe_report = "CUENTAS X PAGAR" Or name_ofthe_report = "ACCOUNTS TO PAY" Then
 
                         da.SelectCommand.Parameters.Add(New SqlClient.SqlParameter("@camp1", codempresa))
 
@@ -451,7 +451,7 @@ Partial Public Class REPORTES
             ' Restores the cursor and title and shows the caught error; no partial result is kept
             ' beyond what Fill already put in ds.
             Sql2.Parameters.Clear()
-            If Not recSet2.IsClosed Then recSet2.Close()
+            If recSet2 IsNot Nothing AndAlso Not recSet2.IsClosed Then recSet2.Close()
             If datConnection2.State = ConnectionState.Open Then datConnection2.Close()
             Me.Cursor = Cursors.Default
             Me.Text = titulo
