@@ -170,21 +170,21 @@ Partial Public Class REPORTES
                 If (recSet2.HasRows) Then
                     consultaini = ""
                     recSet2.Read()
-                    ' The date literals use unpadded year-month-day parts. The end bound adds
+                    ' The date literals use the unseparated yyyyMMdd form. The end bound adds
                     ' 23:59:59.000 so that rows from any time on the last day are included.
-                    cfechaini = " AND " + recSet2(7) + " >= '" + fechaini.Year.ToString + "-" + fechaini.Month.ToString + "-" + fechaini.Day.ToString + "' "
-                    cfechafin = " AND " + recSet2(7) + " <= '" + fechafin.Year.ToString + "-" + fechafin.Month.ToString + "-" + fechafin.Day.ToString + " 23:59:59.000'"
-                    cfechainisub = " AND V1.[NOW] >= '" + fechaini.Year.ToString & "-" & fechaini.Month.ToString & "-" & fechaini.Day.ToString & "'"
-                    cfechafinsub = " AND V1.[NOW] <= '" + fechafin.Year.ToString & "-" & fechafin.Month.ToString & "-" & fechafin.Day.ToString & " 23:59:59.000'"
+                    cfechaini = " AND " + recSet2(7) + " >= '" + Format(fechaini, "yyyyMMdd") + "' "
+                    cfechafin = " AND " + recSet2(7) + " <= '" + Format(fechafin, "yyyyMMdd") + " 23:59:59.000'"
+                    cfechainisub = " AND V1.[NOW] >= '" + Format(fechaini, "yyyyMMdd") & "'"
+                    cfechafinsub = " AND V1.[NOW] <= '" + Format(fechafin, "yyyyMMdd") & " 23:59:59.000'"
 
                     If recSet2(7) = "TODOS" Then
                         cfechaini = ""
                         cfechafin = ""
                     ElseIf recSet2(7) = "A1.FECHA_NAC" Then
-                        ' For A1.FECHA_NAC the year is ignored and month and day are each bounded
-                        ' on their own, so the year of the chosen dates has no effect.
-                        cfechaini = " AND Month(" + recSet2(7) + ") >= Month('" + fechaini.Year.ToString + "-" + fechaini.Month.ToString + "-" + fechaini.Day.ToString + "') " + " AND Day(" + recSet2(7) + ") >= Day('" + fechaini.Year.ToString + "-" + fechaini.Month.ToString + "-" + fechaini.Day.ToString + "') "
-                        cfechafin = " AND Month(" + recSet2(7) + ") <= Month('" + fechafin.Year.ToString + "-" + fechafin.Month.ToString + "-" + fechafin.Day.ToString + " 23:59:59.000')" + " AND Day(" + recSet2(7) + ") <= Day('" + fechafin.Year.ToString + "-" + fechafin.Month.ToString + "-" + fechafin.Day.ToString + " 23:59:59.000')"
+                        ' For A1.FECHA_NAC the year is ignored and month and day are bounded
+                        ' together as one month-day value, so the year of the chosen dates has no effect.
+                        cfechaini = " AND (Month(" + recSet2(7) + ") * 100 + Day(" + recSet2(7) + ")) >= " + (fechaini.Month * 100 + fechaini.Day).ToString + " "
+                        cfechafin = " AND (Month(" + recSet2(7) + ") * 100 + Day(" + recSet2(7) + ")) <= " + (fechafin.Month * 100 + fechafin.Day).ToString
                     End If
                     ' This year replaces the FILTERYEAR token in field expressions further down.
                     Dim anioFiltro As String = Year(fechaini)
@@ -229,7 +229,7 @@ Partial Public Class REPORTES
                             ' For inventory reports a field holding FILTROFECHA is not added to
                             ' the select list, and reporteinvdet2 runs once for each such row
                             ' instead.
-                            If Mid(name_ofthe_report, 1, 21) = "INVENTARIO DETALLADO" Or Mid(name_ofthe_report, 1, 11) = "INVENTORIES" Then
+                            If Mid(name_ofthe_report, 1, 20) = "INVENTARIO DETALLADO" Or Mid(name_ofthe_report, 1, 11) = "INVENTORIES" Then
                                 reporteinvdet2()
                             Else
                                 If InStr(1, recSet2(9), "GROUP BY", vbTextCompare) > 0 Then
@@ -275,7 +275,7 @@ Partial Public Class REPORTES
                     ElseIf Mid(name_ofthe_report, 1, 37) = "PRESTAMOS, ABONOS Y SALDOS X EMPLEADO" Then
                         consulta = "exec spProcedimiento102 @camp1, @camp2"
                         consulta2 = "exec spProcedimiento102 @camp1, @camp2"
-                    ElseIf Mid(name_ofthe_report, 1, 21) = "INVENTARIO DETALLADO" Or Mid(name_ofthe_report, 1, 11) = "INVENTORIES" Then
+                    ElseIf Mid(name_ofthe_report, 1, 20) = "INVENTARIO DETALLADO" Or Mid(name_ofthe_report, 1, 11) = "INVENTORIES" Then
                         fecIn = Format(fechaini, "yyyyMMdd")
                         fecFi = Format(fechafin, "yyyyMMdd")
                         consulta = "exec spProcedimiento27WTEMP @camp1,@camp2,@camp3,@camp4"
@@ -361,6 +361,8 @@ Partial Public Class REPORTES
                         BackgroundWorker1.ReportProgress(xx, "Cancelling...")
                         Exit Sub
                     End If
+                Else
+                    recSet2.Close()
                 End If
             End If
         End If
