@@ -185,6 +185,8 @@ Salir:
         Sql3.Parameters.Clear()
         If recSet3.IsClosed = False Then recSet3.Close()
         If datConnection3.State = ConnectionState.Open Then datConnection3.Close()
+        If recSet4 IsNot Nothing AndAlso recSet4.IsClosed = False Then recSet4.Close()
+        If datConnection4.State = ConnectionState.Open Then datConnection4.Close()
         Me.Cursor = System.Windows.Forms.Cursors.Default
         Me.Text = titulo
         MsgBox("error " & Err.Description)
@@ -449,6 +451,10 @@ Salir:
                 Button4.Enabled = False
                 generarreporte_local()
                 Button4.Enabled = True
+                Exit Sub
+            End If
+
+            If Me.BackgroundWorker1.IsBusy Then
                 Exit Sub
             End If
 
