@@ -412,8 +412,8 @@ AA:
             Else
                 dsuma += 0
             End If
-            ' Two decimals, e.g. cells 10 and 2.5 show "SUMA: 12.50".
-            Lb_9.Text = "SUMA: " + FormatNumber(dsuma, 2).ToString
         Next
+        ' Two decimals, e.g. cells 10 and 2.5 show "SUMA: 12.50".
+        Lb_9.Text = "SUMA: " + FormatNumber(dsuma, 2).ToString
     End Sub
 End Class
