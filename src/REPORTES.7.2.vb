@@ -122,12 +122,17 @@ Partial Public Class REPORTES
                 Sql.Parameters.AddWithValue("@pto", codempresa & DataGridView1(Col_02, DataGridView1.CurrentCell.RowIndex).Value.ToString)
                 Sql.Parameters.AddWithValue("@fecha", fechasql)
 
-                Sql.Connection = datConnection
-                recSet = Sql.ExecuteReader()
-                recSet.Close()
-                Sql.Parameters.Clear()
-                datConnection.Close()
-                MsgBox(av_133)
+                Try
+                    Sql.Connection = datConnection
+                    recSet = Sql.ExecuteReader()
+                    recSet.Close()
+                    MsgBox(av_133)
+                Catch ex As Exception
+                    MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Finally
+                    Sql.Parameters.Clear()
+                    datConnection.Close()
+                End Try
             End If
         ElseIf (e.KeyData = Keys.Alt + Keys.R) And DataGridView1.RowCount > 0 And InStr(1, permisos, "31S", CompareMethod.Text) > 0 And CB_2.Text = "PEDIDOS INGRESADOS" Then
             Mensaje = av_135 & DataGridView1(Col_01, DataGridView1.CurrentCell.RowIndex).Value.ToString _
@@ -159,7 +164,7 @@ Partial Public Class REPORTES
                 datConnection.Close()
                 MsgBox(av_138)
             End If
-        ElseIf e.KeyData = Keys.Alt + Keys.N Then
+        ElseIf e.KeyData = Keys.Alt + Keys.N AndAlso Me.DataGridView1.CurrentCell IsNot Nothing Then
             ' Freezing a row or column in a DataGridView also freezes every row above or column to
             ' the left of it, so Alt+N pins everything above and left of the current cell. On the
             ' first row or column nothing is pinned in that direction.
@@ -200,12 +205,13 @@ Partial Public Class REPORTES
             dt.Columns.Add(column.HeaderText, column.ValueType)
         Next
         For Each row As DataGridViewRow In DataGridView1.Rows
+            If row.IsNewRow Then Continue For
             dt.Rows.Add()
             'Loop through the row cells            
             For Each cell As DataGridViewCell In row.Cells
-                ' Every cell must hold a value, since ToString on a Nothing cell throws. The
+                ' Empty or null cells are written as DBNull. The
                 ' target is the row added just above.
-                dt.Rows(dt.Rows.Count - 1)(cell.ColumnIndex) = cell.Value.ToString()
+                dt.Rows(dt.Rows.Count - 1)(cell.ColumnIndex) = If(cell.Value Is Nothing OrElse IsDBNull(cell.Value), CObj(DBNull.Value), cell.Value.ToString())
             Next
         Next
 
