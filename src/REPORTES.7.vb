@@ -101,6 +101,7 @@ Partial Public Class REPORTES
                 Respuesta = MsgBox(Mensaje, Estilo, Título)
                 If Respuesta = vbYes Then
                     conexionppal()
+                    Try
                     Dim FECHA1 = CDate(DataGridView1.Item(Col_03, DataGridView1.CurrentCell.RowIndex).Value.ToString)
                     ' The subquery uses "=", so COMPANY plus DOC_COMP must match exactly one
                     ' cr_table22 row; SQL Server raises an error if it returns more than one.
@@ -120,8 +121,10 @@ Partial Public Class REPORTES
                     ' closed.
                     recSet = Sql.ExecuteReader
                     recSet.Close()
-                    Sql.Parameters.Clear()
-                    datConnection.Close()
+                    Finally
+                        Sql.Parameters.Clear()
+                        datConnection.Close()
+                    End Try
                     MsgBox(av_133)
                     Exit Sub
                 End If
@@ -134,6 +137,7 @@ Partial Public Class REPORTES
                 Respuesta = MsgBox(Mensaje, Estilo, Título)
                 If Respuesta = vbYes Then
                     conexionppal()
+                    Try
                     Dim FECHA1 = CDate(DataGridView1.Item(Col_03, DataGridView1.CurrentCell.RowIndex).Value.ToString)
                     ' Reopening only clears ENTREGADO; NOW_TERMINATE and USER_TERMINA keep the
                     ' values written when the order was marked delivered.
@@ -146,8 +150,10 @@ Partial Public Class REPORTES
                     Sql.Connection = datConnection
                     recSet = Sql.ExecuteReader
                     recSet.Close()
-                    Sql.Parameters.Clear()
-                    datConnection.Close()
+                    Finally
+                        Sql.Parameters.Clear()
+                        datConnection.Close()
+                    End Try
                     MsgBox(av_138)
                     Exit Sub
                 End If
@@ -194,9 +200,8 @@ Partial Public Class REPORTES
             dt.Rows.Add()
 
             For Each cell As DataGridViewCell In row.Cells
-                ' Every cell is copied as text, so every cell must hold a value; an empty
-                ' (Nothing) cell fails on ToString.
-                dt.Rows(dt.Rows.Count - 1)(cell.ColumnIndex) = cell.Value.ToString()
+                ' Every cell is copied as text; an empty cell is stored as DBNull.
+                dt.Rows(dt.Rows.Count - 1)(cell.ColumnIndex) = If(cell.Value Is Nothing OrElse IsDBNull(cell.Value), CObj(DBNull.Value), cell.Value.ToString())
             Next
         Next
 
@@ -271,8 +276,8 @@ Partial Public Class REPORTES
             Try
                 'SE ACTIVA VISIBLE CON EL TRUE, SE PUEDE DEJAR SIN ACTIVAR EL OBJETO EXCEL
                 xlApp.Visible = True
-                Dim x, j As Int16
-                Dim registros As Int16 = DataGridView1.RowCount
+                Dim x, j As Integer
+                Dim registros As Integer = DataGridView1.RowCount
                 Dim miHoja As Excel.Worksheet = hoja
                 'EN ESTA OPCION SELECCIO Y ELIMINA TODO EL LIBRO DOONDE VA TRABAJAR
                 miHoja.Cells.Select()
@@ -289,7 +294,7 @@ Partial Public Class REPORTES
                 Next
                 For x = 0 To registros - 1
                     For j = 0 To totalColumnas
-                        miHoja.Cells(x + 2, j + 1).value = DataGridView1.Rows(CShort(x)).Cells(j).Value
+                        miHoja.Cells(x + 2, j + 1).value = DataGridView1.Rows(x).Cells(j).Value
                     Next
                 Next
                 miHoja.Rows("1:1").Font.FontStyle = "Bold"
