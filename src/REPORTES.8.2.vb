@@ -50,12 +50,16 @@ Partial Public Class REPORTES
                     ElseIf (Mid(Trim(Mid(recSet(0), 6 + Len(recSet(10)), 10)), 1, 2) = "D1") Then
                         If (File.Exists(rutahelp & codempresa & "\LOGO.JPG")) Then
                             R = New Rectangle(recSet(3), recSet(4), recSet(5), recSet(2))
-                            e.Graphics.DrawImage(Drawing.Image.FromFile(rutahelp & codempresa & "\LOGO.JPG"), R)
+                            Using imgLogo As Drawing.Image = Drawing.Image.FromFile(rutahelp & codempresa & "\LOGO.JPG")
+                                e.Graphics.DrawImage(imgLogo, R)
+                            End Using
                         End If
                     ElseIf (Mid(Trim(Mid(recSet(0), 6 + Len(recSet(10)), 10)), 1, 2) = "D2") Then
                         If (File.Exists(rutahelp & codempresa & "\LOGO2.JPG")) Then
                             R = New Rectangle(recSet(3), recSet(4), recSet(5), recSet(2))
-                            e.Graphics.DrawImage(Drawing.Image.FromFile(rutahelp & codempresa & "\LOGO2.JPG"), R)
+                            Using imgLogo2 As Drawing.Image = Drawing.Image.FromFile(rutahelp & codempresa & "\LOGO2.JPG")
+                                e.Graphics.DrawImage(imgLogo2, R)
+                            End Using
                         End If
                     End If
                 End While
@@ -74,6 +78,8 @@ Partial Public Class REPORTES
                 While recSet.Read = True
                     campos = campos + ", " + recSet(3)
                 End While
+            Else
+                consultaini = ""
             End If
             recSet.Close()
 
@@ -223,7 +229,7 @@ Partial Public Class REPORTES
             datConnection.Close()
 
             If pag = 0 Then
-                pagtotal = j / (uPage + 2)
+                pagtotal = Math.Max(1, Math.Ceiling(j / (uPage + 1))) - 0.5
             Else
                 pagtotal = pagtotal
             End If
