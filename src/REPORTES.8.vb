@@ -56,7 +56,9 @@ Partial Public Class REPORTES
                         ' prints.
                         If File.Exists(rutahelp & codempresa & "\" & "LOGO.JPG") Then
                             R = New System.Drawing.Rectangle(recSet.Item(3), recSet.Item(4), recSet.Item(5), recSet.Item(2))
-                            e.Graphics.DrawImage(Drawing.Image.FromFile(rutahelp & codempresa & "\" & "LOGO.JPG"), R)
+                            Using logo As Drawing.Image = Drawing.Image.FromFile(rutahelp & codempresa & "\" & "LOGO.JPG")
+                                e.Graphics.DrawImage(logo, R)
+                            End Using
                         End If
                     ElseIf Mid(Trim(Mid(recSet.Item(0), 6 + Len(recSet.Item(10)), 10)), 1, 2) = "D2" Then
                         If File.Exists(rutahelp & codempresa & "\" & "LOGO2.JPG") Then
@@ -85,6 +87,8 @@ Partial Public Class REPORTES
                 Do While recSet.Read()
                     campos = campos & ", " & recSet.Item(3)
                 Loop
+            Else
+                consultaini = ""
             End If
             recSet.Close()
 
@@ -210,6 +214,7 @@ Partial Public Class REPORTES
                                 tipoletra = Mid(recSet.Item(i + 1), 17, 3)
                                 let1 = Mid(recSet.Item(i + 1), 21, 2)
 
+                                If pFont2 IsNot Nothing Then pFont2.Dispose()
                                 If tipoletra = "NEG" Then
                                     pFont2 = New System.Drawing.Font("Arial", let1, System.Drawing.FontStyle.Bold)
                                 Else
@@ -239,17 +244,16 @@ Partial Public Class REPORTES
             recSet.Close()
             datConnection.Close()
             If contpaginas = 0 Then
-                ' The total is computed only on the first page, from the row count and ifile + 2,
-                ' which is items_factura + 1. With 25 rows and items_factura = 10, 25 / 11 = 2.27,
-                ' and adding 0.5 before formatting with no decimals shows 3.
-                pagtotal = icont / (ifile + 2)
+                ' The total is computed only on the first page, from the row count and ifile + 1,
+                ' which is items_factura. With 25 rows and items_factura = 10, 25 / 10 = 2.5 is
+                ' rounded up to 3.
+                pagtotal = Math.Max(Math.Ceiling(icont / (ifile + 1)), 1)
             Else
                 pagtotal = pagtotal
 
             End If
-            ' Adding 0.5 before formatting with zero decimals lifts a fractional page count to the
-            ' next whole number in most cases, for example 2.27 shows as 3.
-            e.Graphics.DrawString("PAG " & contpaginas + 1 & " DE " & FormatNumber(pagtotal + 0.5, 0), pFont2, System.Drawing.Brushes.Black, 0, 0)
+            ' The page total is already a whole number, so it is formatted with zero decimals.
+            e.Graphics.DrawString("PAG " & contpaginas + 1 & " DE " & FormatNumber(pagtotal, 0), pFont2, System.Drawing.Brushes.Black, 0, 0)
             ' More pages are requested while unprinted rows remain. The page window then moves
             ' forward by items_factura rows.
             If intCurrentPage < icont Then
