@@ -294,7 +294,9 @@ Public Class SINC
         Else
             ' Copying into a new Bitmap gives an image that no longer depends on the stream opened
             ' in convertbytetoimage.
-            Dim image1 As Bitmap = New Bitmap(convertbytetoimage(logo_txt))
+            Dim image0 As Image = convertbytetoimage(logo_txt)
+            Dim image1 As Bitmap = New Bitmap(image0)
+            image0.Dispose()
             ' The bytes are written with PNG encoding under the Logo.jpg name, which is the name
             ' the existence check above looks for.
             image1.Save(l_filename, Imaging.ImageFormat.Png)
@@ -354,6 +356,7 @@ ERR1:
         txt_end = InputBox(av_330, "CysaRio", invoice_notes)
         If txt_end = "" Then
             MsgBox(av_331, MsgBoxStyle.Information, "CysaRio")
+            Me.Text = titulo
             recSet.Close()
             datConnection.Close()
             Me.Cursor = Cursors.Default
@@ -361,6 +364,7 @@ ERR1:
         End If
         If txt_end = "Falso" Then
             MsgBox(av_331, MsgBoxStyle.Information, "CysaRio")
+            Me.Text = titulo
             recSet.Close()
             datConnection.Close()
             Me.Cursor = Cursors.Default
@@ -368,6 +372,7 @@ ERR1:
         End If
         If Not IsNumeric(txt_end) Then
             MsgBox(av_331, MsgBoxStyle.Information, "CysaRio")
+            Me.Text = titulo
             recSet.Close()
             datConnection.Close()
             Me.Cursor = Cursors.Default
@@ -552,7 +557,7 @@ ERR1:
         End If
 
         ' T_AMB is replaced only where its stored value is '1'. Any other stored value is kept.
-        Sql.CommandText = "UPDATE cr_table30 SET [CERTIFICADO_FIRMA] = @cert_pass, STRING1 = @cert_str1, FECHA_CAD_CERTIFI = @fecha_cad, T_AMB = CASE WHEN T_AMB = '1' THEN  @cert_amb ELSE T_AMB END WHERE COMPANY = @company"
+        Sql.CommandText = "UPDATE cr_table30 SET [CERTIFICADO_FIRMA] = @cert_pass, STRING1 = @cert_str1, FECHA_CAD_CERTIFI = @fecha_cad, T_AMB = CASE WHEN T_AMB = '1' THEN  @cert_amb ELSE T_AMB END WHERE COMPANY = @company AND TIP_CONS = @tip_cons"
         Sql.Parameters.Clear()
         Sql.Parameters.AddWithValue("@cert_pass", txt_end)
         Sql.Parameters.AddWithValue("@cert_str1", cert_str1)
@@ -560,6 +565,7 @@ ERR1:
         Sql.Parameters.AddWithValue("@fecha_cad", Format(fech_env, "yyyy/MM/dd"))
         Sql.Parameters.AddWithValue("@cert_amb", cert_amb1)
         Sql.Parameters.AddWithValue("@company", codempresa)
+        Sql.Parameters.AddWithValue("@tip_cons", tip_cccc)
         Sql.Connection = datConnection
         recSet = Sql.ExecuteReader
         Sql.Parameters.Clear()
