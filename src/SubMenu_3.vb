@@ -247,7 +247,7 @@ Public Class SubMenu_3
     End Sub
 
     Private Sub mostrarEventos()
-        If EVENTOS.nameform <> "EVENTOS" Then
+        If EVENTOS.nameform <> "EVENTOS RADIAN" Then
             EVENTOS.Close()
             EVENTOS.Text = CBTf23.Text & "  " & empresa
             EVENTOS.nameform = "EVENTOS RADIAN"
