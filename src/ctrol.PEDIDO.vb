@@ -94,7 +94,7 @@ Partial Public Class PEDIDO
                         TB_6.Text = "" ' porcent
                         TB_7.Text = "" '  valor
 
-                    ElseIf indexlistv = "" And rLbx_1.SelectedItems.Count = 0 And Lb_15.Text <> "" And nameform <> "PAGOPRESTAMO" Then
+                    ElseIf indexlistv = "" And rLbx_1.SelectedItems.Count = 0 And Lb_15.Text <> "" Then
 
                         Mensaje = av_141
                         Estilo = vbYesNo + vbQuestion + vbDefaultButton2
