@@ -106,7 +106,8 @@ Public Class inicio
         If LoadHelp Then
             exists = File.Exists("C:\CalvaTo\CalvaTo.txt")
             If exists Then
-                serverAned = Split(LeerDatos("C:\CalvaTo\CalvaTo.txt"), vbCrLf, )(1)
+                Dim lineas() As String = Split(LeerDatos("C:\CalvaTo\CalvaTo.txt"), vbCrLf, )
+                If lineas.Length > 1 Then serverAned = lineas(1)
             End If
             If serverAned = "true," Then
                 ' Acts only when the icons are in the opposite state. PB_hlp6 is touched only
@@ -171,6 +172,9 @@ Public Class inicio
                 End If
                 If Mid(sinc_server, 6, 1) = "1" Then
                     sincronizar("6")
+                End If
+                If Mid(sinc_server, 7, 1) = "1" Then
+                    sincronizar("7")
                 End If
                 ' The local connection is closed before sinc_poner0, which runs on datConnection
                 ' and then shows its own message.
@@ -320,9 +324,9 @@ error1:
                     End If
                     ' RUTA maps to rte_fte, SINC_I to rte_iva and SINC_W to rte_ica (through
                     ' rute_cop).
-                    If IsNumeric(recSet(10)) Then rute_fte = CDbl(recSet(10))
-                    If IsNumeric(recSet(11)) Then rute_iva = CDbl(recSet(11))
-                    If IsNumeric(recSet(12)) Then rute_cop = CDbl(recSet(12))
+                    If IsNumeric(recSet(10)) Then rute_fte = CDbl(recSet(10)) Else rute_fte = 0
+                    If IsNumeric(recSet(11)) Then rute_iva = CDbl(recSet(11)) Else rute_iva = 0
+                    If IsNumeric(recSet(12)) Then rute_cop = CDbl(recSet(12)) Else rute_cop = 0
                     Sql3.Parameters.Clear()
                     Sql3.CommandText = "insert into Cliente (Company, APTO, PASSW, [NAME], [TIPO], [PHONE1], [PHONE2], [ADRESS2], [MAIL], DCTO, DAYS, rte_fte, rte_iva, rte_ica, TIP_TRIB) values(@Company, @APTO, @PASSW, @NAME, @TIPO, @PHONE1, @PHONE2, @ADRESS2, @MAIL, @DCTO, @DAYS, @rte_fte, @rte_iva, @rte_ica, @TIP_TRIB)"
                     Sql3.Parameters.AddWithValue("@Company", empresaPar)
@@ -717,43 +721,51 @@ error1:
             mostrarImporte()
         ElseIf e.KeyData = (Keys.D5 Or Keys.Alt) And CBTf16.Enabled Then
             mostrarPresup()
-        ElseIf e.KeyData = (Keys.D4 Or Keys.Alt) And CBTf21.Visible Then
+        ElseIf e.KeyData = (Keys.D4 Or Keys.Alt) And CBTf21.Enabled Then
             mostrarMovCa()
         ElseIf e.KeyData = (Keys.Q Or Keys.Alt) Then
             Me.Close()
         ElseIf e.KeyData = (Keys.S Or Keys.Alt) And ruta_local <> "N" And server_conting = "S" Then
-            ' Alt+S forces all seven groups, including group 7, which the load-time prompt never
-            ' runs. It asks nothing and any exception propagates out of this handler. The global
+            ' Alt+S forces all seven groups. It asks nothing; an error resets the cursor, closes
+            ' the reader and both connections, and is shown in a message box. The global
             ' sinc_server is left as "1111111".
             sinc_server = "1111111"
-            conexionppal()
-            datConnection3.ConnectionString = "data source = " & ruta_local & "; initial catalog =master; user id = " & user_local & "; password = " & passw_ser_local
-            datConnection3.Open()
-            If Mid(sinc_server, 1, 1) = "1" Then
-                sincronizar("1")
-            End If
-            If Mid(sinc_server, 2, 1) = "1" Then
-                sincronizar("2")
-            End If
-            If Mid(sinc_server, 3, 1) = "1" Then
-                sincronizar("3")
-            End If
-            If Mid(sinc_server, 4, 1) = "1" Then
-                sincronizar("4")
-            End If
-            If Mid(sinc_server, 5, 1) = "1" Then
-                sincronizar("5")
-            End If
-            If Mid(sinc_server, 6, 1) = "1" Then
-                sincronizar("6")
-            End If
-            If Mid(sinc_server, 7, 1) = "1" Then
-                sincronizar("7")
-            End If
-            If datConnection3.State = ConnectionState.Open Then datConnection3.Close()
+            Try
+                conexionppal()
+                datConnection3.ConnectionString = "data source = " & ruta_local & "; initial catalog =master; user id = " & user_local & "; password = " & passw_ser_local
+                datConnection3.Open()
+                If Mid(sinc_server, 1, 1) = "1" Then
+                    sincronizar("1")
+                End If
+                If Mid(sinc_server, 2, 1) = "1" Then
+                    sincronizar("2")
+                End If
+                If Mid(sinc_server, 3, 1) = "1" Then
+                    sincronizar("3")
+                End If
+                If Mid(sinc_server, 4, 1) = "1" Then
+                    sincronizar("4")
+                End If
+                If Mid(sinc_server, 5, 1) = "1" Then
+                    sincronizar("5")
+                End If
+                If Mid(sinc_server, 6, 1) = "1" Then
+                    sincronizar("6")
+                End If
+                If Mid(sinc_server, 7, 1) = "1" Then
+                    sincronizar("7")
+                End If
+                If datConnection3.State = ConnectionState.Open Then datConnection3.Close()
 
-            sinc_poner0()
-            If datConnection.State = ConnectionState.Open Then datConnection.Close()
+                sinc_poner0()
+                If datConnection.State = ConnectionState.Open Then datConnection.Close()
+            Catch ex As Exception
+                SINC.Cursor = Cursors.Default
+                If recSet IsNot Nothing AndAlso Not recSet.IsClosed() Then recSet.Close()
+                If datConnection.State = ConnectionState.Open Then datConnection.Close()
+                If datConnection3.State = ConnectionState.Open Then datConnection3.Close()
+                MsgBox("error " & ex.Message)
+            End Try
         ElseIf e.KeyData = Keys.F12 And ing_solo_local <> "S" Then
             note_param()
             MsgBox(av_92)
@@ -881,6 +893,7 @@ error1:
         On Error GoTo error1
         titulo = Me.Text
         Dim xField As Integer
+        Dim sFile As StreamWriter = Nothing
         Me.Cursor = Cursors.WaitCursor
         Me.Text = av_91
         conexionppal()
@@ -893,7 +906,7 @@ error1:
             Dim utf8 As New UTF8Encoding(False)
             ' Overwrites the per-company cache as UTF-8 without a byte-order mark. When the query
             ' returns no rows nothing is written, so a missing file is retried at every load.
-            Dim sFile As New StreamWriter("C:\CalvaTo\Parametros" & codempresa & ".txt", False, utf8)
+            sFile = New StreamWriter("C:\CalvaTo\Parametros" & codempresa & ".txt", False, utf8)
             sFile.WriteLine("BeltaFen_Parametros")
             While recSet.Read
                 Dim linea As String = ""
@@ -907,6 +920,7 @@ error1:
                 sFile.WriteLine(linea)
             End While
             sFile.Close()
+            sFile = Nothing
 
         End If
         recSet.Close()
@@ -917,6 +931,10 @@ error1:
 error1:
         Me.Cursor = Cursors.Default
         Me.Text = titulo
+        If sFile IsNot Nothing Then
+            sFile.Close()
+            File.Delete("C:\CalvaTo\Parametros" & codempresa & ".txt")
+        End If
         If Not recSet.IsClosed() Then recSet.Close()
         If datConnection.State = ConnectionState.Open Then datConnection.Close()
         MsgBox("error " & Err.Description)
@@ -1209,8 +1227,8 @@ error1:
     End Sub
 
     Function LeerDatos(path As String) As String
+        Dim readDatos As StreamReader = Nothing
         Try
-            Dim readDatos As StreamReader
             readDatos = New StreamReader(path)
             Dim line As String
             Dim datos As String = ""
@@ -1223,7 +1241,7 @@ error1:
             readDatos.Dispose()
             Return datos
         Catch
-
+            If readDatos IsNot Nothing Then readDatos.Close()
             Return ""
         End Try
     End Function
