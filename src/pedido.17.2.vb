@@ -223,6 +223,8 @@ Partial Public Class PEDIDO
         recSet = Sql.ExecuteReader
         Sql.Parameters.Clear()
         If recSet.HasRows = True Then
+            recSet.Read()
+            consec_id = recSet.Item(0)
             modific = "SI"
             MsgBox(aviso15, MsgBoxStyle.Exclamation, "POS Mobile")
         Else
