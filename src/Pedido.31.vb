@@ -202,18 +202,18 @@ mierror:
                     Dim lvitem2 As New ListViewItem(recSet3.Item(0).ToString)
                     lvitem2.SubItems.Add(recSet3.Item(1))
 
-                    ' From here to the end of the procedure errors are skipped. A value that
-                    ' cannot be added is left out, and later values move one column left.
+                    ' From here to the end of the procedure errors are skipped. A null value
+                    ' is added as empty text, so each value stays in its column.
                     On Error Resume Next
 
-                    lvitem2.SubItems.Add(recSet3.Item(2))
-                    lvitem2.SubItems.Add(recSet3.Item(3))
-                    lvitem2.SubItems.Add(recSet3.Item(4))
-                    lvitem2.SubItems.Add(recSet3.Item(5))
-                    lvitem2.SubItems.Add(recSet3.Item(6))
-                    lvitem2.SubItems.Add(recSet3.Item(7))
-                    lvitem2.SubItems.Add(recSet3.Item(8))
-                    lvitem2.SubItems.Add(recSet3.Item(9))
+                    lvitem2.SubItems.Add(recSet3.Item(2).ToString)
+                    lvitem2.SubItems.Add(recSet3.Item(3).ToString)
+                    lvitem2.SubItems.Add(recSet3.Item(4).ToString)
+                    lvitem2.SubItems.Add(recSet3.Item(5).ToString)
+                    lvitem2.SubItems.Add(recSet3.Item(6).ToString)
+                    lvitem2.SubItems.Add(recSet3.Item(7).ToString)
+                    lvitem2.SubItems.Add(recSet3.Item(8).ToString)
+                    lvitem2.SubItems.Add(recSet3.Item(9).ToString)
 
                     rrLbx_3.Items.Add(lvitem2)
                 Loop
