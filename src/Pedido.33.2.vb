@@ -454,6 +454,7 @@ Partial Class PEDIDO
                 Else
                     valor_rte_ica = 0
                 End If
+                Lb_38.Text = FormatNumber(valor_rte_ica, 2)
 
                 'cargo el valor a pago
                 pagtotal = neto + total_IVA - neto * rte_fte / 100 - valor_rte_iva - valor_rte_ica
@@ -476,6 +477,7 @@ Partial Class PEDIDO
                 Else
                     valor_rte_ica = 0
                 End If
+                Lb_38.Text = FormatNumber(valor_rte_ica, 2)
 
                 'cargo el valor a pago
                 pagtotal = neto + total_IVA - neto * rte_fte / 100 - valor_rte_iva - valor_rte_ica
@@ -497,7 +499,7 @@ Partial Class PEDIDO
                 Lb_34.Text = FormatNumber(valor_rte_iva, 2)
 
                 If rte_ica > 0 And TB_38.Visible Then
-                    ' This one keeps its own label update. The other branches of this block leave
+                    ' This one keeps its own label update. The last branch of this block leaves
                     ' Lb_38 as the loop set it.
                     valor_rte_ica = neto * (rte_ica / 1000)
                 Else
