@@ -89,6 +89,7 @@ L0:
             ' Option Compare Text makes these comparisons case-insensitive. For these two reports,
             ' Enter or Down in the search box runs the report directly, the same as Button4.
             If CB_2.Text = "RASTREO DE SIMCARD" Or CB_2.Text = "RASTREO DE IMEI" Then
+                If BackgroundWorker1.IsBusy Then Exit Sub
                 texto5 = TB_5.Text
 
                 If TB_5.Text = "" Then
