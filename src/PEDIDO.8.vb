@@ -113,7 +113,7 @@ Partial Public Class PEDIDO
 
                 Sql.CommandText = "insert into [cr_table19] (DOC_COMP, COMPANY, [OBSERV], FECHAPAGO, BANK, TIP_COMP, USUARIO, PLATAFORMA_VERSION)" _
                              & " values(" & consec & ", @emp, @camp1, '" _
-                             & Format(fecha_pago, "yyyy/MM/dd") & "', @camp3, @tip, @usr, @camp4)"
+                             & Format(fecha_pago, "yyyy/MM/dd") & "', @camp3, @tip, @usr, @camp4); Select SCOPE_IDENTITY()"
                 Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
                 Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = (Trim(TB_10.Text))
                 Sql.Parameters.Add("@camp3", SqlDbType.VarChar).Value = (codempresa & CB_30.Text)
@@ -126,18 +126,9 @@ Partial Public Class PEDIDO
                 Sql.Connection = datConnection
                 recSet = Sql.ExecuteReader
                 Sql.Parameters.Clear()
-                recSet.Close()
-
-                Me.Text = ".......CONSULTING CONSEC......"
-
-                Sql.CommandText = "Select IsNull(Max(DOCUMENT),0) from [cr_table19] Where COMPANY = @emp"
-                Sql.Parameters.Add("@emp", SqlDbType.VarChar).Value = codempresa
-                Sql.Connection = datConnection
-                recSet = Sql.ExecuteReader
-                Sql.Parameters.Clear()
                 recSet.Read()
-                ' Read right after the insert, Max(DOCUMENT) is taken as the id of the header just
-                ' written. Every detail row below is keyed to it.
+                ' The insert returns the DOCUMENT it generated, the id of the header just written.
+                ' Every detail row below is keyed to it.
                 consec_id = (recSet.Item(0))
                 recSet.Close()
 
