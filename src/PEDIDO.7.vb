@@ -318,7 +318,7 @@ error_:
                 ' The date is written as a yyyy/MM/dd literal, and the header takes fecha_pago
                 ' before the loop below overwrites it.
                 Sql.CommandText = "insert into [cr_table19] (DOC_COMP, COMPANY, [OBSERV], FECHAPAGO, BANK,TIP_COMP) values(" &
-                consec & ", '" & codempresa & "', @camp1, '" & Format(fecha_pago, "yyyy/MM/dd") & "', @camp2,@camp3)"
+                consec & ", '" & codempresa & "', @camp1, '" & Format(fecha_pago, "yyyy/MM/dd") & "', @camp2,@camp3); Select SCOPE_IDENTITY()"
                 Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = Trim(TB_10.Text)
                 ' BANK is stored with the company code in front of the combo text.
                 Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = codempresa & CB_30.Text
@@ -326,12 +326,7 @@ error_:
                 Sql.Connection = datConnection
                 recSet = Sql.ExecuteReader
                 Sql.Parameters.Clear()
-                recSet.Close()
-
-                Me.Text = ".......CONSULTING CONSEC......"
-                Sql.CommandText = "Select IsNull(Max(DOCUMENT),0) from [cr_table19] Where COMPANY = '" & codempresa & "'"
-                Sql.Connection = datConnection
-                recSet = Sql.ExecuteReader
+                ' The insert returns the DOCUMENT it generated, the key of the detail rows.
                 recSet.Read()
                 consec_id = recSet(0)
                 recSet.Close()
