@@ -245,7 +245,7 @@ vacio:
                     ' 2) gives "N2".
                     primera = InStr(1, format_livt_v, "*" & (k + 1).ToString)
                     ultima = InStr(1, format_livt_v, "*" & (k + 2).ToString)
-                    formateador = Mid(format_livt_v, primera + 2, ultima - 2 - primera)
+                    formateador = Mid(format_livt_v, primera + 1 + Len((k + 1).ToString), ultima - primera - 1 - Len((k + 1).ToString))
                     item302.SubItems.Add(Format(recSet(k), formateador))
                 Next
 
