@@ -51,7 +51,7 @@ Public Class CajaTests
     End Sub
 
     Private Shared Sub SinError()
-        Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error", StringComparison.OrdinalIgnoreCase))
+        Assert.DoesNotContain(Mensajes, Function(m) m IsNot Nothing AndAlso m.StartsWith("error", StringComparison.OrdinalIgnoreCase))
     End Sub
 
     Private Shared Function Db(sql As String) As Object
@@ -197,6 +197,10 @@ Public Class CajaTests
                        Assert.Equal(12000.0, Db("SELECT B.INTERES FROM cr_table33 A, cr_table33det B WHERE A.DOCUMENT = B.DOCUMENT AND A.EMPLEADO = 'CR001_2' AND B.ABONO = 100000"))
                        Buscar(p, "TB_14", "CLIENTE")
                        Assert.Equal("1,100,000.00", Fila(p, "1").SubItems(8).Text)
+                       ' With no loan picked, a repayment is added as loan 0 once the user agrees.
+                       Responder("Yes")
+                       Campos(p, "TB_5", "50000", "TB_6", "0", "TB_7", "0")
+                       Assert.Equal("0", Ctl(Of ListView)(p, "rLbx_2").Items(0).SubItems(1).Text)
                        SinError()
                    End Sub)
     End Sub

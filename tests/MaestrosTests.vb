@@ -230,6 +230,9 @@ Public Class MaestrosTests
     <Fact>
     Public Sub ACustomerGetsSpecialPricesContactsAndAddresses()
         EnPrograma(Sub()
+                       ' A stored price for a 13-digit barcode keeps its whole code when the list is saved again.
+                       Leer("INSERT INTO cr_table5 (DOCUMENT, DESCR, COMPANY, VALOR1) VALUES ('CR0017701234567890', 'PRODUCTO EAN', 'CR001', 1000)")
+                       Leer("INSERT INTO cr_table5det2 (DOCUMENT, CODE_CLIENTE, COMPANY, VALOR1, OBSERV) VALUES ('CR0017701234567890', 'CR001_2', 'CR001', 900, '')")
                        Dim f = Abrir("CBTf1")
                        Enter(Ctl(Of TextBox)(f, "TB_1"), "2")
                        Clic(Ctl(Of Button)(f, "Button6"))
@@ -240,6 +243,7 @@ Public Class MaestrosTests
                        Responder("Yes")
                        Clic(Ctl(Of Button)(p, "Button4"))
                        Assert.Equal(8500.0, Leer("SELECT VALOR1 FROM cr_table5det2 WHERE DOCUMENT = 'CR001101' AND CODE_CLIENTE = 'CR001_2'"))
+                       Assert.Equal(900.0, Leer("SELECT VALOR1 FROM cr_table5det2 WHERE DOCUMENT = 'CR0017701234567890' AND CODE_CLIENTE = 'CR001_2'"))
 
                        Clic(Ctl(Of Button)(f, "Button7"))
                        Dim d = Abierto("DETALLES_CL")

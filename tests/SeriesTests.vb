@@ -91,6 +91,8 @@ Public Class SeriesTests
                        Clic(Ctl(Of Button)(s, "CBTf4"))
                        Assert.Equal("certificado.p12", Leer("SELECT STRING1 FROM cr_table30 WHERE COMPANY = 'CR001' AND TIP_CONS = 'FX' AND CERTIFICADO_FIRMA = 'clave-firma'"))
                        Assert.Equal(New DateTime(2031, 6, 30), Leer("SELECT FECHA_CAD_CERTIFI FROM cr_table30 WHERE COMPANY = 'CR001' AND TIP_CONS = 'FX'"))
+                       ' The company's other series keep their own certificate.
+                       Assert.Equal(0, Leer("SELECT COUNT(*) FROM cr_table30 WHERE COMPANY = 'CR001' AND TIP_CONS <> 'FX' AND CERTIFICADO_FIRMA = 'clave-firma'"))
                        Assert.Contains(CalvaTo.Module1.av_350, Mensajes)
                        SinErrores()
                    End Sub)
