@@ -1,4 +1,0 @@
-Partial Class CLIENTE
-    Inherits System.Windows.Forms.Form
-
-End Class

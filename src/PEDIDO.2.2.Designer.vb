@@ -1,4 +1,0 @@
-Partial Class PEDIDO
-    Inherits System.Windows.Forms.Form
-
-End Class
