@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Imports System.IO
 Imports System.Windows.Forms
 
-' The document as PDF and by e-mail (issue 13): PEDIDO.Print_Pdf, enviar_Mail through the SMTP
+' The document as PDF and by e-mail: PEDIDO.Print_Pdf, enviar_Mail through the SMTP
 ' stand-in (stubs/Correo, CALVATO_SMTP_PORT, messages in CALVATO_CORREO).
 Public Class PdfTests
     Private Const Catalogo As String = "pdf_correo"

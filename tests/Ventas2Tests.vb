@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Imports System.Windows.Forms
 Imports CalvaTo.Module1
 
-' Selling, part 2: car park plates, the agenda, advances applied to invoices, invoice notes.
+' More selling: car park plates, the agenda, advances applied to invoices, invoice notes.
 Public Class Ventas2Tests
     Private Shared Function Filas(catalogo As String, sql As String) As List(Of Object())
         Dim r As New List(Of Object())

@@ -2,7 +2,7 @@ Imports System.Data
 Imports System.Data.SqlClient
 Imports System.Windows.Forms
 
-' Selling: invoices, orders, credit notes, change and prices (issue 8, part 1), through PEDIDO as
+' Selling: invoices, orders, credit notes, change and prices, through PEDIDO as
 ' SubMenu_2 opens it.
 Public Class VentasTests
     Private Const Catalogo As String = "ventas"

@@ -1,4 +1,4 @@
--- Selling (issue 8, part 1): the stored procedures of PEDIDO's modes FACTURA, PEDIDO, NC and NDE,
+-- Selling: the stored procedures of PEDIDO's modes FACTURA, PEDIDO, NC and NDE,
 -- of CASH and CHANGE_PRICES, their screen layouts and the printed invoice and order.
 -- Procedures take their arguments as the callers pass them (text), and answer in the column
 -- order the callers read. Lines of a document come packed in one text argument:

@@ -1,4 +1,4 @@
--- Selling, part 2: plates of the car park (PLACA), the agenda (AGENDA, ADD_TURNO), advances
+-- More selling: plates of the car park (PLACA), the agenda (AGENDA, ADD_TURNO), advances
 -- applied to invoices (PEDIDO CRUCE_CL and the advance offer in FACTURA), invoice notes
 -- (PEDIDO GESTION), the invoice lines a credit note starts from (NC) and the loans to repay
 -- (PAGOPRESTAMO). Procedures are written from their callers: arguments by position, result

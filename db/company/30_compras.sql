@@ -1,7 +1,6 @@
--- Buying and stock (issue 9, part 1): the procedures of PEDIDO's purchase modes (O_COMPRA,
+-- Buying and stock: the procedures of PEDIDO's purchase modes (O_COMPRA,
 -- COMPRA, ND, AJUSTE, TRASLADO, CRUCE_PV, ASIGNNOV) and of CODIGOS, their screen layouts and
--- print layouts. Procedures marked "shared with issue N" are minimal copies of procedures that
--- another issue owns, written here because these jobs call them.
+-- print layouts.
 
 -- spProcedimiento53: a new supplier purchase (PEDIDO COMPRA; CODIGOS' opening purchase of a
 -- product). Header in cr_table16 (TIPO 'C', the company's next DOC_COMP), one cr_table16det row

@@ -1,4 +1,4 @@
--- Master data (issue 10): the procedures of CLIENTE's modes and of SubMenu_5's imports, the
+-- Master data: the procedures of CLIENTE's modes and of SubMenu_5's imports, the
 -- sync-flag procedures, and the screen layouts of CLIENTE's modes and of DETALLES_CL.
 
 -- Sync flags. SINC_W of each user row (TIPO A or V) holds 7 characters, one per group that the

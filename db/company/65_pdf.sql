@@ -1,4 +1,4 @@
--- The document as PDF and by e-mail (PEDIDO.Print_Pdf, enviar_Mail): issue 13.
+-- The document as PDF and by e-mail (PEDIDO.Print_Pdf, enviar_Mail).
 
 -- The PDF layouts find the document by its number joined to its series (savepdf_paginas compares
 -- A7.DOC_COMP with number + series), so they read the invoice through this key.

@@ -1,4 +1,4 @@
--- Numbering-series settings (issue 15): the procedure of SINC's TIP_CONS mode.
+-- Numbering-series settings: the procedure of SINC's TIP_CONS mode.
 
 -- spProcedimiento203 (series, company, program version, user), SINC CBTf5: creates the company's
 -- ACR series, the numbering of the RADIAN events (acknowledgements of receipt), from the chosen
