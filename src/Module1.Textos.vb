@@ -97,7 +97,7 @@ Partial Module Module1
     Public av_59 As String = "SUMA"
     Public av_60 As String = "INMOVILIZAR PANELES ALT + N"
     Public av_61 As String = "CARTERA"
-    ' Compared with the report class in CB_1 and equal to the fixed "LISTADOS" of REPORTES.5/6.
+    ' Compared with the report class in CB_1 and equal to the fixed "LISTADOS" of REPORTES.GenerarReporteLocal and REPORTES.Botones.
     Public av_62 As String = "LISTADOS"
     Public av_63 As String = "COMPRAS"
     Public av_64 As String = "VENTAS"
@@ -122,7 +122,7 @@ Partial Module Module1
     Public av_87 As String = "Cupo asignado: "
     Public av_91 As String = "Actualizando los parámetros de pantalla..."
     Public av_92 As String = "Se actualizaron los parámetros de pantalla."
-    ' Its first 16 characters are the price prompt of PEDIDO.47.
+    ' Its first 16 characters are the price prompt of PEDIDO.CarteraPorCliente.
     Public av_93 As String = "Digite el precio o valor nuevo:"
     Public av_96 As String = "La mesa no tiene pedidos pendientes."
     Public av_97 As String = "No se encontró la información solicitada."
@@ -208,7 +208,7 @@ Partial Module Module1
     Public av_182 As String = "IMPORTAR DATOS"
     Public av_183 As String = " ¿desea saber por qué?"
     Public av_186 As String = "No se puede recuperar el recibo. Factura anulada o inexistente: "
-    ' Its first 9 characters precede the document type letter in PEDIDO.46.
+    ' Its first 9 characters precede the document type letter in PEDIDO.Recuperar.
     Public av_187 As String = "Tipo doc / consecutivo: "
     Public av_188 As String = "La fecha de pago no puede ser anterior al 2015-01-01."
     Public av_189 As String = "Consulte los reportes por clase y nombre, con el rango de fechas cuando aplica. Alt+A genera el reporte, Alt+E lo exporta a Excel, Alt+I lo imprime y Alt+L limpia la pantalla."
@@ -369,7 +369,7 @@ Partial Module Module1
     Public av_362 As String = "DIRECCIÓN"
     Public av_363 As String = "CIUDAD"
     Public av_364 As String = "OBSERVACIONES"
-    ' CB_30 items; CLIENTE.11 sets CB_30 to the fixed "SI"/"NO" that CLIENTE.4/7 compare with av_366.
+    ' CB_30 items; CLIENTE.CargarProveedor sets CB_30 to the fixed "SI"/"NO" that CLIENTE.GuardarCuentas and CLIENTE.GuardarProveedor compare with av_366.
     Public av_365 As String = "SI"
     Public av_366 As String = "NO"
     Public av_367 As String = "EMPLEADO"

@@ -6,7 +6,7 @@
 -- back afterwards. Keys of master data are the company code (5 characters) followed by the code.
 
 -- Company profile. COMENT holds the number of lines per printed invoice page (items_factura,
--- edited in SINC); COMENT2, EMAIL_S, PASSWORD_S, PUERTO_MAIL the invoice mail settings (CLIENTE.3).
+-- edited in SINC); COMENT2, EMAIL_S, PASSWORD_S, PUERTO_MAIL the invoice mail settings (CLIENTE.Parametros).
 -- The columns after PUERTO_MAIL hold the settings the start loads (globals T_e ... idiomaselect).
 CREATE TABLE cr_table1 (
     COMPANY VARCHAR(10) NOT NULL PRIMARY KEY,
@@ -39,7 +39,7 @@ ALTER TABLE cr_table1 ADD NIT VARCHAR(20), CLAVE_IA VARCHAR(100)
 GO
 
 -- Users (TIPO 'A' administrator, 'V' seller) and clients/persons of a company. DOCUMENT is
--- COMPANY + '_' + APTO. Order read by CLIENTE.9 (SELECT *): 1 MAIL, 3 PASSW, 4 NAME, 5 APTO,
+-- COMPANY + '_' + APTO. Order read by CLIENTE.Busquedas (SELECT *): 1 MAIL, 3 PASSW, 4 NAME, 5 APTO,
 -- 7 PHONE1, 8 PHONE2, 9 TIPO, 10 CUOTA, 11 ADRESS, 13 PARK, 14 ENV_MAIL, 15 IMPRM, 18 FECHA_NAC.
 -- On user rows PERMISOS holds the permission codes ("01S02S..."), RUTA/MAT_MERCANT/ADRESS2 the
 -- encrypted local server, login and password ('N' = none) and SINC_W the 7 sync flags
@@ -115,7 +115,7 @@ CREATE TABLE cr_table2_bancos (
 )
 GO
 
--- Products. DOCUMENT is COMPANY + code. Order read by CLIENTE.10 call_noved and CHANGE_PRICES
+-- Products. DOCUMENT is COMPANY + code. Order read by CLIENTE.CargarUsuario call_noved and CHANGE_PRICES
 -- (SELECT *): 1 DESCR, 3 OBSERV, 4 VALOR1, 5 VALOR2, 6-8 GRUPO1-3, 9 VALOR3, 11 ACTIVO,
 -- 12 REFERENCIA, 13 IVA, 20 TIP_IMPUESTO, 21 BRANDNAME, 22 MODELNAME, 23 VALOR4, 24 DESCUENTO.
 CREATE TABLE cr_table5 (
@@ -339,7 +339,7 @@ CREATE TABLE cr_table9det (
 )
 GO
 
--- Management notes (GESTION). Order read by PEDIDO.35 call_Gestion (SELECT *): 2 NOW,
+-- Management notes (GESTION). Order read by PEDIDO.CargarPrestamo call_Gestion (SELECT *): 2 NOW,
 -- 4 CAUSE ANNUL, 5 ANNUL, 7 FACTURA, 8 OBSERV.
 CREATE TABLE cr_table10 (
     DOCUMENT INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
@@ -407,7 +407,7 @@ CREATE TABLE cr_table12 (
 )
 GO
 
--- Budget per account and period (PRESUP). Order read by CLIENTE.11 call_presup (A13.*):
+-- Budget per account and period (PRESUP). Order read by CLIENTE.CargarProveedor call_presup (A13.*):
 -- 1 CUENTA, 2 PERIODO, 4 VALOR1, 5 OBSERV, and nothing after OBSERV (the joined DESCR is 6).
 CREATE TABLE cr_table13 (
     DOCUMENT VARCHAR(60) NOT NULL PRIMARY KEY,
@@ -419,7 +419,7 @@ CREATE TABLE cr_table13 (
 )
 GO
 
--- Expenses (GASTO). Order read by PEDIDO.35 call_Gasto (SELECT *): 4 CAUSE ANNUL, 5 ANNUL,
+-- Expenses (GASTO). Order read by PEDIDO.CargarPrestamo call_Gasto (SELECT *): 4 CAUSE ANNUL, 5 ANNUL,
 -- 7 PERIODO, 8 CUENTA, 10 VALOR, 11 OBSERV, 12 BANK, 17 FECHA_FRA.
 CREATE TABLE cr_table14 (
     DOCUMENT INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
@@ -443,7 +443,7 @@ CREATE TABLE cr_table14 (
 )
 GO
 
--- Banks and cash boxes. DOCUMENT is COMPANY + code. Order read by CLIENTE.11 call_banco
+-- Banks and cash boxes. DOCUMENT is COMPANY + code. Order read by CLIENTE.CargarProveedor call_banco
 -- (SELECT *): 1 DESCR, 3 OBSERV, 4 ACTIVO.
 CREATE TABLE cr_table15 (
     DOCUMENT VARCHAR(30) NOT NULL PRIMARY KEY,
@@ -454,8 +454,8 @@ CREATE TABLE cr_table15 (
 )
 GO
 
--- Purchases (TIPO 'C') and expense documents (TIPO 'G', payroll 'E'). Order read by PEDIDO.39
--- call_compra and PEDIDO.40 (SELECT *): 0 DOCUMENT, 2 NOW, 4 FACTURA, 6 PROVEEDOR, 8 BANK,
+-- Purchases (TIPO 'C') and expense documents (TIPO 'G', payroll 'E'). Order read by PEDIDO.CargarCompra
+-- call_compra and PEDIDO.CargarGasto (SELECT *): 0 DOCUMENT, 2 NOW, 4 FACTURA, 6 PROVEEDOR, 8 BANK,
 -- 9 FORMA_PAGO, 10 CAUSE ANNUL, 11 ANNUL, 12 OBSERV, 13 VAL_1, 14 VAL_2, 15 VAL_3, 17 FECHA_M,
 -- 18 CUFE, 24 ESTADO, 31 TRM, 32 MONEDA.
 CREATE TABLE cr_table16 (
@@ -535,7 +535,7 @@ CREATE TABLE cr_table16det3 (
 GO
 
 -- Debit notes and payroll adjustment notes (ND). TIP0 is spelled as the program spells it.
--- Order read by PEDIDO.36 call_notad (SELECT *): 0 DOCUMENT, 2 NOW, 4 CAUSE ANNUL, 5 ANNUL,
+-- Order read by PEDIDO.CargarNovedades call_notad (SELECT *): 0 DOCUMENT, 2 NOW, 4 CAUSE ANNUL, 5 ANNUL,
 -- 7 OBSERV.
 CREATE TABLE cr_table17 (
     DOCUMENT INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
@@ -595,7 +595,7 @@ CREATE TABLE cr_table17det3 (
 )
 GO
 
--- Stock adjustments (AJUSTE), one row per line. Order read by PEDIDO.39 call_ajuste (SELECT *):
+-- Stock adjustments (AJUSTE), one row per line. Order read by PEDIDO.CargarCompra call_ajuste (SELECT *):
 -- 2 NOW, 4 CAUSE ANNUL, 5 ANNUL, 7 OBSERV, 18 BODEGA.
 CREATE TABLE cr_table18 (
     DOCUMENT INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
@@ -690,7 +690,7 @@ CREATE TABLE cr_table19det_cr (
 )
 GO
 
--- Transfers between warehouses (TRASLADO), one row per line. Order read by PEDIDO.39
+-- Transfers between warehouses (TRASLADO), one row per line. Order read by PEDIDO.CargarCompra
 -- call_trasl (SELECT *): 2 NOW, 6 BODENT, 7 BODSAL, 8 FECHAING, 10 CAUSE ANNUL, 11 ANNUL,
 -- 12 OBSERV.
 CREATE TABLE cr_table20 (
@@ -737,7 +737,7 @@ CREATE TABLE cr_table22 (
 )
 GO
 
--- Order lines (ENTREGADO 't' when delivered, REPORTES.7).
+-- Order lines (ENTREGADO 't' when delivered, REPORTES.ExportarImprimir).
 CREATE TABLE cr_table22det (
     DOCUMENT INT,
     COMPANY VARCHAR(10),
@@ -795,7 +795,7 @@ CREATE TABLE cr_table28 (
 )
 GO
 
--- Purchase orders (O_COMPRA). Order read by PEDIDO.39 call_ocompra (SELECT *): 0 DOCUMENT,
+-- Purchase orders (O_COMPRA). Order read by PEDIDO.CargarCompra call_ocompra (SELECT *): 0 DOCUMENT,
 -- 2 NOW, 4 PROVEEDOR, 6 FORMA_PAGO, 7 CAUSE ANNUL, 8 ANNUL, 9 OBSERV, 10 VAL_1, 11 VAL_2,
 -- 14 FECHA_M.
 CREATE TABLE cr_table29 (
@@ -860,7 +860,7 @@ CREATE TABLE cr_table30 (
 )
 GO
 
--- Loans to a person of cr_table2 (PRESTAMO). Order read by PEDIDO.35 call_Prestamo (A32.*, then
+-- Loans to a person of cr_table2 (PRESTAMO). Order read by PEDIDO.CargarPrestamo call_Prestamo (A32.*, then
 -- the person's NAME at 19, so exactly 19 columns): 4 CAUSE ANNUL, 5 ANNUL, 11 EMPLEADO, 12 BANK,
 -- 13 CUOTAS, 14 VALOR, 15 INTERES, 16 VALOR_CUOTA, 17 OBSERV, 18 FECHA.
 CREATE TABLE cr_table32 (
@@ -953,7 +953,7 @@ CREATE TABLE cr_table34det (
 )
 GO
 
--- Countries/departments offered for a city (CLIENTE.9, combo of PAIS).
+-- Countries/departments offered for a city (CLIENTE.Busquedas, combo of PAIS).
 CREATE TABLE cr_table35 (
     DOCUMENT VARCHAR(100),
     CODE_CITY VARCHAR(20)
@@ -962,7 +962,7 @@ GO
 
 -- Screen layout: one row per control of a form (CONTROL = COMPANY + form + control name).
 -- inicio.note_param writes SELECT * rows to C:\CalvaTo\Parametros<company>.txt, which
--- PEDIDO.4 and CLIENTE.2 split at commas by this order (0 CONTROL ... 16 FORMULARIO).
+-- PEDIDO.Load and CLIENTE.Load split at commas by this order (0 CONTROL ... 16 FORMULARIO).
 CREATE TABLE cr_parametro (
     CONTROL VARCHAR(100),
     COMPANY VARCHAR(10),
@@ -985,7 +985,7 @@ CREATE TABLE cr_parametro (
 GO
 
 -- Report and print definitions: NAME is COMPANY + report name. Order read by inicio
--- sincronizar "7" and REPORTES.6 (SELECT *): 0 NAME ... 12 ORDEN. FILTERDATE holds the name of
+-- sincronizar "7" and REPORTES.Botones (SELECT *): 0 NAME ... 12 ORDEN. FILTERDATE holds the name of
 -- the date column to filter on.
 CREATE TABLE cr_parametrorep (
     NAME VARCHAR(150),
@@ -1004,7 +1004,7 @@ CREATE TABLE cr_parametrorep (
 )
 GO
 
--- Fields of a report or print definition. Order read by inicio sincronizar "7" and REPORTES.3
+-- Fields of a report or print definition. Order read by inicio sincronizar "7" and REPORTES.Load
 -- (SELECT *): 0 NAME, 1 COMPANY, 2 ORDER_REPORT, 3 FIELD_REPORT, 4 ALIAS_REPORT,
 -- 5 WIDTH_REPORT, 6 FORMAT_REPORT, 7 ALIGNMENT_REPORT.
 CREATE TABLE cr_parametrorepdet (

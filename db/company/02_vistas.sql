@@ -1,6 +1,6 @@
 -- Views the program reads.
 
--- Stock movements per product (PEDIDO.52: last purchase price and supplier, and the stock as
+-- Stock movements per product (PEDIDO.Auxiliares: last purchase price and supplier, and the stock as
 -- SUM(CANT)). PTO is COMPANY + product code; purchases add, invoiced quantities subtract, stock
 -- adjustments add their signed quantity, returns to the supplier (debit notes) subtract.
 CREATE VIEW cr_view1 AS
@@ -26,7 +26,7 @@ WHERE A17.DOCUMENT = B17.DOCUMENT
   AND (A17.ANNUL IS NULL OR A17.ANNUL <> 'S')
 GO
 
--- Invoiced amount per invoice and client (PEDIDO.20: a client's balance is what was invoiced on
+-- Invoiced amount per invoice and client (PEDIDO.GuardarGestion: a client's balance is what was invoiced on
 -- credit, FORMA_PAGO > 0, less collections and credit notes). APTO is the client's APTO.
 CREATE VIEW cr_view3 AS
 SELECT A7.COMPANY, A7.CLIENTE AS APTO, A7.DOC_COMP, A7.FORMA_PAGO, A7.TOTAL_FACT AS FACTURADO

@@ -72,7 +72,7 @@ BEGIN
 END
 GO
 
--- CUENTAS X COBRAR (company): the clients whose credit invoices are not paid, as PEDIDO.20 counts
+-- CUENTAS X COBRAR (company): the clients whose credit invoices are not paid, as PEDIDO.GuardarGestion counts
 -- a balance (invoices on credit less collections and credit notes). DETALLE reads 0 the client
 -- code, 2 the name, 3 to 5 the amounts.
 CREATE PROCEDURE spProcedimiento47 @camp1 VARCHAR(10) AS
@@ -256,7 +256,7 @@ END
 GO
 
 -- FORMATO 1006 - IVA GENERADO (company, from, to): the VAT of the invoice lines of each client in
--- the period and of its credit note lines (VR_1 * VR_5 the amount, as PEDIDO.20 counts it). REPORTES lays out 12 columns, 10 and 11 the amounts.
+-- the period and of its credit note lines (VR_1 * VR_5 the amount, as PEDIDO.GuardarGestion counts it). REPORTES lays out 12 columns, 10 and 11 the amounts.
 CREATE PROCEDURE FORMATO_1006 @camp1 VARCHAR(10), @camp2 VARCHAR(20), @camp3 VARCHAR(20) AS
 BEGIN
     DECLARE @fin DATETIME = DATEADD(day, 1, @camp3)

@@ -4,8 +4,8 @@
 -- that are missing (CLIENTE.actualizaciones_bases_de_datos), so each table is created only when
 -- it does not exist.
 
--- Invoices made while working only against the local server (PEDIDO.12), sent up later
--- (PEDIDO.4). Its own spellings: Company, CAUSE_ANNUL, NOW_ANNUL, USER_ANNUL, P_VERS_ANU.
+-- Invoices made while working only against the local server (PEDIDO.GuardarFacturaLocal), sent up later
+-- (PEDIDO.Load). Its own spellings: Company, CAUSE_ANNUL, NOW_ANNUL, USER_ANNUL, P_VERS_ANU.
 -- CadenaFra holds the packed invoice lines.
 IF OBJECT_ID('cr_table7') IS NULL
 CREATE TABLE cr_table7 (

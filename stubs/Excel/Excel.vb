@@ -1,5 +1,5 @@
 ' Stand-in for Microsoft.Office.Interop.Excel (Excel is not on this machine): the members that
-' REPORTES.7 `imprimir` uses. The workbook is kept with ClosedXML; showing Excel (Visible = True)
+' REPORTES.ExportarImprimir `imprimir` uses. The workbook is kept with ClosedXML; showing Excel (Visible = True)
 ' and each AutoFit write it to Libro<n>.xlsx in the working folder, where the user opens it.
 Imports System.IO
 Imports ClosedXML.Excel

@@ -1,0 +1,54 @@
+Partial Class PEDIDO
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents rrLbx_3 As System.Windows.Forms.ListView
+    Friend WithEvents TB_9 As System.Windows.Forms.TextBox
+    Friend WithEvents rLb_9 As System.Windows.Forms.Label
+    Friend WithEvents TB_8 As System.Windows.Forms.TextBox
+    Friend WithEvents rLb_8 As System.Windows.Forms.Label
+    Friend WithEvents TB_7 As System.Windows.Forms.TextBox
+    Friend WithEvents rLb_7 As System.Windows.Forms.Label
+    Friend WithEvents TB_6 As System.Windows.Forms.TextBox
+    Friend WithEvents rLb_6 As System.Windows.Forms.Label
+    Friend WithEvents TB_5 As System.Windows.Forms.TextBox
+    Friend WithEvents rLb_5 As System.Windows.Forms.Label
+    Friend WithEvents TB_4 As System.Windows.Forms.TextBox
+    Friend WithEvents rLb_4 As System.Windows.Forms.Label
+    Friend WithEvents TB_2 As System.Windows.Forms.TextBox
+    Friend WithEvents rLb_2 As System.Windows.Forms.Label
+    Friend WithEvents TB_1 As System.Windows.Forms.TextBox
+    Friend WithEvents rLb_1 As System.Windows.Forms.Label
+    Friend WithEvents TB_10 As System.Windows.Forms.TextBox
+    Friend WithEvents rLb_10 As System.Windows.Forms.Label
+    Friend WithEvents TB_14 As System.Windows.Forms.TextBox
+    Friend WithEvents rLb_14 As System.Windows.Forms.Label
+    Friend WithEvents Lb_3 As System.Windows.Forms.Label
+    Friend WithEvents rLb_3 As System.Windows.Forms.Label
+    Friend WithEvents Button10 As System.Windows.Forms.Button
+    Friend WithEvents Button5 As System.Windows.Forms.Button
+    Friend WithEvents Button4 As System.Windows.Forms.Button
+    Friend WithEvents Button3 As System.Windows.Forms.Button
+    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents rLbx_2 As System.Windows.Forms.ListView
+    Friend WithEvents rLbx_1 As System.Windows.Forms.ListView
+    Friend WithEvents rLb_11 As System.Windows.Forms.Label
+    Friend WithEvents Lb_11 As System.Windows.Forms.Label
+    Friend WithEvents TextBox52 As System.Windows.Forms.TextBox
+    Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
+    Friend WithEvents rLb_12 As System.Windows.Forms.Label
+    Friend WithEvents Lb_12 As System.Windows.Forms.Label
+    Friend WithEvents rLb_13 As System.Windows.Forms.Label
+    Friend WithEvents Lb_13 As System.Windows.Forms.Label
+    Friend WithEvents rChB_1 As System.Windows.Forms.CheckBox
+    Friend WithEvents rChB_2 As System.Windows.Forms.CheckBox
+    Friend WithEvents PageSetupDialog1 As System.Windows.Forms.PageSetupDialog
+    Friend WithEvents PrintDocument1 As System.Drawing.Printing.PrintDocument
+    Friend WithEvents PrintDialog1 As System.Windows.Forms.PrintDialog
+    Friend WithEvents PrintPreviewDialog1 As System.Windows.Forms.PrintPreviewDialog
+    Friend WithEvents CB_30 As System.Windows.Forms.ComboBox
+    Friend WithEvents rLb_30 As System.Windows.Forms.Label
+    Friend WithEvents rLb_15 As System.Windows.Forms.Label
+    Friend WithEvents Lb_15 As System.Windows.Forms.Label
+End Class
