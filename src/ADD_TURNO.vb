@@ -101,9 +101,7 @@ L0:
 
         Call conexionppal()
 
-        ' 292 = vbYesNo (4) + vbQuestion (32) + vbDefaultButton2 (256), so No is the default
-        ' answer.
-        Estilo = 292
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Mensaje = aviso14
         Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)
@@ -435,7 +433,7 @@ L0:
         End If
         tabla = "[cr_table25]"
         Mensaje = aviso34
-        Estilo = 292
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Título = aviso23
 
         Respuesta = MsgBox(Mensaje, Estilo, Título)

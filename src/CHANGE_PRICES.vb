@@ -120,7 +120,7 @@ Public Class CHANGE_PRICES
 
         'graba los datos maestros
         Mensaje = aviso14
-        Estilo = 36 + 256       'Botones Sí y No  y icono de pregunta y el botón 2 predeterminado
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2       'Botones Sí y No  y icono de pregunta y el botón 2 predeterminado
         Título = aviso13     ' Define el título.
         Respuesta = MsgBox(Mensaje, Estilo, Título)
         If Respuesta = vbYes Then    ' El usuario eligió Sí.

@@ -31,9 +31,8 @@ Partial Public Class CLIENTE
                 Exit Sub
             End If
             Mensaje = av_81
-            ' 292 is YesNo (4) + Question (32) + DefaultButton2 (256), so No is the default and a
-            ' stray Enter does not delete.
-            Estilo = 292
+            ' No is the default, so a stray Enter does not delete.
+            Estilo = vbYesNo + vbQuestion + vbDefaultButton2
             Título = av_175
             Respuesta = MsgBox(Mensaje, Estilo, Título)
             If Respuesta = vbYes Then
@@ -81,7 +80,7 @@ Partial Public Class CLIENTE
                 rest = codempresa & TB_1.Text
             End If
             Mensaje = aviso34
-            Estilo = 292
+            Estilo = vbYesNo + vbQuestion + vbDefaultButton2
             Título = aviso23
             Respuesta = MsgBox(Mensaje, Estilo, Título)
             If Respuesta = vbYes Then

@@ -28,9 +28,8 @@ Partial Public Class CLIENTE
                 Exit Sub
             End If
             Mensaje = av_81
-            ' 292 is YesNo (4) + Question (32) + DefaultButton2 (256). "No" is the default, so a
-            ' stray Enter does not delete.
-            Estilo = 292
+            ' "No" is the default, so a stray Enter does not delete.
+            Estilo = vbYesNo + vbQuestion + vbDefaultButton2
             Título = av_175
             Respuesta = MsgBox(Mensaje, Estilo, Título)
             If Respuesta = MsgBoxResult.Yes Then
@@ -82,8 +81,8 @@ Partial Public Class CLIENTE
             campo2 = codempresa & TB_1.Text
         End If
         Mensaje = aviso34
-        ' The same 292 style as above, with "No" as the default button.
-        Estilo = 292 'botones y estilo del MsgBox
+        ' The same style as above, with "No" as the default button.
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2 'botones y estilo del MsgBox
         Título = aviso23
         Respuesta = MsgBox(Mensaje, Estilo, Título)
         If Respuesta = MsgBoxResult.Yes Then    ' Si fue que Sí.

@@ -195,10 +195,10 @@ Partial Public Class CLIENTE
         Exit Sub
 error_t:
         ' An error between adding and clearing the parameter would leave @camp1 on the shared
-        ' command, so it is cleared here. State 1 is ConnectionState.Open.
+        ' command, so it is cleared here.
         Sql.Parameters.Clear()
         If recSet IsNot Nothing AndAlso recSet.IsClosed = False Then recSet.Close()
-        If datConnection.State = 1 Then datConnection.Close()
+        If datConnection.State = ConnectionState.Open Then datConnection.Close()
         MsgBox("error " & Err.Description)
 
     End Sub
@@ -310,7 +310,7 @@ error_t:
 error_t:
         Sql.Parameters.Clear()
         If recSet.IsClosed = False Then recSet.Close()
-        If datConnection.State = 1 Then datConnection.Close()
+        If datConnection.State = ConnectionState.Open Then datConnection.Close()
         MsgBox("error " & Err.Description)
 
     End Sub

@@ -46,9 +46,8 @@ Partial Public Class CLIENTE
         ' because an open reader blocks further commands on it.
         recSet.Close()
         Mensaje = aviso14
-        ' 292 is YesNo (4) + Question (32) + DefaultButton2 (256), so the prompt defaults to No
-        ' and only an explicit Yes writes anything.
-        Estilo = 292
+        ' The prompt defaults to No, and only an explicit Yes writes anything.
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Título = aviso13
         If rChB_1.Checked Then
             Mensaje = aviso14 & aviso37
@@ -126,14 +125,14 @@ Partial Public Class CLIENTE
         Exit Sub
 mal:
         ' Clearing here leaves the shared command empty for the next save. The reader and
-        ' connection are closed only if still open, and State 1 is ConnectionState.Open.
+        ' connection are closed only if still open.
         ' Closing the connection rolls back any pending month writes.
         Sql.Parameters.Clear()
         Sql.Transaction = Nothing
         If recSet.IsClosed = False Then
             recSet.Close()
         End If
-        If datConnection.State = 1 Then
+        If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
         End If
         MsgBox("error " & Err.Description)
@@ -176,7 +175,7 @@ mal:
         If CB_30.Text = av_366 Then Activador = "0" Else Activador = "1"
         If CB_42.Text = av_386 Then tipoemp = "R" Else tipoemp = "D"
         Mensaje = aviso14
-        Estilo = 292
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)
         If Respuesta = vbYes Then
@@ -225,7 +224,7 @@ mal:
         If recSet.IsClosed = False Then
             recSet.Close()
         End If
-        If datConnection.State = 1 Then
+        If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
         End If
         MsgBox("error " & Err.Description)
@@ -271,7 +270,7 @@ mal:
         ' Any text other than "NO", including an empty one, is stored as active "1".
         If CB_30.Text = "NO" Then Activador = "0" Else Activador = "1"
         Mensaje = aviso14
-        Estilo = 292
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)
         If Respuesta = vbYes Then
@@ -308,7 +307,7 @@ mal:
         If recSet.IsClosed = False Then
             recSet.Close()
         End If
-        If datConnection.State = 1 Then
+        If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
         End If
         MsgBox("error " & Err.Description)

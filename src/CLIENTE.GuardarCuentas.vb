@@ -151,8 +151,7 @@ L0:
         If recSet.IsClosed = False Then
             recSet.Close()
         End If
-        ' State 1 is ConnectionState.Open.
-        If datConnection.State = 1 Then
+        If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
         End If
         MsgBox("error " & Err.Description)
@@ -278,7 +277,7 @@ L0:
         If recSet.IsClosed = False Then
             recSet.Close()
         End If
-        If datConnection.State = 1 Then
+        If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
         End If
         MsgBox("error " & Err.Description)
@@ -388,7 +387,7 @@ L0:
         If recSet.IsClosed = False Then
             recSet.Close()
         End If
-        If datConnection.State = 1 Then
+        If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
         End If
         MsgBox("error " & Err.Description)

@@ -69,8 +69,7 @@ Partial Public Class CLIENTE
                 ' The reader must be closed before this connection runs the save batch.
                 recSet.Close()
                 Mensaje = aviso14
-                ' 36 + 256 gives a question icon with Yes/No buttons and No as the default.
-                Estilo = 36 + 256
+                Estilo = vbYesNo + vbQuestion + vbDefaultButton2
                 Título = aviso13
                 Respuesta = MsgBox(Mensaje, Estilo, Título)
 
@@ -162,7 +161,7 @@ Partial Public Class CLIENTE
         ' This runs only after a new insert that returned a code, never after an update.
         If code_produc <> "" And modific = "NO" Then
             Mensaje = "CARGAR " + " CODIGOS"
-            Estilo = 36 + 256
+            Estilo = vbYesNo + vbQuestion + vbDefaultButton2
             Título = "CARGAR" + " CODIGOS"
             Respuesta = MsgBox(Mensaje, Estilo, Título)
             If Respuesta = vbYes Then

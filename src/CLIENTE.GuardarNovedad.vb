@@ -83,9 +83,7 @@ Partial Public Class CLIENTE
                 End If
                 recSet.Close()
 
-                ' 292 is YesNo (4) plus Question (32) plus DefaultButton2 (256), so No is
-                ' preselected.
-                Mensaje = aviso14 : Estilo = 292 : Título = aviso13
+                Mensaje = aviso14 : Estilo = vbYesNo + vbQuestion + vbDefaultButton2 : Título = aviso13
                 Respuesta = MsgBox(Mensaje, Estilo, Título)
                 ' Only an exact "NO" gives "0". Any other text, such as a hidden CB_32 left empty,
                 ' gives "1".
@@ -181,7 +179,7 @@ Partial Public Class CLIENTE
 
         ' The barcode offer follows only an insert that produced a code.
         If code_produc <> "" And modific = "NO" Then
-            Mensaje = "CARGAR  CODIGOS" : Estilo = 292 : Título = "CARGAR CODIGOS"
+            Mensaje = "CARGAR  CODIGOS" : Estilo = vbYesNo + vbQuestion + vbDefaultButton2 : Título = "CARGAR CODIGOS"
             Respuesta = MsgBox(Mensaje, Estilo, Título)
             If Respuesta = vbYes Then
                 ' CODIGOS is closed first so it reopens with the new nameform and codeProd.

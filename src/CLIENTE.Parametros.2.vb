@@ -463,7 +463,7 @@ Partial Public Class CLIENTE
         Call conexionppal()
 
         Mensaje = aviso14
-        Estilo = 36 + 256
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)
         Dim ruta_ As String = TB_1.Text

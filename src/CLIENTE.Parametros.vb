@@ -394,7 +394,7 @@ Partial Public Class CLIENTE
             Dim camp3 = TB_6.Text
             mensajefin = ""
             conexionppal()
-            Mensaje = aviso14 : Estilo = 292 : Título = aviso13 : Respuesta = MsgBox(Mensaje, Estilo, Título)
+            Mensaje = aviso14 : Estilo = vbYesNo + vbQuestion + vbDefaultButton2 : Título = aviso13 : Respuesta = MsgBox(Mensaje, Estilo, Título)
             If Respuesta = vbYes Then
                 Dim pass1 = "<ENCRYPTION_KEY>"
                 Dim simple1 As New Simple3Des(pass1)

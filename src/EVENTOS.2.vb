@@ -366,8 +366,7 @@ Salir:
         Me.Cursor = Cursors.Default
         Me.Text = titulo
 
-        ' 292 is vbYesNo (4) + vbQuestion (32) + vbDefaultButton2 (256).
-        Estilo = 292 'Boton YES As No, icono pregunta, boton por defecto el No
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2 'Boton YES As No, icono pregunta, boton por defecto el No
         Mensaje = aviso14
         Título = aviso13
 

@@ -75,9 +75,8 @@ Partial Public Class PEDIDO
         End If
 
         Mensaje = aviso44
-        ' 292 is YesNo (4) + Question (32) + DefaultButton2 (256), so No has the focus and a stray
-        ' Enter does not void anything.
-        Estilo = 292
+        ' No has the focus, so a stray Enter does not void anything.
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Título = aviso23
         Respuesta = MsgBox(Mensaje, Estilo, Título)
         If Respuesta <> vbYes Then

@@ -151,7 +151,7 @@ Partial Public Class PEDIDO
                 Me.Text = titulo
                 If pend_ant = "S" Then
                     Mensaje = av_144 & " " & FormatNumber(val_pend).ToString & " N° " & ncomp_ant.ToString
-                    Estilo = 292
+                    Estilo = vbYesNo + vbQuestion + vbDefaultButton2
                     Título = av_145
                     Respuesta = MsgBox(Mensaje, CInt(Estilo), Título)
 

@@ -10,8 +10,7 @@ Partial Public Class PEDIDO
     Private Sub call_Detalles_empleado_nomina()
         On Error GoTo err_Renamed
 
-        ' 292 is Yes/No with a question icon and No as the default button (4 + 32 + 256).
-        Estilo = 292
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Mensaje = av_354
         Título = av_355
         Respuesta = MsgBox(Mensaje, Estilo, Título)

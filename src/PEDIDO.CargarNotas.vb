@@ -39,9 +39,8 @@ Partial Public Class PEDIDO
         datConnection.Close()
         Me.Text = ".......CHARGING ITEMS TO THE RETURN......"
         Mensaje = av_263
-        ' 4 + 32 + 256 is Yes/No buttons, question icon and second button as default, so Enter
-        ' answers No.
-        Estilo = 4 + 32 + 256 'Define el estilo de los botones del MsgBox.
+        ' Enter answers No.
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2 'Define el estilo de los botones del MsgBox.
         Título = av_262
         Respuesta = MsgBox(Mensaje, Estilo, Título)
         If Respuesta = MsgBoxResult.Yes Then
@@ -86,8 +85,7 @@ Partial Public Class PEDIDO
 vacio:
         Sql.Parameters.Clear()
         If recSet.IsClosed = False Then recSet.Close()
-        ' State 1 is ConnectionState.Open.
-        If datConnection.State = 1 Then datConnection.Close()
+        If datConnection.State = ConnectionState.Open Then datConnection.Close()
         Me.Cursor = Cursors.Default
         Me.Text = titulo
         MsgBox("Error " & Err.Description)
@@ -139,7 +137,7 @@ vacio:
 vacio:
         Sql.Parameters.Clear()
         If recSet.IsClosed = False Then recSet.Close()
-        If datConnection.State = 1 Then datConnection.Close()
+        If datConnection.State = ConnectionState.Open Then datConnection.Close()
         Me.Cursor = Cursors.Default
         Me.Text = titulo
         MsgBox("error " & Err.Description)
@@ -283,7 +281,7 @@ vacio:
         Me.Text = titulo
         If pend_ant = "S" Then
             Mensaje = av_147 & " " & FormatNumber(vrcuota, 2).ToString & " N° " & cuotapa.ToString()
-            Estilo = 4 + 32 + 256 'Define el estilo de los botones del MsgBox.
+            Estilo = vbYesNo + vbQuestion + vbDefaultButton2 'Define el estilo de los botones del MsgBox.
             Título = av_148
             Respuesta = MsgBox(Mensaje, Estilo, Título)
             If Respuesta = MsgBoxResult.Yes Then
@@ -314,7 +312,7 @@ vacio:
 vacio:
         Sql.Parameters.Clear()
         If recSet.IsClosed = False Then recSet.Close()
-        If datConnection.State = 1 Then datConnection.Close()
+        If datConnection.State = ConnectionState.Open Then datConnection.Close()
         If Me.Cursor = Cursors.WaitCursor Then
             Me.Cursor = Cursors.Default
             Me.Text = titulo

@@ -55,10 +55,9 @@ Partial Public Class PEDIDO
             Exit Sub
         End If
         Mensaje = av_248
-        Estilo = 292
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Título = av_240
-        ' Style 292 is Yes/No with a question icon and No as the default button, so Enter declines
-        ' the advances.
+        ' No is the default button, so Enter declines the advances.
         Respuesta = msgbox(Mensaje, Estilo, "POS Mobile--------" & vbCrLf & Título)
         If Respuesta = vbYes Then
             rrLbx_4.Visible = True
@@ -113,9 +112,9 @@ errSql0:
         If recSet.IsClosed = False Then
             recSet.Close()
         End If
-        ' State 1 is ConnectionState.Open. The handler closes only what is still open and then
+        ' The handler closes only what is still open and then
         ' shows the error.
-        If datConnection.State = 1 Then
+        If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
         End If
         MsgBox("error " & Err.Description)
@@ -158,7 +157,7 @@ errSql0:
         If recSet.IsClosed = False Then
             recSet.Close()
         End If
-        If datConnection.State = 1 Then
+        If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
         End If
         MsgBox("error " & Err.Description)
@@ -236,7 +235,7 @@ errSql0:
         If recSet.IsClosed = False Then
             recSet.Close()
         End If
-        If datConnection.State = 1 Then
+        If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
         End If
         MsgBox("error " & Err.Description)
@@ -417,7 +416,7 @@ errSql0:
         If recSet.IsClosed = False Then
             recSet.Close()
         End If
-        If datConnection.State = 1 Then
+        If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
         End If
         MsgBox("error " & Err.Description)

@@ -183,9 +183,7 @@ Partial Public Class PEDIDO
             End If
             recSet.Close()
 
-            ' 292 combines Yes/No buttons (4), the question icon (32) and No as the default button
-            ' (256).
-            Estilo = 292
+            Estilo = vbYesNo + vbQuestion + vbDefaultButton2
             Mensaje = aviso14
             Título = aviso13
 
@@ -318,7 +316,7 @@ Partial Public Class PEDIDO
                     Else
                         datConnection.Close()
                         Mensaje = aviso27
-                        Estilo = 292
+                        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
                         Título = "PRINT"
                         Respuesta = MsgBox(Mensaje, Estilo, Título)
                         If Respuesta = MsgBoxResult.Yes Then

@@ -73,9 +73,7 @@ Partial Public Class PEDIDO
         Mensaje = aviso14 & aviso36
         Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)
-        ' The style adds up to 4 + 0 + 256 + 32 = 292: Yes/No buttons with a question icon, and No
-        ' as the default. A reply of 6 means Yes.
-        If Respuesta = 6 Then
+        If Respuesta = vbYes Then
             Me.titulo = Me.Text
             Me.Cursor = Cursors.WaitCursor
             
@@ -140,7 +138,7 @@ Partial Public Class PEDIDO
                 Estilo = vbYesNo + vbDefaultButton1 + 256 + 32
                 Título = "PRINT"
                 Respuesta = MsgBox(Mensaje, Estilo, Título)
-                If Respuesta = 6 Then
+                If Respuesta = vbYes Then
                     imp()
                 End If
 
@@ -267,7 +265,7 @@ mierror:
         Mensaje = aviso14
         Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)
-        If Respuesta = 6 Then
+        If Respuesta = vbYes Then
             Me.titulo = Me.Text
             Me.Cursor = Cursors.WaitCursor
             Me.Text = ".......RUN QUERY CONSEC......"

@@ -61,9 +61,7 @@ Partial Public Class PEDIDO
             modific = "NO"
         End If
         recSet.Close()
-        ' 292 = 4 (Yes/No) + 32 (question icon) + 256 (second button default), so No is
-        ' preselected.
-        Estilo = 292
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Mensaje = aviso14 + aviso36
         Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)
@@ -113,7 +111,7 @@ Partial Public Class PEDIDO
                 recSet.Close()
                 mensajefin = aviso20 & consec.ToString
                 Mensaje = aviso27
-                Estilo = 292
+                Estilo = vbYesNo + vbQuestion + vbDefaultButton2
                 Título = "PRINT"
                 Respuesta = MsgBox(Mensaje, Estilo, Título)
                 If Respuesta = vbYes Then
@@ -210,7 +208,7 @@ MERR:
             modific = "NO"
         End If
         recSet.Close()
-        Estilo = 292
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Mensaje = aviso14
         Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)
@@ -385,7 +383,7 @@ MERR:
             recSet.Close()
 
         End If
-        Estilo = 292
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Mensaje = aviso14
         Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)

@@ -56,9 +56,8 @@ Partial Public Class PEDIDO
         Sql.Parameters.Clear()
         recSet.Close()
 
-        ' 292 is 4 (Yes/No buttons) + 32 (question icon) + 256 (second button default), so Enter
-        ' answers No; 6 is the value MsgBox returns for Yes.
-        Estilo = 292
+        ' Enter answers No.
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         ' rChB_1 changes the confirmation text and also turns on mail sending in the line loop.
         If rChB_1.Checked = True Then
             Mensaje = aviso14 + aviso35
@@ -67,7 +66,7 @@ Partial Public Class PEDIDO
         End If
         Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)
-        If Respuesta = 6 Then
+        If Respuesta = vbYes Then
             titulo = Me.Text
             Me.Cursor = Cursors.WaitCursor
             Me.Text = ".......RUN QUERY CONSEC......"
@@ -150,10 +149,10 @@ Partial Public Class PEDIDO
 
                 mensajefin = aviso20 + consec.ToString
                 Mensaje = aviso27
-                Estilo = 292
+                Estilo = vbYesNo + vbQuestion + vbDefaultButton2
                 Título = "PRINT"
                 Respuesta = MsgBox(Mensaje, Estilo, Título)
-                If Respuesta = 6 Then
+                If Respuesta = vbYes Then
                     imp()
                 End If
 
@@ -291,13 +290,13 @@ ERRORES:
         End If
         recSet.Close()
 
-        Estilo = 292
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         ' The confirmation always uses aviso36 here, regardless of rChB_1.
         Mensaje = aviso14 + aviso36
         Título = aviso13
 
         Respuesta = MsgBox(Mensaje, Estilo, Título)
-        If Respuesta = 6 Then
+        If Respuesta = vbYes Then
             titulo = Me.Text
             Me.Cursor = Cursors.WaitCursor
             Me.Text = ".......RUN QUERY CONSEC......"
@@ -337,10 +336,10 @@ ERRORES:
 
                 mensajefin = aviso20 + consec.ToString
                 Mensaje = aviso27
-                Estilo = 292
+                Estilo = vbYesNo + vbQuestion + vbDefaultButton2
                 Título = "PRINT"
                 Respuesta = MsgBox(Mensaje, Estilo, Título)
-                If Respuesta = 6 Then
+                If Respuesta = vbYes Then
                     imp()
                 End If
 

@@ -80,9 +80,8 @@ Partial Public Class PEDIDO
         ' The reader must be closed before the next ExecuteReader on the same connection.
         recSet.Close()
 
-        ' 292 is YesNo (4) + Question icon (32) + DefaultButton2 (256), so pressing Enter chooses
-        ' No.
-        Estilo = 292 '256 + 32 + 4 'los colores de los botones + icono pregunta + botones si y no
+        ' Pressing Enter chooses No.
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2 '256 + 32 + 4 'los colores de los botones + icono pregunta + botones si y no
         If rChB_1.Checked = True Then
             Mensaje = aviso14 & aviso35
         Else
@@ -193,7 +192,7 @@ Partial Public Class PEDIDO
 
                 'Inicializar Valores
                 Mensaje = aviso27
-                Estilo = 292
+                Estilo = vbYesNo + vbQuestion + vbDefaultButton2
                 Título = "PRINT"
                 Respuesta = MsgBox(Mensaje, Estilo, Título)
 
@@ -375,7 +374,7 @@ ERR:
 
         recSet.Close()
 
-        Estilo = 292 '256 + 32 + 4 'los colores de los botones + icono pregunta + botones si y no
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2 '256 + 32 + 4 'los colores de los botones + icono pregunta + botones si y no
         ' This method always uses the aviso36 text. rChB_1 plays no part here.
         Mensaje = aviso14 & aviso36
         Título = aviso13
@@ -449,7 +448,7 @@ ERR:
 
                 'Inicializar Valores
                 Mensaje = aviso27
-                Estilo = 292
+                Estilo = vbYesNo + vbQuestion + vbDefaultButton2
                 Título = "PRINT"
                 Respuesta = MsgBox(Mensaje, Estilo, Título)
 

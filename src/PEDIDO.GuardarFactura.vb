@@ -308,9 +308,8 @@ Partial Public Class PEDIDO
         Me.Text = titulo
 
 
-        ' 4 + 32 + 256 is YesNo plus Question plus DefaultButton2, so No is the default button.
         ' Any answer other than Yes skips all writes.
-        Estilo = 4 + 32 + 256
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Mensaje = aviso14
         Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)

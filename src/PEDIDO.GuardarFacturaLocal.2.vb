@@ -140,9 +140,8 @@ Partial Public Class PEDIDO
         End If
         Me.Cursor = Cursors.Default
         Me.Text = titulo
-        ' 4 + 32 + 256 is Yes/No buttons, question icon and second button default, so pressing
-        ' Enter answers No.
-        Estilo = 4 + 32 + 256
+        ' Pressing Enter answers No.
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Mensaje = aviso14
         Título = aviso13
 

@@ -190,9 +190,8 @@ Partial Public Class PEDIDO
         Me.Cursor = Cursors.Default
         Me.Text = titulo
 
-        ' 292 = 4 (Yes/No) + 32 (question icon) + 256 (second button is the default), so pressing
-        ' Enter answers No.
-        Estilo = 292 : Mensaje = aviso14 : Título = aviso13
+        ' Pressing Enter answers No.
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2 : Mensaje = aviso14 : Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)
         If Respuesta = vbYes Then
             Me.Cursor = Cursors.WaitCursor

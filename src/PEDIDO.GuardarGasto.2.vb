@@ -236,7 +236,7 @@ Partial Public Class PEDIDO
         End If
 
         recSet.Close()
-        Estilo = 292
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Mensaje = aviso14
         Título = aviso13
         ' Only a Yes answer continues; any other answer skips straight to the cleanup below.
@@ -405,7 +405,7 @@ Partial Public Class PEDIDO
                 Else
                     datConnection.Close()
                     Mensaje = aviso27
-                    Estilo = 292
+                    Estilo = vbYesNo + vbQuestion + vbDefaultButton2
                     Título = "PRINT"
                     Respuesta = MsgBox(Mensaje, Estilo, Título)
                     If Respuesta = MsgBoxResult.Yes Then

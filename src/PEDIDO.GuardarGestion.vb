@@ -125,8 +125,7 @@ FALSO:
         End If
         recSet.Close()
         Mensaje = aviso14 'mensaje mode insert
-        ' 292 is vbYesNo + vbQuestion + vbDefaultButton2, so "No" is the default answer.
-        Estilo = 292
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)
         If Respuesta = vbYes Then

@@ -119,9 +119,7 @@ Partial Public Class PEDIDO
                 modific = "NO"
             End If
             recSet.Close()
-            ' YesNo (4) + Question (32) + DefaultButton2 (256), so "No" is the default answer. A
-            ' result of 6 is Yes.
-            Estilo = 256 + 32 + 4
+            Estilo = vbYesNo + vbQuestion + vbDefaultButton2
             If rChB_1.Checked = True Then
                 Mensaje = aviso14 & aviso35
             Else
@@ -129,7 +127,7 @@ Partial Public Class PEDIDO
             End If
             Título = aviso13
             Respuesta = MsgBox(Mensaje, Estilo, Título)
-            If Respuesta = 6 Then
+            If Respuesta = vbYes Then
                 titulo = Me.Text
                 Me.Cursor = Cursors.WaitCursor '-cursor en forma de reloj
                 Me.Text = ".......RUN QUERY CONSEC......"

@@ -216,9 +216,7 @@ Partial Public Class PEDIDO
             modific = "NO"
         End If
         recSet.Close()
-        ' 292 = 4 (Yes/No) + 32 (question icon) + 256 (second button default), so No is
-        ' preselected.
-        Estilo = 292
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Mensaje = aviso14 + aviso36
         Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)

@@ -80,8 +80,7 @@ Partial Public Class PEDIDO
         ' Each reader is closed before the next command runs on the same connection.
         recSet.Close()
 
-        ' 292 = YesNo (4) + Question (32) + DefaultButton2 (256), so the default answer is No.
-        Estilo = 292
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Mensaje = aviso14
         Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)
@@ -158,7 +157,7 @@ Partial Public Class PEDIDO
 
                 mensajefin = Module1.aviso20 & consec.ToString
 
-                Estilo = 292
+                Estilo = vbYesNo + vbQuestion + vbDefaultButton2
                 Mensaje = aviso27
                 Título = "PRINT"
                 Respuesta = MsgBox(Mensaje, Estilo, Título)

@@ -92,9 +92,7 @@ Partial Public Class PEDIDO
         End If
         recSet.Close()
 
-        ' 292 = 4 (Yes/No) + 32 (question icon) + 256 (second button default), so No is
-        ' preselected.
-        Estilo = 292 'Botones SI y No.
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2 'Botones SI y No.
         Mensaje = aviso14
         Título = aviso13
         respuesta = MsgBox(Mensaje, Estilo, Título) 'Guardar los cambios en el archivo?
@@ -177,7 +175,7 @@ Partial Public Class PEDIDO
                 mensajefin = aviso20 + consec.ToString
                 Mensaje = aviso27
 
-                Estilo = 292 'Botones SI y No.
+                Estilo = vbYesNo + vbQuestion + vbDefaultButton2 'Botones SI y No.
                 Título = "PRINT"
                 ' Printing is offered while the connection is still open.
                 respuesta = MsgBox(Mensaje, Estilo, Título) 'Confirmar impresión.

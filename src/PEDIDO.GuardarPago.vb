@@ -77,8 +77,7 @@ Partial Public Class PEDIDO
         End If
         ' The reader must be closed before the next command runs on the same connection.
         recSet.Close()
-        ' 292 is YesNo (4) + Question (32) + DefaultButton2 (256), so No is the default button.
-        Estilo = 292
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         If rChB_1.Checked = True Then
             Mensaje = aviso14 & aviso35
         Else
@@ -164,7 +163,7 @@ Partial Public Class PEDIDO
                 ' The message uses the number before the increment below.
                 mensajefin = aviso20 & consec.ToString
                 Mensaje = aviso27    '"¿ Desea imprimir el recibo ?"
-                Estilo = 292
+                Estilo = vbYesNo + vbQuestion + vbDefaultButton2
                 Título = "PRINT"
                 Respuesta = MsgBox(Mensaje, Estilo, Título)
                 If Respuesta = MsgBoxResult.Yes Then imp()

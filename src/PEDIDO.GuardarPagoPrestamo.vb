@@ -122,9 +122,8 @@ Partial Public Class PEDIDO
         recSet.Close()
 
 
-        ' 36 + 256 is Yes/No buttons (4) with a question icon (32) and the second button as
-        ' default (256), so pressing Enter answers No.
-        Estilo = 36 + 256
+        ' Pressing Enter answers No.
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Mensaje = aviso14
         Título = aviso13
 

@@ -142,9 +142,8 @@ Partial Public Class PEDIDO
         Cursor = Cursors.Default
         Me.Text = titulo
 
-        ' 292 is YesNo (4) + Question (32) + second button default (256), so No is preselected. On
-        ' No nothing is written and the connection is closed below.
-        Estilo = 292
+        ' On No nothing is written and the connection is closed below.
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Mensaje = aviso14
         Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)

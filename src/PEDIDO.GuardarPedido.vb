@@ -177,7 +177,7 @@ Partial Public Class PEDIDO
         End If
         Cursor = Cursors.Default
         Me.Text = titulo
-        Estilo = 292
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Mensaje = aviso14
         Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)

@@ -72,9 +72,8 @@ Partial Public Class PEDIDO
         recSet.Close()
 
         Mensaje = aviso14
-        ' 4 + 32 + 256 is Yes/No buttons, a question icon and No as the default button, so
-        ' pressing Enter cancels the save.
-        Estilo = 4 + 32 + 256
+        ' Pressing Enter cancels the save.
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)
         ' Both "SI" and "NO" paths still show this confirmation. Comparisons use Option Compare
@@ -213,7 +212,7 @@ falloerror:
         recSet.Close()
 
         Mensaje = aviso14
-        Estilo = 4 + 32 + 256
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)
         If Respuesta = vbYes Then
@@ -335,7 +334,7 @@ falloerror:
         recSet.Close()
 
         Mensaje = aviso14
-        Estilo = 4 + 32 + 256
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)
         If Respuesta = vbYes Then

@@ -64,7 +64,7 @@ Partial Public Class PEDIDO
             If recSet.IsClosed = False Then
                 recSet.Close()
             End If
-            If datConnection.State = 1 Then
+            If datConnection.State = ConnectionState.Open Then
                 datConnection.Close()
             End If
             MsgBox("Printing Operation Failed" & vbCrLf & ex.Message)
@@ -118,8 +118,7 @@ Partial Public Class PEDIDO
                 If recSet.IsClosed = False Then
                     recSet.Close()
                 End If
-                ' State 1 is ConnectionState.Open.
-                If datConnection.State = 1 Then
+                If datConnection.State = ConnectionState.Open Then
                     datConnection.Close()
                 End If
                 MsgBox("error" & vbCrLf & ex.Message)
@@ -184,7 +183,7 @@ Partial Public Class PEDIDO
                 If recSet3.IsClosed = False Then
                     recSet3.Close()
                 End If
-                If datConnection3.State = 1 Then
+                If datConnection3.State = ConnectionState.Open Then
                     datConnection3.Close()
                 End If
                 MsgBox("Printing Operation Failed" & vbCrLf & ex.Message)
@@ -217,7 +216,7 @@ Partial Public Class PEDIDO
                 If recSet.IsClosed = False Then
                     recSet.Close()
                 End If
-                If datConnection.State = 1 Then
+                If datConnection.State = ConnectionState.Open Then
                     datConnection.Close()
                 End If
                 MsgBox("error" & vbCrLf & ex.Message)
@@ -290,7 +289,7 @@ Partial Public Class PEDIDO
                 If recSet.IsClosed = False Then
                     recSet.Close()
                 End If
-                If datConnection.State = 1 Then
+                If datConnection.State = ConnectionState.Open Then
                     datConnection.Close()
                 End If
                 MsgBox("Printing Operation Failed" & vbCrLf & ex.Message)

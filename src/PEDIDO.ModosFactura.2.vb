@@ -402,8 +402,7 @@ Partial Public Class PEDIDO
         datConnection.Close()
         Me.Text = ".......CHARGING ITEMS TO THE RETURN......"
         Mensaje = av_263
-        ' 4 + 32 + 256 is Yes/No buttons, a question icon, and No as the default button.
-        Estilo = 4 + 32 + 256
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Título = av_262
         Respuesta = MsgBox(Mensaje, Estilo, Título)
         If Respuesta = vbYes Then

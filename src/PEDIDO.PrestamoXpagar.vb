@@ -65,8 +65,7 @@ Partial Public Class PEDIDO
 sal:
         Sql.Parameters.Clear()
         If recSet.IsClosed = False Then recSet.Close()
-        ' A state of 1 is ConnectionState.Open.
-        If datConnection.State = 1 Then datConnection.Close()
+        If datConnection.State = ConnectionState.Open Then datConnection.Close()
         MsgBox("error " & Err.Description)
     End Sub
     Private Sub call_afact()
@@ -142,7 +141,7 @@ sal:
 sal:
         Sql.Parameters.Clear()
         If recSet.IsClosed = False Then recSet.Close()
-        If datConnection.State = 1 Then datConnection.Close()
+        If datConnection.State = ConnectionState.Open Then datConnection.Close()
         Me.Cursor = Cursors.Default
         Me.Text = titulo
         MsgBox("error " & Err.Description)
@@ -188,7 +187,7 @@ sal:
 sal:
         Sql.Parameters.Clear()
         If recSet.IsClosed = False Then recSet.Close()
-        If datConnection.State = 1 Then datConnection.Close()
+        If datConnection.State = ConnectionState.Open Then datConnection.Close()
         Me.Cursor = Cursors.Default
         Me.Text = titulo
         MsgBox("error " & Err.Description)

@@ -103,12 +103,11 @@ Partial Public Class PEDIDO
                     If recSet.HasRows = True Then
                         recSet.Read()
                         ' Only when T_e is "03" and column 6 is above zero does the line need
-                        ' confirmation. Style 308 is 256 + 48 + 4: Yes/No buttons, exclamation
-                        ' icon, with No as the default button. Pressing Enter therefore adds
-                        ' nothing, and TB_17 keeps its text.
+                        ' confirmation. No is the default button, so pressing Enter adds nothing,
+                        ' and TB_17 keeps its text.
                         If T_e = "03" And recSet(6) > 0 Then
                             Mensaje = av_234 & Mid(recSet(5).ToString, 1, 10) & av_235.ToString & recSet(6)
-                            Estilo = 308
+                            Estilo = vbYesNo + vbExclamation + vbDefaultButton2
                             Título = av_236
                             Respuesta = MsgBox(Mensaje, Estilo, Título)
                             If Respuesta = vbYes Then
@@ -318,7 +317,7 @@ err:    Sql.Parameters.Clear()
                         TB_22.Text = ""
                     ElseIf indexlistv = "" And rLbx_1.SelectedItems.Count = 0 And Not Lb_15.Text = "" Then
                         Mensaje = av_151
-                        Estilo = 32 + 256 + 4
+                        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
                         Título = av_142
                         Respuesta = MsgBox(Mensaje, Estilo, Título)
 

@@ -299,8 +299,7 @@ Partial Public Class PEDIDO
             MsgBox(av_226, MsgBoxStyle.Critical)
             Exit Sub
         End If
-        ' 292 is 256 + 32 + 4: Yes/No buttons, question icon, and No as the default button.
-        Estilo = 292
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         ' destino is still empty here. The target number is only known after spProcedimiento113
         ' runs.
         Mensaje = "Desea cambiar el consecutivo " & TextBox52.Text & " de " & origen & " Por el " & destino & " de tipo " & CB_39.Text

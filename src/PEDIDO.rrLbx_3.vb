@@ -238,8 +238,7 @@ MANEJADOR_DE_ERRORES:
             recSet.Close()
         End If
         Sql.Parameters.Clear()
-        ' A State of 1 is ConnectionState.Open.
-        If datConnection.State = 1 Then
+        If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
         End If
         MsgBox("error " & Err.Description)
@@ -268,7 +267,7 @@ MANEJADOR_DE_ERRORES:
             recSet.Close()
         End If
         Sql.Parameters.Clear()
-        If datConnection.State = 1 Then
+        If datConnection.State = ConnectionState.Open Then
             datConnection.Close()
         End If
         MsgBox("error " & Err.Description)

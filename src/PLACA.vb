@@ -321,7 +321,7 @@ ssql40:
                 ' Without the permission nothing prints and no message is shown.
                 If InStr(1, permisos, "13S", vbTextCompare) > 0 Then
                     Mensaje = av_139
-                    Estilo = 292
+                    Estilo = vbYesNo + vbQuestion + vbDefaultButton2
                     Título = av_140
                     Respuesta = MsgBox(Mensaje, Estilo, Título) ' Muestra los botones. 
                     If Respuesta = vbYes Then

@@ -282,10 +282,9 @@ Err_:
             Exit Sub
         End If
         conexionppal()
-        ' 292 is Yes/No with a question icon and No as the default button. A reply of 6 means Yes.
-        Estilo = 292 : Mensaje = aviso14 : Título = aviso13
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2 : Mensaje = aviso14 : Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)
-        If Respuesta = 6 Then
+        If Respuesta = vbYes Then
             Cursor = Cursors.WaitCursor
 
             Sql.CommandText = "Delete from cr_table5det2 WHERE CODE_CLIENTE = @cliente AND COMPANY = @company"
@@ -356,9 +355,9 @@ Err_:
             Exit Sub
         End If
         tabla = "[cr_table5det2]"
-        Mensaje = aviso34 : Estilo = 292 : Título = aviso23
+        Mensaje = aviso34 : Estilo = vbYesNo + vbQuestion + vbDefaultButton2 : Título = aviso23
         Respuesta = MsgBox(Mensaje, Estilo, Título)
-        If Respuesta = 6 Then
+        If Respuesta = vbYes Then
             conexionppal()
             Sql.CommandText = "Delete from " + tabla + " WHERE CODE_CLIENTE = @cliente AND COMPANY = @company"
             Sql.Parameters.Clear()

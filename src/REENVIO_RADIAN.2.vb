@@ -263,9 +263,8 @@ errk:
 
         Me.Cursor = Cursors.Default
         Me.Text = titulo
-        ' 4 + 256 + 32 is Yes/No buttons, No as the default button, and the question icon.
-        ' Pressing Enter therefore does not resend.
-        Estilo = 4 + 256 + 32
+        ' Pressing Enter does not resend.
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Mensaje = aviso14
         Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)

@@ -222,9 +222,7 @@ err_:
 
         Me.Cursor = Cursors.Default : Me.Text = titulo
 
-        ' 292 is vbYesNo (4) plus vbQuestion (32) plus vbDefaultButton2 (256), so "No" is the
-        ' default answer.
-        Estilo = 292 : Mensaje = aviso14 : Título = aviso13
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2 : Mensaje = aviso14 : Título = aviso13
         Respuesta = MsgBox(Mensaje, Estilo, Título)
 
         If Respuesta = vbYes Then

@@ -140,9 +140,8 @@ Public Class inicio
         ' Each position of sinc_server is a flag for one table group; a "1" at position n selects
         ' sincronizar(n) below.
         If (Mid(sinc_server, 1, 1) = "1" Or Mid(sinc_server, 2, 1) = "1" Or Mid(sinc_server, 3, 1) = "1" Or Mid(sinc_server, 4, 1) = "1" Or Mid(sinc_server, 5, 1) = "1" Or Mid(sinc_server, 6, 1) = "1" Or Mid(sinc_server, 7, 1) = "1") And ruta_local <> "N" And server_conting = "S" Then
-            ' 292 = 4 (Yes/No) + 32 (question icon) + 256 (second button default), so No is the
-            ' default and only vbYes starts the copy.
-            Estilo = 292
+            ' Only vbYes starts the copy.
+            Estilo = vbYesNo + vbQuestion + vbDefaultButton2
             Mensaje = av_255
             Título = av_254
             Respuesta = MsgBox(Mensaje, Estilo, Título)
@@ -631,7 +630,7 @@ error1:
         SubMenu_3.Close()
         SubMenu_4.Close()
         Mensaje = av_79
-        Estilo = 292
+        Estilo = vbYesNo + vbQuestion + vbDefaultButton2
         Título = av_80
 
         ' With bloquedo_x_fecha = "S" the application shuts down without asking. Otherwise the
