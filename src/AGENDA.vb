@@ -256,7 +256,7 @@ L0:
 
         caracterPresionado = e.KeyChar
         ' Enter is turned into Tab so that leaving the box runs the date check in TB_3_Leave.
-        If caracterPresionado = Convert.ToChar(13) Then
+        If caracterPresionado = Convert.ToChar(Keys.Enter) Then
             e.Handled = True
             SendKeys.Send("{TAB}")
 

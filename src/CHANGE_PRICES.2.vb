@@ -33,7 +33,7 @@ Public Class CHANGE_PRICES
     End Sub
 
     Private Sub TB_4_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TB_50.KeyPress, TB_9.KeyPress, TB_4.KeyPress, TB_10.KeyPress
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
             ' Handled stops the beep and keeps Enter from adding a line break in the multiline
             ' TB_10.
             e.Handled = True

@@ -7,42 +7,42 @@ Partial Public Class CLIENTE
     Private Sub TB_1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TB_1.KeyPress
         ' Enter (character 13) is consumed so the control never receives it, and the Tab moves
         ' focus to the next control in tab order.
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
             e.Handled = True
             SendKeys.Send("{TAB}")
         End If
     End Sub
 
     Private Sub TB_2_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TB_2.KeyPress
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
             e.Handled = True
             SendKeys.Send("{TAB}")
         End If
     End Sub
 
     Private Sub TB_4_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TB_4.KeyPress, TB_50.KeyPress, TB_51.KeyPress, TB_25.KeyPress
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
             e.Handled = True
             SendKeys.Send("{TAB}")
         End If
     End Sub
 
     Private Sub TB_5_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TB_5.KeyPress
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
             e.Handled = True
             SendKeys.Send("{TAB}")
         End If
     End Sub
 
     Private Sub TB_6_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TB_6.KeyPress
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
             e.Handled = True
             SendKeys.Send("{TAB}")
         End If
     End Sub
 
     Private Sub TB_7_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TB_7.KeyPress, TB_22.KeyPress, TB_23.KeyPress, TB_24.KeyPress, TB_45.KeyPress, TB_49.KeyPress, TB_48.KeyPress
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
             e.Handled = True
             SendKeys.Send("{TAB}")
         End If
@@ -62,7 +62,7 @@ Partial Public Class CLIENTE
     End Sub
 
     Private Sub TB_8_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TB_8.KeyPress
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
             e.Handled = True
             SendKeys.Send("{TAB}")
         End If
@@ -71,21 +71,21 @@ Partial Public Class CLIENTE
     Private Sub TB_9_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TB_9.KeyPress, TB_43.KeyPress, TB_34.KeyPress, TB_35.KeyPress, TB_36.KeyPress, TB_38.KeyPress, TB_39.KeyPress, TB_40.KeyPress, TB_41.KeyPress, TB_44.KeyPress, TB_45.KeyPress
         ' In CONSECUTIVO mode, Enter is left to the control instead of moving focus to the next
         ' field. TB_45 tabs only through TB_7_KeyPress.
-        If e.KeyChar = Convert.ToChar(13) And nameform <> "CONSECUTIVO" And sender IsNot TB_45 Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) And nameform <> "CONSECUTIVO" And sender IsNot TB_45 Then
             e.Handled = True
             SendKeys.Send("{TAB}")
         End If
     End Sub
 
     Private Sub TB_12_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TB_12.KeyPress, TB_15.KeyPress, TB_16.KeyPress, TB_18.KeyPress, TB_19.KeyPress
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
             e.Handled = True
             SendKeys.Send("{TAB}")
         End If
     End Sub
 
     Private Sub CB_30_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles CB_46.KeyPress, CB_47.KeyPress, CB_42.KeyPress, CB_33.KeyPress, CB_31.KeyPress, CB_30.KeyPress
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
             e.Handled = True
             SendKeys.Send("{TAB}")
         End If

@@ -120,7 +120,7 @@ Public Class CODIGOS
     Private Sub TB_37_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TB_37.KeyPress
         ' Character 13 is Enter. Handled stops it reaching the box, and the Tab moves focus so
         ' TB_37_Leave adds the code.
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
             e.Handled = True
             SendKeys.Send("{TAB}")
         End If

@@ -295,7 +295,7 @@ mierror:
     ''' focus.
     ''' </summary>
     Private Sub TB_1_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles TB_1.KeyPress, TB_6.KeyPress, TB_5.KeyPress, TB_4.KeyPress, TB_3.KeyPress, TB_2.KeyPress
-        If Asc(e.KeyChar) = 13 Then
+        If Asc(e.KeyChar) = Keys.Enter Then
             e.Handled = True
             SendKeys.Send("{TAB}")
         End If

@@ -182,7 +182,7 @@ fin:
     End Sub
 
     Private Sub TB_1_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TB_1.KeyPress
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
             e.Handled = True
             SendKeys.Send("{TAB}")
         End If
@@ -292,7 +292,7 @@ fin:
     Private Sub TB_2_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TB_9.KeyPress, TB_8.KeyPress, TB_7.KeyPress, TB_6.KeyPress, TB_5.KeyPress, TB_4.KeyPress, TB_2.KeyPress, CB_30.KeyPress, TB_21.KeyPress, TB_22.KeyPress, TB_17.KeyPress, TB_23.KeyPress, TB_36.KeyPress, TB_37.KeyPress, TB_38.KeyPress, TB_40.KeyPress, TB_42.KeyPress, TB_44.KeyPress, TB_49.KeyPress, CB_50.KeyPress, CB_53.KeyPress, TB_54.KeyPress, TB_55.KeyPress, TB_56.KeyPress, TB_60.KeyPress
         ' Enter is swallowed and turned into Tab, so it moves to the next control instead of
         ' beeping or adding a new line.
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
             e.Handled = True
             SendKeys.Send("{TAB}")
         End If

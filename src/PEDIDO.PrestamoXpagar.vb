@@ -193,7 +193,7 @@ sal:
         MsgBox("error " & Err.Description)
     End Sub
     Private Sub TB_1_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TB_1.KeyPress
-        If (e.KeyChar = Convert.ToChar(13)) Then
+        If (e.KeyChar = Convert.ToChar(Keys.Enter)) Then
             e.Handled = True
             SendKeys.Send("{TAB}")
         End If
@@ -306,7 +306,7 @@ sal:
     Private Sub TB_2_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TB_9.KeyPress, TB_8.KeyPress, TB_7.KeyPress, TB_6.KeyPress, TB_5.KeyPress, TB_4.KeyPress, TB_2.KeyPress, CB_30.KeyPress, TB_21.KeyPress, TB_22.KeyPress, TB_17.KeyPress, TB_23.KeyPress, TB_36.KeyPress, TB_37.KeyPress, TB_38.KeyPress, TB_40.KeyPress, TB_42.KeyPress, TB_44.KeyPress, TB_49.KeyPress, CB_50.KeyPress, CB_53.KeyPress, TB_54.KeyPress, TB_55.KeyPress, TB_56.KeyPress, TB_60.KeyPress
         ' Enter is turned into Tab to move to the next field. Handled stops the key from reaching
         ' the box.
-        If (e.KeyChar = Convert.ToChar(13)) Then
+        If (e.KeyChar = Convert.ToChar(Keys.Enter)) Then
             e.Handled = True
             SendKeys.Send("{TAB}")
         End If

@@ -95,12 +95,12 @@ ControlError:
         On Error GoTo ControlError
 
         ' Any key other than Enter (13) hides the pick list.
-        If e.KeyCode <> 13 Then
+        If e.KeyCode <> Keys.Enter Then
             rrLbx_3.Visible = False
             Exit Sub
         End If
 
-        If TB_52.Text <> "" And e.KeyCode = 13 Then
+        If TB_52.Text <> "" And e.KeyCode = Keys.Enter Then
 
             If validacionSQL(Me.TB_52.Text, av_154) = True Then
                 Me.TB_52.Focus()
@@ -151,7 +151,7 @@ ControlError:
         End If
         recSet.Close()
 
-        If e.KeyCode = 13 Or e.KeyCode = 40 Then
+        If e.KeyCode = Keys.Enter Or e.KeyCode = Keys.Down Then
             rrLbx_3.Focus()
         End If
         datConnection.Close()
@@ -200,9 +200,9 @@ ControlError:
     End Sub
 
     Private Sub rrLbx_3_KeyUp(sender As Object, e As KeyEventArgs) Handles rrLbx_3.KeyUp
-        ' Plus keys (107 numpad, 187 main) page forward 5 rows, and minus keys (109, 189) page
+        ' Plus keys (numpad and main) page forward 5 rows, and minus keys page
         ' back.
-        If e.KeyCode = 107 Or e.KeyCode = 187 Then
+        If e.KeyCode = Keys.Add Or e.KeyCode = Keys.Oemplus Then
             filaini = filaini + 5
             ' The local-server listing is used only for invoice lists opened from TB_14 or TB_16
             ' when hab_server_local is "S".
@@ -212,7 +212,7 @@ ControlError:
                 nexttop()
             End If
 
-        ElseIf e.KeyCode = 109 Or e.KeyCode = 189 Then
+        ElseIf e.KeyCode = Keys.Subtract Or e.KeyCode = Keys.OemMinus Then
             ' At row 0 the first page is reloaded, so filaini never goes below 0.
             If filaini = 0 Then
                 If hab_server_local = "S" And nameform = "FACTURA" And (fromcontrl = "TB_14" Or fromcontrl = "TB_16") Then

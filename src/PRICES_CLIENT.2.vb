@@ -123,7 +123,7 @@ Err_:
     End Sub
     Private Sub TB_16_KeyUp(sender As Object, e As KeyEventArgs) Handles TB_16.KeyUp
         ' Any key other than Enter hides the suggestions, so they never stay over stale text.
-        If e.KeyCode <> 13 Then
+        If e.KeyCode <> Keys.Enter Then
             rrLbx_3.Visible = False
             Exit Sub
         End If
@@ -168,7 +168,7 @@ Err_:
             End If
 
             recSet.Close()
-            If e.KeyCode = 13 Or e.KeyCode = 40 Then
+            If e.KeyCode = Keys.Enter Or e.KeyCode = Keys.Down Then
                 rrLbx_3.Focus()
             End If
 
@@ -210,13 +210,12 @@ Err_:
 
     End Sub
     Private Sub rrLbx_3_KeyUp(sender As Object, e As KeyEventArgs) Handles rrLbx_3.KeyUp
-        ' 187 and 107 are the main-keyboard and keypad plus keys. 189 and 109 are the minus keys.
-        If e.KeyCode = 187 Or e.KeyCode = 107 Then
+        If e.KeyCode = Keys.Oemplus Or e.KeyCode = Keys.Add Then
             filaini = filaini + 5
             nexttop()
             Exit Sub
         End If
-        If e.KeyCode = 189 Or e.KeyCode = 109 Then
+        If e.KeyCode = Keys.OemMinus Or e.KeyCode = Keys.Subtract Then
             ' filaini is not kept at zero or above. A negative value gives an empty window, and
             ' nexttop then clears the list.
             filaini = filaini - 5
@@ -225,7 +224,7 @@ Err_:
         End If
     End Sub
     Private Sub rrLbx_3_KeyDown(sender As Object, e As KeyEventArgs) Handles rrLbx_3.KeyDown
-        If e.KeyCode = 13 Then
+        If e.KeyCode = Keys.Enter Then
             If rrLbx_3.SelectedItems.Count > 0 Then
 
                 codeProd = rrLbx_3.SelectedItems(0).Text
@@ -248,8 +247,8 @@ Err_:
         TB_9.Focus()
     End Sub
     Private Sub rLbx_2_KeyDown(sender As Object, e As KeyEventArgs) Handles rLbx_2.KeyDown
-        ' 46 is the Delete key. The row leaves only the screen list; the database changes on save.
-        If e.KeyCode = 46 Then
+        ' The row leaves only the screen list; the database changes on save.
+        If e.KeyCode = Keys.Delete Then
             If rLbx_2.SelectedItems.Count > 0 Then
                 rLbx_2.Items.Remove(rLbx_2.SelectedItems(0))
             End If

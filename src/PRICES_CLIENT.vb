@@ -104,7 +104,7 @@ L0:     If recSet.IsClosed = False Then recSet.Close()
     ''' which commits the line.
     ''' </summary>
     Private Sub TB_2_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TB_9.KeyPress, TB_10.KeyPress
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
             e.Handled = True
             SendKeys.Send("{TAB}")
         End If

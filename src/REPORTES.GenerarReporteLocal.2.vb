@@ -281,7 +281,7 @@ mierror:
 
         ' Setting Handled keeps the Enter key from reaching the control. Enter moves CB_1, then
         ' CB_2, then TB_3, then TB_4, then the first visible of TB_5, TB_7 or Button4.
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
 
             e.Handled = True
             TB_3.Focus()
@@ -292,7 +292,7 @@ mierror:
 
     Private Sub CB_1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles CB_1.KeyPress
 
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
 
             e.Handled = True
             CB_2.Focus()
@@ -303,7 +303,7 @@ mierror:
 
     Private Sub TB_3_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TB_3.KeyPress
 
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
 
             e.Handled = True
             TB_4.Focus()
@@ -343,7 +343,7 @@ mierror:
     End Sub
 
     Private Sub TB_4_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TB_4.KeyPress
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
 
             e.Handled = True
 
@@ -393,7 +393,7 @@ mierror:
     End Sub
 
     Private Sub CB_6_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = Convert.ToChar(Keys.Enter) Then
 
             e.Handled = True
             CB_2.Focus()
