@@ -5,7 +5,7 @@ Partial Public Class CLIENTE
     Private Sub savNoved()
         On Error GoTo AtrapaError
         If TB_14.Text = "" Then
-            MsgBox(aviso9 + " " + rLb_14.Text + " " + aviso10, 16)
+            MsgBox(aviso9 + " " + rLb_14.Text + " " + aviso10, MsgBoxStyle.Critical)
             TB_14.Focus()
         Else
             ' A True result from validacionSQL cancels the save and returns focus to the offending
@@ -37,7 +37,7 @@ Partial Public Class CLIENTE
             ' Option Compare Text makes this check case-insensitive, so "si" or "No" pass. A
             ' hidden CB_32 skips the check entirely.
             If CB_32.Text <> "SI" And CB_32.Text <> "NO" And CB_32.Visible = True Then
-                MsgBox(aviso9 + " " + rLb_32.Text + " " + aviso10, 16)
+                MsgBox(aviso9 + " " + rLb_32.Text + " " + aviso10, MsgBoxStyle.Critical)
                 CB_32.Focus()
             Else
 
@@ -62,7 +62,7 @@ Partial Public Class CLIENTE
                 Sql.Parameters.Clear()
                 If recSet.HasRows Then
                     modific = "SI"
-                    MsgBox(aviso15, 48, "GARVIRO®")
+                    MsgBox(aviso15, MsgBoxStyle.Exclamation, "GARVIRO®")
                 Else
                     modific = "NO"
                 End If
@@ -151,7 +151,7 @@ Partial Public Class CLIENTE
                         End If
                     End If
 
-                    MsgBox(mensajefin, 64, "CysaRio")
+                    MsgBox(mensajefin, MsgBoxStyle.Information, "CysaRio")
 
                     limpiar()
                 End If

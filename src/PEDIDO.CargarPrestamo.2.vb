@@ -248,7 +248,7 @@ Partial Public Class PEDIDO
             ' An annulled document only triggers a warning with its cause; it is still loaded.
             If Not IsDBNull(recSet.Item(6)) AndAlso recSet.Item(6) = "S" Then
                 Dim av_410 = recSet.Item(5)
-                MsgBox(aviso16 & av_410, 48, "CalvaTo")
+                MsgBox(aviso16 & av_410, MsgBoxStyle.Exclamation, "CalvaTo")
             End If
             Lb_3.Text = Format(recSet.Item(2), "yyyy/MM/dd") : TB_10.Text = recSet.Item(9)
             fecha_pago = recSet.Item(10) : TB_4.Text = Format(fecha_pago, "yyyy/MM/dd")
@@ -317,7 +317,7 @@ Error_Renamed:
             recSet.Read()
             If Not IsDBNull(recSet.Item(5)) AndAlso recSet.Item(5) = "S" Then
                 Dim av_410 = recSet.Item(4)
-                MsgBox(aviso16 & av_410, 48, "CalvaTo")
+                MsgBox(aviso16 & av_410, MsgBoxStyle.Exclamation, "CalvaTo")
             End If
             Lb_12.Text = Trim(Mid(recSet.Item(11), 7, 20)) : CB_30.Text = Trim(Mid(recSet.Item(12), 6, 14))
             TB_41.Text = recSet.Item(13) : TB_8.Text = recSet.Item(14)
@@ -353,7 +353,7 @@ Error_Renamed:
             recSet.Read()
             If Not IsDBNull(recSet.Item(5)) AndAlso recSet.Item(5) = "S" Then
                 Dim av_410 = recSet.Item(4)
-                MsgBox(aviso16 & av_410, 48, "CalvaTo")
+                MsgBox(aviso16 & av_410, MsgBoxStyle.Exclamation, "CalvaTo")
             End If
             Lb_3.Text = Format(recSet.Item(17), "yyyy/MM/dd")
             TB_2.Text = Trim(Mid(recSet.Item(7), 6, 10)) : Lb_12.Text = Trim(Mid(recSet.Item(8), 6, 20))
@@ -391,7 +391,7 @@ Error_Renamed:
             recSet.Read()
             If Not IsDBNull(recSet.Item(5)) AndAlso recSet.Item(5) = "S" Then
                 Dim av_410 = recSet.Item(4)
-                MsgBox(aviso16 & av_410, 48, "CalvaTo")
+                MsgBox(aviso16 & av_410, MsgBoxStyle.Exclamation, "CalvaTo")
             End If
             Lb_3.Text = Format(recSet.Item(2), "yyyy/MM/dd")
             TB_1.Text = recSet.Item(7) : TB_10.Text = recSet.Item(8)

@@ -187,7 +187,7 @@ L0:
                     Sql.Parameters.Clear()
                     recSet.Close()
                     datConnection.Close()
-                    MsgBox(aviso19 + TextBox52.Text, 64, "CalvaTo")
+                    MsgBox(aviso19 + TextBox52.Text, MsgBoxStyle.Information, "CalvaTo")
                     limpiar()
                 End If
             End If

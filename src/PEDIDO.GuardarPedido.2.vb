@@ -25,61 +25,61 @@ Partial Public Class PEDIDO
             Call vercartera()
         End If
         If rLbx_2.Items.Count < 1 Then
-            MsgBox(av_105, 16)
+            MsgBox(av_105, MsgBoxStyle.Critical)
             Exit Sub
         End If
         ' Items without IVA block the save only for company CR020.
         If duplicado = "SIN_IVA" And codempresa = "CR020" Then
-            MsgBox("POR FAVOR REVISE LOS ITEMS SIN IVA", 16, "POS Mobile")
+            MsgBox("POR FAVOR REVISE LOS ITEMS SIN IVA", MsgBoxStyle.Critical, "POS Mobile")
             Exit Sub
         End If
         If duplicado = "SI" Then
-            MsgBox(av_106, 16, "POS Mobile")
+            MsgBox(av_106, MsgBoxStyle.Critical, "POS Mobile")
             Exit Sub
         End If
         ' A required field is checked only while its control is visible, so hidden fields may stay
         ' empty. The first empty one stops the save.
         If Lb_12.Text = "" And Lb_12.Visible = True Then
-            MsgBox(aviso9 + " " + rLb_12.Text + " " + aviso10, 16)
+            MsgBox(aviso9 + " " + rLb_12.Text + " " + aviso10, MsgBoxStyle.Critical)
             Exit Sub
         End If
         If CB_30.Text = "" And CB_30.Visible = True Then
-            MsgBox(aviso9 + " " + rLb_30.Text + " " + aviso10, 16)
+            MsgBox(aviso9 + " " + rLb_30.Text + " " + aviso10, MsgBoxStyle.Critical)
             CB_30.Focus()
             Exit Sub
         End If
         If CB_31.Text = "" And CB_31.Visible = True Then
-            MsgBox(aviso9 + " " + rLb_31.Text + " " + aviso10, 16)
+            MsgBox(aviso9 + " " + rLb_31.Text + " " + aviso10, MsgBoxStyle.Critical)
             CB_31.Focus()
             Exit Sub
         End If
         If CB_32.Text = "" And CB_32.Visible = True Then
-            MsgBox(aviso9 + " " + rLb_32.Text + " " + aviso10, 16)
+            MsgBox(aviso9 + " " + rLb_32.Text + " " + aviso10, MsgBoxStyle.Critical)
             CB_32.Focus()
             Exit Sub
         End If
         If TB_23.Text = "" And TB_23.Visible = True Then
-            MsgBox(aviso9 + " " + rLb_23.Text + " " + aviso10, 16)
+            MsgBox(aviso9 + " " + rLb_23.Text + " " + aviso10, MsgBoxStyle.Critical)
             TB_23.Focus()
             Exit Sub
         End If
         If TB_14.Text = "" And TB_14.Visible = True Then
-            MsgBox(aviso9 + " " + rLb_14.Text + " " + aviso10, 16)
+            MsgBox(aviso9 + " " + rLb_14.Text + " " + aviso10, MsgBoxStyle.Critical)
             TB_14.Focus()
             Exit Sub
         End If
         If TB_1.Text = "" And TB_1.Visible = True Then
-            MsgBox(aviso9 + " " + rLb_1.Text + " " + aviso10, 16)
+            MsgBox(aviso9 + " " + rLb_1.Text + " " + aviso10, MsgBoxStyle.Critical)
             TB_1.Focus()
             Exit Sub
         End If
         If TB_6.Text = "" And TB_6.Visible = True Then
-            MsgBox(aviso9 + " " + rLb_6.Text + " " + aviso10, 16)
+            MsgBox(aviso9 + " " + rLb_6.Text + " " + aviso10, MsgBoxStyle.Critical)
             TB_6.Focus()
             Exit Sub
         End If
         If TB_7.Text = "" And TB_7.Visible = True Then
-            MsgBox(aviso9 + " " + rLb_7.Text + " " + aviso10, 16)
+            MsgBox(aviso9 + " " + rLb_7.Text + " " + aviso10, MsgBoxStyle.Critical)
             TB_7.Focus()
             Exit Sub
         End If
