@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Text.Json
-Imports System.Windows.Forms
 
 ' The AI assistant (inicio CBTf8): questions to the vendor's REST API (stand-in on
 ' 127.0.0.1:8091) and the token in the Claude Desktop configuration.

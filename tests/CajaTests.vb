@@ -1,5 +1,4 @@
 Imports System.Data.SqlClient
-Imports System.Windows.Forms
 
 ' Cash, banks and payroll: PEDIDO in the modes of SubMenu_4.
 Public Class CajaTests

@@ -1,5 +1,4 @@
 Imports System.Data.SqlClient
-Imports System.Windows.Forms
 
 ' Buying and stock: PEDIDO in its purchase modes (SubMenu_3), CODIGOS and BARCODE.
 Public Class ComprasTests

@@ -2,7 +2,6 @@ Imports System.Data.SqlClient
 Imports System.IO
 Imports System.IO.Compression
 Imports System.Reflection
-Imports System.Windows.Forms
 
 ' Electronic documents with the tax authority: DIALOGO1 after a save, EVENTOS and REENVIO_RADIAN,
 ' through the generaxml_data stand-in and the stand-in service (stubs/ServiciosFE).

@@ -1,4 +1,3 @@
-Imports System.Windows.Forms
 
 ' Each form's InitializeComponent reads its icon, texts and layout from the .resx embedded for it.
 Public Class FormsTests

@@ -1,4 +1,3 @@
-Imports System.Windows.Forms
 
 ' The start (AB), the main menu (inicio) and its sub-menus.
 Public Class InicioTests

@@ -1,5 +1,4 @@
 Imports System.Data.SqlClient
-Imports System.Windows.Forms
 
 ' The local contingency server (catalog master of the stand-in): its tables, the copies of the
 ' company's data, and the work against it.

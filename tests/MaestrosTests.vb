@@ -1,6 +1,5 @@
 Imports System.Data.SqlClient
 Imports System.IO
-Imports System.Windows.Forms
 
 ' Master data: CLIENTE's modes (customers, products, suppliers, accounts, banks, numbering series,
 ' budgets), special prices, contacts and addresses, and SubMenu_5's CSV imports.

@@ -1,6 +1,5 @@
 Imports System.Data.SqlClient
 Imports System.IO
-Imports System.Windows.Forms
 
 ' The document as PDF and by e-mail: PEDIDO.Print_Pdf, enviar_Mail through the SMTP
 ' stand-in (stubs/Correo, CALVATO_SMTP_PORT, messages in CALVATO_CORREO).

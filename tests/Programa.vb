@@ -2,7 +2,6 @@ Imports System.Collections.Concurrent
 Imports System.IO
 Imports System.Reflection
 Imports System.Threading
-Imports System.Windows.Forms
 
 ''' <summary>
 ''' Runs the program's forms for the tests: every test body runs on one UI thread (the forms'

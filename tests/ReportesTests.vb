@@ -1,7 +1,6 @@
 Imports System.Data.SqlClient
 Imports System.IO
 Imports System.Reflection
-Imports System.Windows.Forms
 Imports ClosedXML.Excel
 Imports CalvaTo.Module1
 

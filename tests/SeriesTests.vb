@@ -1,7 +1,5 @@
 Imports System.Data.SqlClient
-Imports System.Drawing
 Imports System.IO
-Imports System.Windows.Forms
 
 ' Numbering-series settings: SINC in TIP_CONS mode from CLIENTE CONSECUTIVO's Button13 (logo,
 ' items per invoice, certificate, ACR prefix) and RESOL_FE.

@@ -1,5 +1,4 @@
 Imports System.Data.SqlClient
-Imports System.Windows.Forms
 Imports CalvaTo.Module1
 
 ' More selling: car park plates, the agenda, advances applied to invoices, invoice notes.

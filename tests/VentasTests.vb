@@ -1,6 +1,4 @@
-Imports System.Data
 Imports System.Data.SqlClient
-Imports System.Windows.Forms
 
 ' Selling: invoices, orders, credit notes, change and prices, through PEDIDO as
 ' SubMenu_2 opens it.
