@@ -123,7 +123,7 @@ Partial Public Class PEDIDO
                 traerdatos_agenda()
             End If
         ElseIf nameform = "COBRO" Or nameform = "ANTICIPO_CL" Then
-            combCombro()
+            combCobro()
         ElseIf nameform = "NC" Or nameform = "NDE" Then
             combNC()
         ElseIf nameform = "ASIGNNOV" Then

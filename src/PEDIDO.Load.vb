@@ -121,7 +121,7 @@ Partial Public Class PEDIDO
             End If
 
         ElseIf nameform = "COBRO" Or nameform = "ANTICIPO_CL" Then
-            combCombro()
+            combCobro()
 
         ElseIf nameform = "NC" Or nameform = "NDE" Then
             combNC()

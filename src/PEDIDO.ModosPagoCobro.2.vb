@@ -533,7 +533,7 @@ Partial Public Class PEDIDO
         fecha_pago = Date.Now
         TB_1.Focus()
     End Sub
-    Private Sub combCombro()
+    Private Sub combCobro()
         If InStr(1, permisos, "14S", CompareMethod.Text) > 0 Then
             Button4.Visible = True
         Else

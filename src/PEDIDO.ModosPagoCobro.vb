@@ -528,7 +528,7 @@ Partial Public Class PEDIDO
         fecha_pago = Date.Now
         TB_1.Focus()
     End Sub
-    Private Sub combCombro()
+    Private Sub combCobro()
         ' This mode checks codes 14S to 16S for the same three buttons that other modes gate with
         ' 17S to 19S.
         If InStr(1, permisos, "14S", CompareMethod.Text) > 0 Then

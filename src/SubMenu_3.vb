@@ -115,7 +115,7 @@ Public Class SubMenu_3
         ElseIf e.KeyData = Keys.Alt + Keys.D4 And CBTf18.Enabled = True Then
             mostrarAjuste()
         ElseIf e.KeyData = Keys.Alt + Keys.D5 And CBTf6.Enabled = True Then
-            mostrarCrue_pv()
+            mostrarCruce_pv()
         ElseIf e.KeyData = Keys.Alt + Keys.D6 And CBTf20.Enabled = True Then
             mostrarTrasl()
         ElseIf e.KeyData = Keys.Alt + Keys.D7 And CBTf22.Enabled = True Then
@@ -259,7 +259,7 @@ Public Class SubMenu_3
         Me.Close()
 
     End Sub
-    Private Sub mostrarCrue_pv()
+    Private Sub mostrarCruce_pv()
         If PEDIDO.nameform <> "CRUCE_PV" Then
             PEDIDO.Close()
             PEDIDO.Text = CBTf6.Text & "  " & empresa
@@ -367,7 +367,7 @@ Public Class SubMenu_3
     End Sub
 
     Private Sub CBTf6_Click(sender As Object, e As EventArgs) Handles CBTf6.Click
-        mostrarCrue_pv()
+        mostrarCruce_pv()
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
