@@ -106,8 +106,7 @@ Public Module Conv
             Dim digits = Math.Max(0, 5 - CInt(Math.Floor(Math.Log10(a))))
             Return Math.Round(d, Math.Min(15, digits)).ToString("0.###############", Inv)
         End If
-        Dim s = d.ToString("0.#####e+000", Inv)
-        Return s
+        Return d.ToString("0.#####e+000", Inv)
     End Function
 
     ''' <summary>A value as text, the way SQL Server converts numbers to varchar.</summary>

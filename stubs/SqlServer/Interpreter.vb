@@ -518,8 +518,7 @@ Public Class Interpreter
     End Sub
 
     Private Shared Function DeclType(r As SqliteDataReader, i As Integer) As String
-        Dim d = SQLitePCL.raw.sqlite3_column_decltype(r.Handle, i).utf8_to_string()
-        Return d
+        Return SQLitePCL.raw.sqlite3_column_decltype(r.Handle, i).utf8_to_string()
     End Function
 
     ''' <summary>The columns of an INSERT's table.</summary>
