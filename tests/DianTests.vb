@@ -33,7 +33,7 @@ Public Class DianTests
         Dim adjunto = "<AttachedDocument xmlns=""urn:oasis:names:specification:ubl:schema:xsd:AttachedDocument-2"" xmlns:cac=""" & cac & """ xmlns:cbc=""" & cbc & """>" &
             "<cbc:ParentDocumentID>" & numero & "</cbc:ParentDocumentID><cac:Attachment><cac:ExternalReference><cbc:Description><![CDATA[" & factura &
             "]]></cbc:Description></cac:ExternalReference></cac:Attachment></AttachedDocument>"
-        Dim archivo = Path.Combine(Carpeta, numero & ".zip")
+        Dim archivo = Path.Combine(CarpetaSinImagenes(), numero & ".zip")
         Using zip = ZipFile.Open(archivo, ZipArchiveMode.Create)
             Using w As New StreamWriter(zip.CreateEntry("ad" & numero & ".xml").Open())
                 w.Write(adjunto)

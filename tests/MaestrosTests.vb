@@ -169,10 +169,11 @@ Public Class MaestrosTests
                        Responder("facturas@calvato.co", "clave1", "clave1", "smtp.calvato.co", "587")
                        Clic(Ctl(Of Button)(f, "Button11"))
                        Assert.Equal("587", Leer("SELECT PUERTO_MAIL FROM cr_table1 WHERE COMPANY = 'CR001'"))
-                       Dim logo = Path.Combine(Carpeta, "logo.jpg")
+                       Dim logo = Path.Combine(CarpetaSinImagenes(), "logo.jpg")
                        File.WriteAllBytes(logo, {&HFF, &HD8, &HFF, &HD9})
                        Responder("OK", "10", "10", "100", "50")
                        ConArchivo(logo, Ctl(Of Button)(f, "Button12"))
+                       File.Delete(logo)
                        Assert.Equal(4L, New FileInfo("C:\CalvaTo\CR001\Logo.jpg").Length)
                        File.Delete("C:\CalvaTo\CR001\Logo.jpg")
                        Responder("Yes")
@@ -275,7 +276,7 @@ Public Class MaestrosTests
     ''' <summary>Opens SubMenu_5 from the main menu and runs one import button, choosing a CSV file written with these lines in the open-file dialog.</summary>
     Private Shared Sub Importar(boton As String, ParamArray lineas() As String)
         Clic(Ctl(Of Button)(Abierto("inicio"), "CBTf5"))
-        Dim archivo = Path.Combine(Carpeta, boton & ".csv")
+        Dim archivo = Path.Combine(CarpetaSinImagenes(), boton & ".csv")
         File.WriteAllLines(archivo, lineas)
         ConArchivo(archivo, Ctl(Of Button)(Abierto("SubMenu_5"), boton))
     End Sub

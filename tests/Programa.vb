@@ -44,12 +44,19 @@ Public Module Programa
         If fallo IsNot Nothing Then Throw New Exception(fallo.Message, fallo)
     End Sub
 
+    ''' <summary>
+    ''' The folder of the files that the tests pick in an open-file dialog, which the dialog shows.
+    ''' Mono's file dialog makes thumbnails of the images in the folder it shows, on a thread that
+    ''' deadlocks with the click on Open, and the program writes its images (LOGO2.png) in the
+    ''' working folder. So no image stays in this one.
+    ''' </summary>
+    Public Function CarpetaSinImagenes() As String
+        Return Directory.CreateDirectory(Path.Combine(Carpeta, "archivos")).FullName
+    End Function
+
     Private Sub Bucle()
         Environment.CurrentDirectory = Carpeta
-        ' Mono's file dialog shows the folder it last showed, and its thread that makes thumbnails
-        ' of the images there (the program writes LOGO2.png here) deadlocks with a click on Open.
-        ' The tests type whole paths, so it shows an empty folder.
-        GetType(Form).Assembly.GetType("System.Windows.Forms.MWFConfig").GetMethod("SetValue").Invoke(Nothing, {"FileDialog", "LastFolder", Directory.CreateDirectory(Path.Combine(Carpeta, "vacia")).FullName})
+        GetType(Form).Assembly.GetType("System.Windows.Forms.MWFConfig").GetMethod("SetValue").Invoke(Nothing, {"FileDialog", "LastFolder", CarpetaSinImagenes()})
         Dim reloj As New Windows.Forms.Timer With {.Interval = 40}
         AddHandler reloj.Tick, AddressOf Responder
         reloj.Start()
