@@ -52,10 +52,14 @@ INSERT INTO cr_table22det (DOCUMENT, COMPANY, PTO, VALOR1, VALOR7, FECHA_ENTREGA
                        Assert.Equal("2024", chart.Series.Single().Name)
                        Assert.Equal(30.0, chart.Series(0).Points(2).YValues(0))
                        Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error"))
-                       ' Esc cancels a running report and leaves the grid empty.
-                       Ctl(Of Button)(rep, "Button4").PerformClick()
-                       Tecla(rep, Keys.Escape)
-                       Terminar(rep)
+                       ' Esc cancels a running report and leaves the grid empty. This report runs for a few
+                       ' milliseconds, so a run may end before Esc reaches it; then the user runs it again.
+                       For intento = 1 To 10
+                           Ctl(Of Button)(rep, "Button4").PerformClick()
+                           Tecla(rep, Keys.Escape)
+                           Terminar(rep)
+                           If Mensajes.Contains("Task cancelled!") Then Exit For
+                       Next
                        Assert.Contains("Task cancelled!", Mensajes)
                        Assert.Null(Ctl(Of DataGridView)(rep, "DataGridView1").DataSource)
                    End Sub)
