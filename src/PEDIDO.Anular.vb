@@ -117,9 +117,9 @@ Partial Public Class PEDIDO
 
         Else
 
-            ' Local-only mode connects to the master catalog at ruta_local instead of the main
-            ' connection.
-            If ing_solo_local = "S" Then
+            ' Local-only mode connects an invoice to the master catalog at ruta_local instead of
+            ' the main connection. The local server holds only invoices.
+            If ing_solo_local = "S" And nameform = "FACTURA" Then
                 datConnection3.ConnectionString = "data source = " & ruta_local & "; initial catalog =master; user id = " & user_local & "; password = " & passw_ser_local
                 datConnection3.Open()
             Else
@@ -350,9 +350,9 @@ Partial Public Class PEDIDO
                 Sql.Parameters.Add("@camp4", SqlDbType.VarChar).Value = codempresa
             End If
 
-            ' In local-only mode the command built in the branches above is dropped without
-            ' running. Only the FACTURA branch writes to the local database.
-            If ing_solo_local = "S" Then
+            ' Only the FACTURA branch writes to the local database, and it has exited above, so
+            ' every form that gets here runs its command on the main connection.
+            If ing_solo_local = "S" And nameform = "FACTURA" Then
                 Sql.Parameters.Clear()
                 datConnection3.Close()
             Else
