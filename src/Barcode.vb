@@ -7,7 +7,7 @@ Public Class BARCODE
     Public code_impr As String
     Public val1 As Integer
 
-    Public consecutico As Integer
+    Public consecutico As String
     Public codetoprint As String
 
     Private Sub BARCODE_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -527,8 +527,7 @@ Public Class BARCODE
             ' A quantity of zero or less prints no labels for that row.
             For j = 1 To thiscant
 
-                ' The product code passes through an Integer. Non-numeric codes cannot convert,
-                ' and leading zeros are dropped, so "00123" becomes 123.
+                ' The product code is kept as text, so "00123" and "A12" print as typed.
                 consecutico = rLbx_2.Items(i - 1).SubItems(1).Text
                 ' The QR text is code, underscore, order number. For example, 123 and order "4567"
                 ' give "123_4567".
