@@ -264,11 +264,12 @@ Partial Public Class PEDIDO
 
                     val4 = CDbl(rLbx_2.SelectedItems(0).SubItems(3).Text)
                     val5 = CDbl(rLbx_2.SelectedItems(0).SubItems(4).Text)
-                    ' The WHERE clause matches only document and company, so every detail row of
-                    ' that document gets the selected row's quantity and price.
-                    Sql.CommandText = "Update cr_table16det Set CANT = @cant, PRECIO = @precio WHERE DOC_COMP = @doc AND COMPANY = @company"
+                    ' Only the detail row of the selected line's product (column 1) gets its
+                    ' quantity and price.
+                    Sql.CommandText = "Update cr_table16det Set CANT = @cant, PRECIO = @precio WHERE DOC_COMP = @doc AND COMPANY = @company AND PTO = @pto"
                     Sql.Parameters.Add("@cant", SqlDbType.Float).Value = val4
                     Sql.Parameters.Add("@precio", SqlDbType.Float).Value = val5
+                    Sql.Parameters.Add("@pto", SqlDbType.VarChar).Value = rLbx_2.SelectedItems(0).SubItems(1).Text
                     Sql.Parameters.Add("@doc", SqlDbType.VarChar).Value = TextBox52.Text
                     Sql.Parameters.AddWithValue("@company", codempresa)
                     Sql.Connection = datConnection

@@ -173,13 +173,15 @@ L0:
                 If Respuesta = vbYes Then
                     On Error GoTo L0
                     conexionppal()
-                    ' The quantity and price come from columns 3 and 4 of the first selected line.
-                    ' They are converted from the displayed text.
+                    ' The quantity and price come from columns 3 and 4 of the first selected line,
+                    ' and only that line's product (column 1) is updated. They are converted from
+                    ' the displayed text.
                     val4 = (rLbx_2.SelectedItems(0).SubItems(3).Text)
                     val5 = (rLbx_2.SelectedItems(0).SubItems(4).Text)
-                    Sql.CommandText = "Update cr_table16det Set CANT = @cant, PRECIO = @precio WHERE DOC_COMP = @doc AND COMPANY = @emp"
+                    Sql.CommandText = "Update cr_table16det Set CANT = @cant, PRECIO = @precio WHERE DOC_COMP = @doc AND COMPANY = @emp AND PTO = @pto"
                     Sql.Parameters.AddWithValue("@cant", val4)
                     Sql.Parameters.AddWithValue("@precio", val5)
+                    Sql.Parameters.AddWithValue("@pto", rLbx_2.SelectedItems(0).SubItems(1).Text)
                     Sql.Parameters.AddWithValue("@doc", TextBox52.Text)
                     Sql.Parameters.AddWithValue("@emp", codempresa)
                     Sql.Connection = datConnection
