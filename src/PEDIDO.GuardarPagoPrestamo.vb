@@ -260,6 +260,8 @@ errores:
 
     Private Sub Button10_Click(sender As Object, e As EventArgs) Handles Button10.Click
 
+        ' The print routines and DIALOGO1 take the typed document number as a whole number.
+        If TextBox52.Text <> "" And Not IsNumeric(TextBox52.Text) Then MsgBox(aviso17, MsgBoxStyle.Critical, "CysaRio") : Exit Sub
         ' Branch order matters. The hab_Pos_m_fe = "S" invoice case is tested before the general
         ' invoice case, and the final list only catches forms that none of the earlier branches
         ' matched.

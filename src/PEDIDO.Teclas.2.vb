@@ -169,6 +169,8 @@ Partial Public Class PEDIDO
         ElseIf CInt(e.KeyData) = Keys.Alt + Keys.Space + Keys.ShiftKey + Keys.MButton Then
             cash_move()
         ElseIf CInt(e.KeyData) = Keys.Alt + Keys.I And Me.Button10.Visible = True Then
+            ' The print routines and DIALOGO1 take the typed document number as a whole number.
+            If TextBox52.Text <> "" And Not IsNumeric(TextBox52.Text) Then MsgBox(aviso17, MsgBoxStyle.Critical, "CysaRio") : Exit Sub
             If nameform = "COMPRA" And TextBox52.Text <> "" And codempresa = "CR024" Then
                 BARCODE.Show()
             ElseIf nameform = "FACTURA" And TextBox52.Text <> "" Then

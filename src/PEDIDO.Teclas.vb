@@ -215,6 +215,8 @@ Partial Public Class PEDIDO
             cash_move()
 
         ElseIf e.KeyData = (Keys.Alt Or Keys.I) And Button10.Visible = True Then
+            ' The print routines and DIALOGO1 take the typed document number as a whole number.
+            If TextBox52.Text <> "" And Not IsNumeric(TextBox52.Text) Then MsgBox(aviso17, MsgBoxStyle.Critical, "CysaRio") : Exit Sub
             If nameform = "COMPRA" And TextBox52.Text <> "" And codempresa = "CR024" Then
                 BARCODE.Show() : Exit Sub
             End If
