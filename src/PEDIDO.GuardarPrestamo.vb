@@ -120,7 +120,7 @@ Partial Public Class PEDIDO
                 End If
                 recSet.Close()
             ElseIf modific = "SI" And modificando = "" Then
-                mensajefin = av_335
+                MsgBox(av_335, MsgBoxStyle.Information, "POS Mobile")
             ElseIf modific = "SI" And modificando = "S" Then
                 Sql.CommandText = "DECLARE" & vbTab & "@return_value int EXEC @return_value = [dbo].[spProcedimiento96] @camp1,@camp2,@camp3,@camp4,@camp5,@camp6,@camp7,@camp8,@camp9,@camp10,@camp11,@camp12,@camp13 SELECT  'Return Value' = @return_value "
 
