@@ -271,8 +271,8 @@ errores:
 
             ' The header columns are repeated on every detail row, so the tax and retention fields
             ' below end up holding the last row's values.
-            Sql.CommandText = "Select B17.[DOCUMENT],B17.[COMPANY],B17.[COMPRA],B17.[PTO],B17.[PRECIO],B17.[CANT],B17.[VR_3],  A5.DESCR, A17.[TOTAL_ND], A17.[IVA],A17.[VR_1],A17.[VR_2] from [cr_table17] A17, [cr_table17det] B17, [cr_table5] A5 WHERE A17.DOCUMENT = B17.DOCUMENT AND A5.DOCUMENT = B17.PTO AND A17.DOC_COMP = @camp1 AND A17.COMPANY =  @camp2"
-            Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = TextBox52.Text
+            Sql.CommandText = "Select B17.[DOCUMENT],B17.[COMPANY],B17.[COMPRA],B17.[PTO],B17.[PRECIO],B17.[CANT],B17.[VR_3],  A5.DESCR, A17.[TOTAL_ND], A17.[IVA],A17.[VR_1],A17.[VR_2] from [cr_table17] A17, [cr_table17det] B17, [cr_table5] A5 WHERE A17.DOCUMENT = B17.DOCUMENT AND A5.DOCUMENT = B17.PTO AND A17.DOCUMENT = @camp1 AND A17.COMPANY =  @camp2"
+            Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = consec_id
             Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = codempresa
             Sql.Connection = datConnection
             recSet = Sql.ExecuteReader

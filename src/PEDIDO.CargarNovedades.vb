@@ -312,11 +312,12 @@ Partial Public Class PEDIDO
 
             rLbx_2.Items.Clear()
 
-            ' These detail lines are fetched by DOC_COMP again, not by consec_id.
+            ' These detail lines are fetched by consec_id, the header read above, as other
+            ' headers of the company may share its DOC_COMP.
             Sql.CommandText = "Select B17.[DOCUMENT],B17.[COMPANY],B17.[COMPRA],B17.[PTO],B17.[PRECIO],B17.[CANT],B17.[VR_3], " & _
-                              " A5.DESCR, A17.[TOTAL_ND], A17.[IVA],A17.[VR_1],A17.[VR_2] from [cr_table17] A17, [cr_table17det] B17, [cr_table5] A5 WHERE A17.DOCUMENT = B17.DOCUMENT AND A5.DOCUMENT = B17.PTO AND A17.DOC_COMP = @camp1 AND A17.COMPANY =  @camp2"
+                              " A5.DESCR, A17.[TOTAL_ND], A17.[IVA],A17.[VR_1],A17.[VR_2] from [cr_table17] A17, [cr_table17det] B17, [cr_table5] A5 WHERE A17.DOCUMENT = B17.DOCUMENT AND A5.DOCUMENT = B17.PTO AND A17.DOCUMENT = @camp1 AND A17.COMPANY =  @camp2"
 
-            Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = Me.TextBox52.Text
+            Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = consec_id
             Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = codempresa
 
             Sql.Connection = datConnection
