@@ -336,8 +336,8 @@ cError:
                 End If
 
                 ' With more than 8 columns the list carries a document number in column 10 of its
-                ' first row. The list must then have at least one row.
-                If rLbx_2.Columns.Count > 8 Then
+                ' first row, which an invoice begun without lines does not have yet.
+                If rLbx_2.Columns.Count > 8 And rLbx_2.Items.Count > 0 Then
                     Sql.CommandText = "Select ADRESS from [cr_table22] WHERE DOC_COMP = @doccomp AND COMPANY = @company"
                     Sql.Parameters.Clear()
                     Sql.Parameters.AddWithValue("@doccomp", rLbx_2.Items(0).SubItems(10).Text)

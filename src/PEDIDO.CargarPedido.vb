@@ -149,9 +149,9 @@ Partial Public Class PEDIDO
                     CB_30.Text = "Caja.Gral"
                 End If
 
-                If rLbx_2.Columns.Count > 8 Then
+                ' An invoice begun without lines has no order number to look up yet.
+                If rLbx_2.Columns.Count > 8 And rLbx_2.Items.Count > 0 Then
                     Sql.CommandText = "Select ADRESS from [cr_table22] WHERE DOC_COMP = @camp1 AND COMPANY = @camp2"
-                    ' Items(0) raises if the list has no rows, and the error is handled at L0.
                     Sql.Parameters.Add("@camp1", SqlDbType.VarChar).Value = rLbx_2.Items(0).SubItems(10).Text
                     Sql.Parameters.Add("@camp2", SqlDbType.VarChar).Value = codempresa
                     Sql.Connection = datConnection
