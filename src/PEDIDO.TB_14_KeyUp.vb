@@ -276,18 +276,20 @@ mierror:
                     Dim lvitem2 As New ListViewItem(recSet.Item(0).ToString)
                     lvitem2.SubItems.Add(recSet.Item(1))
 
+                    ' As in the local search, a null value is added as empty text, so each value
+                    ' stays in its column.
                     On Error Resume Next
 
-                    lvitem2.SubItems.Add(recSet.Item(2))
+                    lvitem2.SubItems.Add(recSet.Item(2).ToString)
 
                     If nameform = "FACTURA" Then
-                        lvitem2.SubItems.Add(recSet.Item(3))
-                        lvitem2.SubItems.Add(recSet.Item(4))
-                        lvitem2.SubItems.Add(recSet.Item(5))
-                        lvitem2.SubItems.Add(recSet.Item(6))
-                        lvitem2.SubItems.Add(recSet.Item(7))
-                        lvitem2.SubItems.Add(recSet.Item(8))
-                        lvitem2.SubItems.Add(recSet.Item(9))
+                        lvitem2.SubItems.Add(recSet.Item(3).ToString)
+                        lvitem2.SubItems.Add(recSet.Item(4).ToString)
+                        lvitem2.SubItems.Add(recSet.Item(5).ToString)
+                        lvitem2.SubItems.Add(recSet.Item(6).ToString)
+                        lvitem2.SubItems.Add(recSet.Item(7).ToString)
+                        lvitem2.SubItems.Add(recSet.Item(8).ToString)
+                        lvitem2.SubItems.Add(recSet.Item(9).ToString)
                     End If
 
                     rrLbx_3.Items.Add(lvitem2)
