@@ -130,7 +130,7 @@ Partial Public Class PEDIDO
                     End If
 
                     Me.Text = ".......INSERTING DATA TABLA8DET......"
-                    Sql.CommandText = "insert into [cr_table8det] (DOCUMENT, COMPANY, FACTURA, VR_1, VR_2, VR_3, VR_4, VR_5, VR_6, TIP_CONS) values(" + consec_id + ", '" + codempresa + "', @camp7, " + val1.ToString + ", " + val2.ToString + ", " + val3.ToString + ", " + val4.ToString + ", " + val5.ToString + ", " + val6.ToString + ", @camp8)"
+                    Sql.CommandText = "insert into [cr_table8det] (DOCUMENT, COMPANY, FACTURA, VR_1, VR_2, VR_3, VR_4, VR_5, VR_6, TIP_CONS) values(" + consec_id + ", '" + codempresa + "', @camp7, " + val1.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + val2.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + val3.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + val4.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + val5.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + val6.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", @camp8)"
                     Sql.Parameters.Add("@camp7", SqlDbType.VarChar).Value = c1
                     Sql.Parameters.Add("@camp8", SqlDbType.VarChar).Value = c2
                     Sql.Connection = datConnection
@@ -205,7 +205,7 @@ Partial Public Class PEDIDO
                         c2 = ""
                     End If
                     Me.Text = ".......INSERTING DATA TABLA8DET......"
-                    Sql.CommandText = "insert into [cr_table8det] (DOCUMENT, COMPANY, FACTURA, VR_1, VR_2, VR_3, VR_4, VR_5, VR_6, TIP_CONS) values(" + consec_id + ", '" + codempresa + "', @camp7, " + val1.ToString + ", " + val2.ToString + ", " + val3.ToString + ", " + val4.ToString + ", " + val5.ToString + ", " + val6.ToString + ", @camp8)"
+                    Sql.CommandText = "insert into [cr_table8det] (DOCUMENT, COMPANY, FACTURA, VR_1, VR_2, VR_3, VR_4, VR_5, VR_6, TIP_CONS) values(" + consec_id + ", '" + codempresa + "', @camp7, " + val1.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + val2.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + val3.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + val4.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + val5.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + val6.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", @camp8)"
                     Sql.Parameters.Add("@camp7", SqlDbType.VarChar).Value = c1
                     Sql.Parameters.Add("@camp8", SqlDbType.VarChar).Value = c2
                     Sql.Connection = datConnection
@@ -329,7 +329,7 @@ ERRORES:
 
                 Me.Text = ".......INSERTING DATA TABLA8DET......"
                 ' Advance row: FACTURA 0, VR_2 to VR_6 set to 0, TIP_CONS empty.
-                Sql.CommandText = "insert into [cr_table8det] (DOCUMENT, COMPANY, FACTURA, VR_1, VR_2, VR_3, VR_4, VR_5, VR_6, TIP_CONS) values(" + consec_id + ", '" + codempresa + "', " + 0.ToString + ", " + val1.ToString + ", " + 0.ToString + ", " + 0.ToString + ", " + 0.ToString + ", " + 0.ToString + ", " + 0.ToString + ",  '' )"
+                Sql.CommandText = "insert into [cr_table8det] (DOCUMENT, COMPANY, FACTURA, VR_1, VR_2, VR_3, VR_4, VR_5, VR_6, TIP_CONS) values(" + consec_id + ", '" + codempresa + "', " + 0.ToString + ", " + val1.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", " + 0.ToString + ", " + 0.ToString + ", " + 0.ToString + ", " + 0.ToString + ", " + 0.ToString + ",  '' )"
                 Sql.Connection = datConnection
                 recSet = Sql.ExecuteReader
                 recSet.Close()
@@ -368,7 +368,7 @@ ERRORES:
                 ' Because an advance has one detail row, only its VR_1 is changed rather than
                 ' deleting and inserting again.
                 Sql.CommandText = "Update [cr_table8det] "
-                Sql.CommandText += " Set VR_1 = " & val1.ToString + " WHERE DOCUMENT =  " + consec_id + " And COMPANY = '" + codempresa + "'"
+                Sql.CommandText += " Set VR_1 = " & val1.ToString(System.Globalization.CultureInfo.InvariantCulture) + " WHERE DOCUMENT =  " + consec_id + " And COMPANY = '" + codempresa + "'"
                 Sql.Connection = datConnection
                 recSet = Sql.ExecuteReader
                 recSet.Close()

@@ -252,7 +252,7 @@ Partial Public Class PEDIDO
 
                     Me.Text = ".......INSERTING DATA TABLA8DET......"
                     Sql.CommandText = "insert into [cr_table8det] (DOCUMENT, COMPANY, FACTURA, VR_1, VR_2, VR_3, VR_4, VR_5, VR_6, TIP_CONS) " &
-                                        "values(" & consec_id & ", @camp5, @camp8, " & val1.ToString & ", " & val2.ToString & ", " & val3.ToString & ", " & val4.ToString & ", " & val5.ToString & ", " & val6.ToString & ", @camp9)"
+                                        "values(" & consec_id & ", @camp5, @camp8, " & val1.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & val2.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & val3.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & val4.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & val5.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & val6.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", @camp9)"
                     Sql.Parameters.Add("@camp5", SqlDbType.VarChar).Value = codempresa
                     Sql.Parameters.Add("@camp8", SqlDbType.VarChar).Value = c1
                     Sql.Parameters.Add("@camp9", SqlDbType.VarChar).Value = c2
@@ -481,7 +481,7 @@ ERR:
                 Me.Text = ".......UPDATING DATA TABLE8DET......"
                 ' Only VR_1 is rewritten on the existing detail rows under consec_id. The other
                 ' amounts keep their stored values.
-                Sql.CommandText = "Update [cr_table8det]  Set VR_1 = " & val1.ToString & " WHERE DOCUMENT =  " & consec_id & " And COMPANY = @camp5"
+                Sql.CommandText = "Update [cr_table8det]  Set VR_1 = " & val1.ToString(System.Globalization.CultureInfo.InvariantCulture) & " WHERE DOCUMENT =  " & consec_id & " And COMPANY = @camp5"
                 Sql.Parameters.Add("@camp5", SqlDbType.VarChar).Value = codempresa
                 Sql.Connection = datConnection
                 recSet = Sql.ExecuteReader
