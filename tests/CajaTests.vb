@@ -125,6 +125,18 @@ Public Class CajaTests
                        Clic(Ctl(Of Button)(p, "Button1"))
                        Assert.Equal("", Db("SELECT ANNUL FROM cr_table14 WHERE DOC_COMP = " & numero))
                        SinError()
+                       ' Logged in local-only, the movement is voided in the company's database: the
+                       ' local server holds invoices only.
+                       CerrarTodo()
+                       Entrar(Catalogo, soloLocal:=True)
+                       p = Abrir("CBTf14")
+                       caja = Ctl(Of TextBox)(p, "TextBox52")
+                       caja.Text = numero.ToString()
+                       Tecla(caja, Keys.Enter)
+                       Responder("Yes", "ERROR DE DIGITACION")
+                       Tecla(p, Keys.Alt Or Keys.X)
+                       Assert.Equal("S", Db("SELECT ANNUL FROM cr_table14 WHERE DOC_COMP = " & numero))
+                       SinError()
                    End Sub)
     End Sub
     <Fact>
@@ -186,6 +198,14 @@ Public Class CajaTests
                        Campos(p, "TB_8", "1200000", "TB_41", "12", "TB_7", "1", "TB_9", "100000", "TB_10", "PRESTAMO CLIENTE")
                        Grabar(p, "Yes")
                        Assert.Equal(1200000.0, Db("SELECT VALOR FROM cr_table32 WHERE EMPLEADO = 'CR001_2' AND CUOTAS = 12 AND BANK = 'CR001CAJA'"))
+                       ' Its number typed again without loading it: nothing is saved, and the user is told why.
+                       Buscar(p, "TB_14", "CLIENTE")
+                       Elegir(p, "CB_30", "CAJA")
+                       Campos(p, "TB_8", "500000", "TB_41", "5", "TB_7", "1", "TB_9", "100000", "TB_10", "PRESTAMO REPETIDO")
+                       Ctl(Of TextBox)(p, "TextBox52").Text = Db("SELECT DOC_COMP FROM cr_table32 WHERE EMPLEADO = 'CR001_2' AND CUOTAS = 12").ToString()
+                       Grabar(p, "OK", "Yes")
+                       Assert.Contains(av_335, Mensajes)
+                       Assert.Equal(0, Db("SELECT COUNT(*) FROM cr_table32 WHERE CUOTAS = 5"))
                        p = Abrir("CBTf10")
                        Buscar(p, "TB_14", "CLIENTE")
                        Pendiente(p, "1")

@@ -139,7 +139,11 @@ Public Class ComprasTests
                        Assert.Equal(stock - 1, Existencia("CR001102"))
                        Dim caja = Ctl(Of TextBox)(p, "TextBox52")
                        caja.Text = Valor("SELECT MAX(A17.DOC_COMP) FROM cr_table17 A17, cr_table17det B17 WHERE A17.DOCUMENT = B17.DOCUMENT AND B17.COMPRA = @p0", compra).ToString()
+                       ' Another terminal saved a note under the same number at the same time.
+                       Valor("INSERT INTO cr_table17 (DOC_COMP, COMPANY, ANNUL, PROVEEDOR, IVA, TOTAL_ND) VALUES (@p0, 'CR001', '', '900555111', 19, 11900) " &
+                             "INSERT INTO cr_table17det (DOCUMENT, COMPANY, COMPRA, PTO, PRECIO, CANT) SELECT MAX(DOCUMENT), 'CR001', '999', 'CR001101', 10000, 1 FROM cr_table17", CInt(caja.Text))
                        Tecla(caja, Keys.Enter)
+                       Assert.Equal(1, Ctl(Of ListView)(p, "rLbx_2").Items.Count)
                        Assert.Equal(compra, Ctl(Of ListView)(p, "rLbx_2").Items(0).SubItems(1).Text)
                        Assert.DoesNotContain(Mensajes, Function(m) m.StartsWith("error"))
                    End Sub)
@@ -287,16 +291,19 @@ Public Class ComprasTests
     Public Sub LabelsOfAPurchaseArePrintedWithTheirQrCodeForCR024()
         EnPrograma(Sub()
                        Entrar(Catalogo, "etiquetas@calvato.co")
-                       Dim p = Comprar("CAMISA", "2", "15000", "GRAVADO", "1", "10000")
+                       ' A product whose code holds a letter.
+                       Valor("INSERT INTO cr_table5 (DOCUMENT, DESCR, COMPANY, OBSERV, VALOR1, VALOR2, GRUPO1, VALOR3, UND_MED, ACTIVO, REFERENCIA, IVA, TIP_IMPUESTO) VALUES ('CR024A7', 'GORRA ROJA', 'CR024', '', 10000, 9000, 'GENERAL', 6000, 'UND', '1', '', 19, '01')")
+                       Dim p = Comprar("CAMISA", "2", "15000", "GORRA", "1", "10000")
                        Tecla(p, Keys.I Or Keys.Alt)
                        Dim etiquetas = Abierto("BARCODE")
                        Assert.Equal("104", Ctl(Of ListView)(etiquetas, "rLbx_2").Items(0).SubItems(1).Text)
                        ' One label (two QR codes side by side) per unit, on the paper of coment_fra:
                        ' 400 x 110 hundredths of an inch, the name under each code up to its "_"
-                       ' ("PRODUCTO GRAVADO" holds none).
+                       ' ("GORRA ROJA" holds none).
                        Dim hechas = Hojas(Sub() Tecla(etiquetas, Keys.I Or Keys.Alt), 3)
                        Dim hoja = "Page size:       288 x 79 pts images 2 "
-                       Assert.Equal({hoja & "CAMISA CAMISA", hoja & "CAMISA CAMISA", hoja & "PRODUCTO GRAVADO PRODUCTO GRAVADO"}, hechas.OrderBy(Function(h) h))
+                       Assert.Equal({hoja & "CAMISA CAMISA", hoja & "CAMISA CAMISA", hoja & "GORRA ROJA GORRA ROJA"}, hechas.OrderBy(Function(h) h))
+                       Assert.StartsWith("A7_", CType(etiquetas, CalvaTo.BARCODE).codetoprint)
                        Assert.Null(Abierto("BARCODE"))
                    End Sub)
     End Sub

@@ -122,6 +122,10 @@ Public Class VentasTests
                        Linea(f, "GRAVADO", "1")
                        Assert.Equal("CONSUMIDOR FINAL", Ctl(Of TextBox)(f, "TB_14").Text)
                        Assert.Equal("222222222222", Ctl(Of Label)(f, "Lb_46").Text)
+                       ' A number typed with a letter is refused when printing starts.
+                       Ctl(Of TextBox)(f, "TextBox52").Text = "A1"
+                       Tecla(f, Keys.I Or Keys.Alt)
+                       Assert.Contains(aviso17, Mensajes)
                    End Sub)
     End Sub
 
@@ -236,6 +240,11 @@ Public Class VentasTests
                        ' Clearing the withholding box takes the withholding off the total again.
                        Escribir(Ctl(Of TextBox)(f, "TB_36"), "")
                        Assert.Equal(FormatNumber(25920, 2), Ctl(Of Label)(f, "Lb_15").Text)
+                       Tecla(f, Keys.L Or Keys.Alt)
+                       ' A customer stored without NIT brings its own discount all the same.
+                       Leer("INSERT INTO cr_table2 (DOCUMENT, NAME, APTO, COMPANY, TIPO, DCTO_CCIAL, ACTIVO) VALUES ('CR001_77', 'CLIENTE SIN NIT', '77', 'CR001', 'D', 7, '1')")
+                       Buscar(f, "TB_14", "SIN NIT")
+                       Assert.Equal(FormatNumber(7, 2), Ctl(Of TextBox)(f, "TB_42").Text)
                        Tecla(f, Keys.L Or Keys.Alt)
                        Responder("Yes")
                        Buscar(f, "TB_14", "NADIE")
